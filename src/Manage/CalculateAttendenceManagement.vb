@@ -13,13 +13,13 @@ Imports System.Management
 Namespace Manage
 
     Partial Public Class CalculateAttendenceManagement
+        Inherits DatabaseConnection
 
         Private Shared ContinousLateCount As Int32 = 0
         Public Shared DiffLoadEmployeedataset As Int32 = 0
 
 
         Public Shared ThreadStatus As String
-        Public Shared DBTypeCode As String
         Public Shared dsGlobalAttendanceLogs As DataSet = Nothing
         Public Shared objLock As New Object()
 

@@ -6,6 +6,7 @@ Imports System
 
 Namespace Manage
 Public Class DoorManagement
+    Inherits DatabaseConnection
 
     Public Shared Sub GetDoorDetailsById(ByRef objDoor As Door, ByRef objError As ErrorObj)
         Try

@@ -3,6 +3,7 @@ Imports System.Data.OleDb
 Namespace Manage
 
     Public Class MultiGroupManagement
+        Inherits DatabaseConnection
 
         ''' <summary>
         ''' Lists only active groups, ordered by name.

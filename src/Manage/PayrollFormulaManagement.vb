@@ -12,7 +12,7 @@ Namespace Manage
 ''' throwing.
 ''' </summary>
 Public Class PayrollFormulaManagement
-    Inherits DataBase.DatabaseConnection
+    Inherits DatabaseConnection
     ''' <summary>
     ''' '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     ''' Function Name:  AddPayrollFormula

@@ -174,7 +174,7 @@ Namespace Manage
 
                     Dim val As Boolean = False
                     ' val is read back afterwards as the cloud flag.
-                    objMasterSettings.IsValidLicense = ServiceManagement.ValidateLicense(objMasterSettings.License, objMasterSettings.ActivationCode, objMasterSettings.LEmployees, objMasterSettings.LDevices, val, False, False)
+                    objMasterSettings.IsValidLicense = MasterSettingsManagement.ValidateLicense(objMasterSettings.License, objMasterSettings.ActivationCode, objMasterSettings.LEmployees, objMasterSettings.LDevices, val, False, False)
                     objMasterSettings.IsCloud = val
                     ' CloudExpiry is shared state, so this copies whatever value was last stored
                     ' there.

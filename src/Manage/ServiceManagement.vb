@@ -3,8 +3,8 @@ Imports System.IO
 Namespace Manage
 
     Partial Public Class ServiceManagement
+        Inherits DatabaseConnection
 
-        Public Shared DBTypeCode As String
 
 
         ''' <summary>

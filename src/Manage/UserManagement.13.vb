@@ -21,7 +21,7 @@ Namespace Manage
         Public Shared Sub UPdateVersion95to98()
             setupDB()
             Dim cmd As OleDbCommand
-            Dim dr As Data.DataTable
+            Dim dr As System.Data.DataTable
             Dim licversion, employeeLimit As String
             licversion = ""
             employeeLimit = ""
@@ -33,7 +33,7 @@ Namespace Manage
             Else
                 cmd.CommandText = "select Version,C15 from MasterSettings"
             End If
-            dr = New Data.DataTable
+            dr = New System.Data.DataTable
             MyTableFill(cmd, dr)
             If dr.Rows.Count > 0 Then
                 licversion = dr.Rows(0).Item("Version")
@@ -128,7 +128,7 @@ Namespace Manage
         Public Shared Sub UPdateVersion98to100()
             setupDB()
             Dim cmd As OleDbCommand
-            Dim dr As Data.DataTable
+            Dim dr As System.Data.DataTable
             Dim licversion, employeeLimit As String
             licversion = ""
             employeeLimit = ""
@@ -138,7 +138,7 @@ Namespace Manage
             Else
                 cmd.CommandText = "select Version,C15 from MasterSettings"
             End If
-            dr = New Data.DataTable
+            dr = New System.Data.DataTable
             MyTableFill(cmd, dr)
             If dr.Rows.Count > 0 Then
                 licversion = dr.Rows(0).Item("Version")
@@ -164,7 +164,7 @@ Namespace Manage
         ''' </summary>
         Public Shared Sub UPdateVersion100to101()
             Dim cmd As OleDbCommand
-            Dim dr As Data.DataTable
+            Dim dr As System.Data.DataTable
             Dim licversion, employeeLimit As String
             setupDB()
             licversion = ""
@@ -175,7 +175,7 @@ Namespace Manage
             Else
                 cmd.CommandText = "select Version,C15 from MasterSettings"
             End If
-            dr = New Data.DataTable
+            dr = New System.Data.DataTable
             MyTableFill(cmd, dr)
             If (dr.Rows.Count > 0) Then
                 licversion = dr.Rows(0).Item("Version")
@@ -335,7 +335,7 @@ Namespace Manage
 
             setupDB()
             Dim cmd, subcmd As OleDbCommand
-            Dim dr As Data.DataTable
+            Dim dr As System.Data.DataTable
             Dim licversion, employeeLimit As String
             licversion = ""
             employeeLimit = ""
@@ -345,7 +345,7 @@ Namespace Manage
             Else
                 cmd.CommandText = "select Version,C15 from MasterSettings"
             End If
-            dr = New Data.DataTable
+            dr = New System.Data.DataTable
             MyTableFill(cmd, dr)
             If dr.Rows.Count > 0 Then
                 licversion = dr.Rows(0).Item("Version")
@@ -399,7 +399,7 @@ Namespace Manage
                 ' Rows that existed before FTPReportType was added are marked as Custom. When the
                 ' table is empty, or cannot be read, no update is sent.
                 cmd.CommandText = "select * from FTPRecordFormat"
-                dr = New Data.DataTable
+                dr = New System.Data.DataTable
                 MyTableFill(cmd, dr)
                 If dr.Rows.Count > 0 Then
                     Try

@@ -259,7 +259,7 @@ Partial Public Class UserManagement
                     Try
                         ' Only type "123" has a schema change in this release. The other types
                         ' just advance the version.
-                        objOLECmd = New Data.OleDb.OleDbCommand("ALTER TABLE ATTENDANCELOGS MODIFY PUNCHRECORDS CLOB")
+                        objOLECmd = New System.Data.OleDb.OleDbCommand("ALTER TABLE ATTENDANCELOGS MODIFY PUNCHRECORDS CLOB")
                         MyExecuteNonQuery(objOLECmd)
                     Catch ex As Exception
 
@@ -313,7 +313,7 @@ Partial Public Class UserManagement
             Select Case DBTypeCode
                 Case "123"
                     Try
-                        objOLECmd = New Data.OleDb.OleDbCommand("ALTER TABLE Users RENAME   COLUMN RoleName TO Role")
+                        objOLECmd = New System.Data.OleDb.OleDbCommand("ALTER TABLE Users RENAME   COLUMN RoleName TO Role")
                         MyExecuteNonQuery(objOLECmd)
                     Catch ex As Exception
 
@@ -323,7 +323,7 @@ Partial Public Class UserManagement
                     Try
                         ' sp_RENAME takes the old name as 'table.column', the new name without a
                         ' table prefix, and 'COLUMN' as the object type.
-                        objOLECmd = New Data.OleDb.OleDbCommand("EXEC sp_RENAME 'Users.RoleName' , 'Role', 'COLUMN'")
+                        objOLECmd = New System.Data.OleDb.OleDbCommand("EXEC sp_RENAME 'Users.RoleName' , 'Role', 'COLUMN'")
                         MyExecuteNonQuery(objOLECmd)
                     Catch ex As Exception
 
@@ -337,15 +337,15 @@ Partial Public Class UserManagement
                     Try
                         'Rename column 
                         '1. Add a new column
-                        objOLECmd = New Data.OleDb.OleDbCommand("ALTER TABLE Users ADD Role Text(50)")
+                        objOLECmd = New System.Data.OleDb.OleDbCommand("ALTER TABLE Users ADD Role Text(50)")
                         MyExecuteNonQuery(objOLECmd)
 
                         '2.  Copy all records from old to new column
-                        objOLECmd = New Data.OleDb.OleDbCommand("Update  Users set Role=RoleName")
+                        objOLECmd = New System.Data.OleDb.OleDbCommand("Update  Users set Role=RoleName")
                         MyExecuteNonQuery(objOLECmd)
 
                         '3. Delete old column 
-                        objOLECmd = New Data.OleDb.OleDbCommand("ALTER TABLE Users drop column RoleName")
+                        objOLECmd = New System.Data.OleDb.OleDbCommand("ALTER TABLE Users drop column RoleName")
                         MyExecuteNonQuery(objOLECmd)
                     Catch ex As Exception
 

@@ -20,7 +20,7 @@ Inherits DatabaseConnection
         cmd = New OleDb.OleDbCommand
 
         cmd.CommandText = "select Version from MasterSettings"
-        dt = New Data.DataTable
+        dt = New System.Data.DataTable
         MyTableFill(cmd, dt)
         ' Only the first row's Version is read. An empty MasterSettings leaves the string empty,
         ' so no step matches and nothing changes.
@@ -82,7 +82,7 @@ Inherits DatabaseConnection
         cmd = New OleDb.OleDbCommand
 
         cmd.CommandText = "select Version from MasterSettings"
-        dt = New Data.DataTable
+        dt = New System.Data.DataTable
         MyTableFill(cmd, dt)
         If dt.Rows.Count > 0 Then
             strcurrentversion = dt.Rows(0)("Version")
@@ -156,7 +156,7 @@ Inherits DatabaseConnection
         cmd = New OleDb.OleDbCommand
 
         cmd.CommandText = "select Version from MasterSettings"
-        dt = New Data.DataTable
+        dt = New System.Data.DataTable
         MyTableFill(cmd, dt)
         If dt.Rows.Count > 0 Then
             strcurrentversion = dt.Rows(0)("Version")
@@ -252,7 +252,7 @@ Inherits DatabaseConnection
         cmd = New OleDb.OleDbCommand
 
         cmd.CommandText = "select Version from MasterSettings"
-        dt = New Data.DataTable
+        dt = New System.Data.DataTable
         MyTableFill(cmd, dt)
         If dt.Rows.Count > 0 Then
             strcurrentversion = dt.Rows(0)("Version")
@@ -282,7 +282,7 @@ Inherits DatabaseConnection
         cmd = New OleDb.OleDbCommand
 
         cmd.CommandText = "select Version from MasterSettings"
-        dt = New Data.DataTable
+        dt = New System.Data.DataTable
         MyTableFill(cmd, dt)
         If dt.Rows.Count > 0 Then
             strcurrentversion = dt.Rows(0)("Version")
@@ -334,7 +334,7 @@ Inherits DatabaseConnection
         cmd = New OleDb.OleDbCommand
 
         cmd.CommandText = "select Version from MasterSettings"
-        dt = New Data.DataTable
+        dt = New System.Data.DataTable
         MyTableFill(cmd, dt)
         If dt.Rows.Count > 0 Then
             strcurrentversion = dt.Rows(0)("Version")

@@ -276,6 +276,14 @@ Public Class DeviceCommand
     Private mSPrevPage As String
 
 
+    Public Property DeviceCommand() As String
+        Get
+            Return mDeviceCommand
+        End Get
+        Set(ByVal value As String)
+            mDeviceCommand = value
+        End Set
+    End Property
     Public Property DeviceCommandId() As Integer
         Get
             Return mDeviceCommandId

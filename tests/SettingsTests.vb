@@ -1,0 +1,34 @@
+' J1: database settings.
+Public Class SettingsTests
+    <Fact>
+    Public Sub SavesAndReadsDatabaseSettings()
+        Dim strFile As String = NewDatabase()
+        Dim strProvider As String = "", strServer As String = "", strDataSource As String = "", strAuthentication As String = ""
+        Dim blnPassword As Boolean, strUser As String = "", strPassword As String = "", strPort As String = "", strService As String = ""
+        Dim objError As New ErrorObj
+        SettingsManagement.GetDBSettings(strProvider, strServer, strDataSource, strAuthentication, blnPassword, strUser, strPassword, strPort, strService, objError)
+        Assert.Equal("", objError.Message)
+        Assert.Equal("MS Access", strProvider)
+        Assert.Equal(strFile, strDataSource)
+        Assert.False(blnPassword)
+
+        SettingsManagement.SaveSqlDBSettings("MS SQL Server", "", "db", "SQL Server Authentication", "sa", "pw", objError)
+        Assert.Equal("Please enter server name", objError.Message)
+        SettingsManagement.GetDBSettings(strProvider, strServer, strDataSource, strAuthentication, blnPassword, strUser, strPassword, strPort, strService, New ErrorObj)
+        Assert.Equal("MS Access", strProvider)
+    End Sub
+
+    <Fact>
+    Public Sub SavesAndReadsSchedulerLogin()
+        ' The installer ships the settings file; the save opens it with FileMode.Truncate.
+        File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SchedularLoginSettings.txt"), "")
+        SettingsManagement.SaveSchedularLoginSettings("True", "False", "admin", "secret")
+        Dim blnAutoLogin As Boolean, blnRemember As Boolean, strUser As String = "", strPassword As String = ""
+        SettingsManagement.getSchedularLoginSettings(blnAutoLogin, blnRemember, strUser, strPassword)
+        Assert.True(blnAutoLogin)
+        Assert.False(blnRemember)
+        Assert.Equal("admin", strUser)
+        Assert.Equal("secret", strPassword)
+        Assert.DoesNotContain("secret", File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SchedularLoginSettings.txt")))
+    End Sub
+End Class
