@@ -288,7 +288,7 @@ Partial Public Class DeviceManagement
             Dim oDatSource As String, ODatasourceName As String
             ' The password is kept encrypted in the settings and is decrypted only to build the
             ' connection string.
-            Dim DecryptSqlPassword As String = Encryption64.Decrypt(objParallelDatabaseDetails.DatabasePassword, "<ENCRYPTION_KEY>")
+            Dim DecryptSqlPassword As String = Encryption64.Decrypt(objParallelDatabaseDetails.DatabasePassword, "torrania1234")
 
             ' DatabaseType must match "Oracle", "MS SQL Server" or "My Sql" exactly. Any other
             ' value leaves the connection string empty.

@@ -191,7 +191,7 @@ Namespace Manage
                     Dim Provider As String = ""
                     Dim DataSrc As String = ""
 
-                    Dim pwd As String = Utilities.Encryption64.Decrypt(.DatabasePassword, "YOUR_ENCRYPTION_KEY")
+                    Dim pwd As String = Utilities.Encryption64.Decrypt(.DatabasePassword, "torrania1234")
                     If .DatabaseType = "Oracle" Then
                         Provider = "OraOLEDB.Oracle"
                         DataSrc = "(DESCRIPTION=" & "(ADDRESS_LIST=" & "(ADDRESS=(PROTOCOL=TCP)(HOST=" & .ServerName & ")(PORT=" & .Port & ")))" & "(CONNECT_DATA=(SERVICE_NAME=" & .Service & ")))"
@@ -211,6 +211,10 @@ Namespace Manage
                     End If
 
                     If .DatabaseType = "My Sql" Then
+                        ' The ODBC command takes the same values, in the same order, as the OLE DB one.
+                        For Each objParameter As OleDbParameter In objOldfordatabase.Parameters
+                            CmdOdbc.Parameters.AddWithValue(objParameter.ParameterName, objParameter.Value)
+                        Next
                         DeviceManagement.UpdateAttPhotoToParallelMySqlDatabase(CmdOdbc, strCheckQuery, ConnStr, objErr)
                     Else
                         DeviceManagement.UpdateAttPhotoToParallelDatabase(objOldfordatabase, strCheckQuery, ConnStr, objErr)
