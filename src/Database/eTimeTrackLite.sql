@@ -66,6 +66,327 @@ CREATE TABLE Holidays (
 
 -- Area: devices, punches, parallel export (issues 9, 11)
 
+CREATE TABLE Devices (
+    DeviceId COUNTER PRIMARY KEY,
+    DeviceFName TEXT(255),
+    DeviceSName TEXT(100),
+    SerialNumber TEXT(100),
+    DeviceDirection TEXT(50),
+    ConnectionType TEXT(50),
+    IpAddress TEXT(50),
+    BaudRate TEXT(50),
+    ComPort TEXT(50),
+    CommKey TEXT(50),
+    TransactionStamp TEXT(100),
+    OpStamp TEXT(100),
+    AttPhotoStamp TEXT(100),
+    LastPing DATETIME,
+    LastLogDownloadDate DATETIME,
+    DeviceType TEXT(50),
+    DownLoadType INTEGER,
+    TimeZone TEXT(50),
+    DeviceLocation TEXT(255),
+    TimeOut TEXT(50),
+    C1 TEXT(255),
+    C2 TEXT(255),
+    C3 TEXT(255),
+    C4 TEXT(255),
+    C5 TEXT(255),
+    C6 TEXT(255),
+    C7 TEXT(255),
+    FaceDeviceType TEXT(50),
+    DeviceActivationCode TEXT(255),
+    MasterId INTEGER DEFAULT 0
+);
+
+INSERT INTO Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, ConnectionType, IpAddress, BaudRate, ComPort, CommKey, TransactionStamp, OpStamp, AttPhotoStamp, LastPing, DeviceType, DownLoadType, TimeZone, DeviceLocation, TimeOut, FaceDeviceType, DeviceActivationCode) VALUES ('Manual Entry(Attendance)', 'ME(Attendance)', '', 'inout', 'Tcp/IP', '', '', '', '0', '0', '0', '0', '1900-01-01', 'Attendance', 0, '330', '', '300', 'Normal', '0');
+
+INSERT INTO Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, ConnectionType, IpAddress, BaudRate, ComPort, CommKey, TransactionStamp, OpStamp, AttPhotoStamp, LastPing, DeviceType, DownLoadType, TimeZone, DeviceLocation, TimeOut, FaceDeviceType, DeviceActivationCode) VALUES ('Manual Entry(Canteen)', 'ME(Canteen)', '', 'inout', 'Tcp/IP', '', '', '', '0', '0', '0', '0', '1900-01-01', 'Canteen', 0, '330', '', '300', 'Normal', '0');
+
+CREATE TABLE DevicesStatus (
+    DeviceStatusId COUNTER PRIMARY KEY,
+    DeviceId INTEGER,
+    DeviceStatus TEXT(50),
+    LastDeviceStatusOn DATETIME
+);
+
+CREATE TABLE DeviceConnectivityLogs (
+    DeviceConnectivityLogId COUNTER PRIMARY KEY,
+    DeviceId INTEGER,
+    Status TEXT(50),
+    StatusDateTime DATETIME
+);
+
+CREATE TABLE DeviceOperationLogs (
+    DeviceOperationLogId COUNTER PRIMARY KEY,
+    DeviceOperationLogCode INTEGER,
+    DeviceOperationLogExecutedOn TEXT(50),
+    SerialNumber TEXT(100)
+);
+
+CREATE TABLE DeviceErrorMessages (
+    DeviceErrorMessageId COUNTER PRIMARY KEY,
+    SerialNumber TEXT(100),
+    ErrorMessage MEMO,
+    LogStream MEMO,
+    CreatedDate DATETIME
+);
+
+CREATE TABLE DeviceLogs (
+    DeviceLogId COUNTER PRIMARY KEY,
+    DownloadDate DATETIME,
+    DeviceId INTEGER,
+    UserId TEXT(50),
+    LogDate DATETIME,
+    Direction TEXT(100),
+    AttDirection TEXT(255),
+    C1 TEXT(255),
+    C2 TEXT(255),
+    C3 TEXT(255),
+    C4 TEXT(255),
+    C5 TEXT(255),
+    C6 TEXT(255),
+    C7 TEXT(255),
+    WorkCode TEXT(100),
+    UpdateFlag INTEGER,
+    IsApproved INTEGER DEFAULT -1,
+    EmployeeImage LONGBINARY,
+    FileName TEXT(255),
+    Longitude TEXT(255),
+    Latitude TEXT(255),
+    CreatedDate DATETIME,
+    LastModifiedDate DATETIME,
+    LocationAddress MEMO,
+    BodyTemperature DOUBLE DEFAULT 0,
+    IsMaskOn INTEGER DEFAULT 0
+);
+
+CREATE TABLE PunchTimeDetails (
+    PunchTimeDetailsId COUNTER PRIMARY KEY,
+    tktno TEXT(255),
+    hhmm DOUBLE,
+    tmmm DOUBLE,
+    hh_mm DOUBLE,
+    flag TEXT(255),
+    [date] DATETIME,
+    sno DOUBLE,
+    INOUT TEXT(255)
+);
+
+CREATE TABLE Employees (
+    EmployeeId COUNTER PRIMARY KEY,
+    EmployeeName TEXT(255),
+    EmployeeCode TEXT(50),
+    StringCode TEXT(50),
+    NumericCode DOUBLE,
+    Gender TEXT(50),
+    CompanyId INTEGER,
+    DepartmentId INTEGER,
+    CategoryId INTEGER,
+    Designation TEXT(255),
+    EmployementType TEXT(50),
+    Status TEXT(50),
+    DOJ DATETIME,
+    DOR DATETIME,
+    DOC DATETIME,
+    EmployeeCodeInDevice TEXT(50),
+    Location TEXT(255),
+    Grade TEXT(255),
+    Team TEXT(255),
+    HolidayGroup INTEGER,
+    ShiftGroupId INTEGER,
+    ShiftRosterId INTEGER,
+    ContactNo TEXT(50),
+    EmployeeDevicePassword TEXT(50),
+    EmployeeRFIDNumber TEXT(50),
+    EmployeeDeviceGroup TEXT(50),
+    DeviceId INTEGER,
+    MasterDeviceId TEXT(50),
+    DeviceExpiryRule INTEGER,
+    DeviceExpiryStartDate TEXT(50),
+    DeviceExpiryEndDate TEXT(50),
+    VerificationType TEXT(50),
+    BIOPhotoPic LONGBINARY,
+    BIOPhoto1 LONGBINARY,
+    C7 TEXT(255),
+    RecordStatus INTEGER DEFAULT 1
+);
+
+CREATE TABLE EmployeesBio (
+    EmployeeBioId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    BioType TEXT(50),
+    BioVersion TEXT(50),
+    BioId INTEGER,
+    Bio MEMO
+);
+
+CREATE TABLE Departments (
+    DepartmentId COUNTER PRIMARY KEY,
+    DepartmentSName TEXT(50)
+);
+
+CREATE TABLE Categories (
+    CategoryId COUNTER PRIMARY KEY,
+    CategorySName TEXT(50)
+);
+
+CREATE TABLE WorkCodes (
+    WorkCode TEXT(50) PRIMARY KEY,
+    WorKCodeName TEXT(255),
+    Description MEMO
+);
+
+CREATE TABLE CanteenItems (
+    CanteenItemId COUNTER PRIMARY KEY,
+    CanteenItemName TEXT(255),
+    CanteenItemCode TEXT(255),
+    CanteenItemSName TEXT(255),
+    EmployeeContribution TEXT(255),
+    EmployerContribution TEXT(255)
+);
+
+CREATE TABLE VerificationMode (
+    VerifyMethodCode INTEGER PRIMARY KEY,
+    VerifyMethodName TEXT(255)
+);
+
+CREATE TABLE AttendanceStates (
+    AttStateCode INTEGER PRIMARY KEY,
+    AttStateName TEXT(255)
+);
+
+CREATE TABLE LogRecordFormat (
+    LogFormatId COUNTER PRIMARY KEY,
+    Status TEXT(255),
+    FileName TEXT(255),
+    PrefixFileName TEXT(255),
+    FileFormat TEXT(255),
+    Separator TEXT(255),
+    DataField1 TEXT(255),
+    DataField2 TEXT(255),
+    DataField3 TEXT(255),
+    DataField4 TEXT(255),
+    DataField5 TEXT(255),
+    DataField6 TEXT(255),
+    DataField7 TEXT(255),
+    DataField8 TEXT(255),
+    DataField9 TEXT(255),
+    Format1 TEXT(255),
+    Format2 TEXT(255),
+    Format3 TEXT(255),
+    Format4 TEXT(255),
+    Format5 TEXT(255),
+    Format6 TEXT(255),
+    Format7 TEXT(255),
+    Format8 TEXT(255),
+    Format9 TEXT(255),
+    Lbl1 TEXT(255),
+    Lbl2 TEXT(255),
+    InDir TEXT(255),
+    OutDir TEXT(255),
+    BreakIn TEXT(255),
+    BreakOut TEXT(255),
+    SqlStatus TEXT(255),
+    MSAccessStatus TEXT(255),
+    OracleStatus TEXT(255)
+);
+
+CREATE TABLE FTPRecordFormat (
+    LogFormatId COUNTER PRIMARY KEY,
+    Status TEXT(255),
+    FileName TEXT(255),
+    PrefixFileName TEXT(255),
+    FileFormat TEXT(255),
+    Separator TEXT(255),
+    DataField1 TEXT(255),
+    DataField2 TEXT(255),
+    DataField3 TEXT(255),
+    DataField4 TEXT(255),
+    DataField5 TEXT(255),
+    DataField6 TEXT(255),
+    DataField7 TEXT(255),
+    DataField8 TEXT(255),
+    DataField9 TEXT(255),
+    Format1 TEXT(255),
+    Format2 TEXT(255),
+    Format3 TEXT(255),
+    Format4 TEXT(255),
+    Format5 TEXT(255),
+    Format6 TEXT(255),
+    Format7 TEXT(255),
+    Format8 TEXT(255),
+    Format9 TEXT(255),
+    Lbl1 TEXT(255),
+    Lbl2 TEXT(255),
+    InDir TEXT(255),
+    OutDir TEXT(255),
+    BreakIn TEXT(255),
+    BreakOut TEXT(255),
+    SqlStatus TEXT(255),
+    MSAccessStatus TEXT(255),
+    OracleStatus TEXT(255),
+    EnableSettings TEXT(255),
+    SettingsType TEXT(255),
+    HostName TEXT(255),
+    UserName TEXT(255),
+    UserPassword TEXT(255),
+    Port TEXT(255),
+    Directory TEXT(255),
+    EnableProxy TEXT(255),
+    ProxyAddress TEXT(255),
+    ProxyUserName TEXT(255),
+    ProxyPassword TEXT(255),
+    DailyRunTime TEXT(255),
+    LastRunTime TEXT(255),
+    FTPReportType TEXT(255)
+);
+
+CREATE TABLE ParallelDatabaseDetails (
+    IsParallelDatabaseDowload INTEGER,
+    DatabaseType TEXT(255),
+    Service TEXT(255),
+    Port TEXT(255),
+    ServerName TEXT(255),
+    DatabaseName TEXT(255),
+    DatabaseUserName TEXT(255),
+    DatabasePassword TEXT(255),
+    TableName TEXT(255),
+    EmployeeCode TEXT(255),
+    EmployeeCodeInDevice TEXT(255),
+    LogDate TEXT(255),
+    Direction TEXT(255),
+    WorkCode TEXT(255),
+    IsReservedField1 INTEGER,
+    IsReservedField2 INTEGER,
+    ReservedField1 TEXT(255),
+    ReservedField1Value TEXT(255),
+    ReservedField2 TEXT(255),
+    ReservedField2Value TEXT(255),
+    LogTime TEXT(255),
+    LogDateTime TEXT(255),
+    LogTimeFormat TEXT(255),
+    LogDateTimeFormat TEXT(255),
+    LogDateFormat TEXT(255),
+    InValue TEXT(255),
+    OutValue TEXT(255),
+    SerialNumber TEXT(255),
+    DeviceShortName TEXT(255),
+    VerificationMode TEXT(255),
+    AttPhoto TEXT(255),
+    DownloadDate TEXT(255),
+    DownloadDateFormat TEXT(255),
+    DeviceId TEXT(255),
+    LogDateTime2 TEXT(255),
+    LogDateTime2Format TEXT(255),
+    LogDate2 TEXT(255),
+    LogDate2Format TEXT(255),
+    LogTime2 TEXT(255),
+    LogTime2Format TEXT(255)
+);
+
+INSERT INTO ParallelDatabaseDetails (DatabaseName, DatabasePassword, DatabaseType, DatabaseUserName, Direction, EmployeeCode, IsReservedField1, IsReservedField2, LogDate, Port, ReservedField1, ReservedField1Value, ReservedField2, ReservedField2Value, Service, ServerName, TableName, WorkCode, IsParallelDatabaseDowload, LogTime, LogDateTime, LogTimeFormat, LogDateTimeFormat, LogDateFormat, InValue, OutValue) VALUES ('TimeTrack', '', 'MS SQL Server', '', 'Direction', 'EmployeeCode', 0, 0, 'LogDate', '', '', '', '', '', '', 'localhost', 'AttendanceLogs', 'WorkCode', 0, 'LogTime', 'LogDateTime', 'yyyy-MM-dd HH:mm:ss', 'yyyy-MM-dd HH:mm:ss', 'yyyy-MM-dd HH:mm:ss', 'in', 'out');
+
 -- End of area: devices, punches, parallel export (issues 9, 11)
 
 -- Area: device commands and web API (issue 10)
