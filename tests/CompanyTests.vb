@@ -34,6 +34,9 @@ Public Class CompanyTests
 
         objSecond.CompanyFName = "Globex Corporation"
         CompanyManagement.UpdateCompany(objSecond, objError)
+        ' With no logo given, an MS Access database keeps the stored one and says so.
+        Assert.Equal("Company updated Successfully.But can't clear logo.", objError.Message)
+        objError = New ErrorObj
         Dim objRead As New Company With {.CompanyId = objSecond.CompanyId}
         CompanyManagement.GetCompanyDetailsById(objRead, objError)
         Assert.Equal("Globex Corporation", objRead.CompanyFName)
@@ -51,7 +54,9 @@ Public Class CompanyTests
     Public Sub RefusesEmptyDuplicateAndSpecialNames()
         NewDatabase()
         Dim objError As New ErrorObj
-        Assert.Equal("Please enter Company Name.", CompanyManagement.ValidateCompany(NewCompany("")))
+        Dim objNoName As Company = NewCompany("Initech")
+        objNoName.CompanyFName = " "
+        Assert.Equal("Please enter Company Name.", CompanyManagement.ValidateCompany(objNoName))
         CompanyManagement.AddCompany(NewCompany("Acme"), 1, objError)
         CompanyManagement.AddCompany(NewCompany("Acme"), 1, objError)
         Assert.Equal("Company Name or Short Name already exists.", objError.Message)

@@ -7,7 +7,9 @@ dotnet build tests/eTimeTrackLiteLibrary.Tests.vbproj -nologo -v q || exit 1
 if [ -d example ]; then dotnet build example -nologo -v q || exit 1; fi
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe"
 out=$(mktemp)
-MONO_IOMAP=all mono "$runner" tests/bin/Debug/net48/eTimeTrackLiteLibrary.Tests.dll -noshadow -parallel none "$@" 2>&1 | tee "$out"
+# DateFormat.LoadMonths fills a WinForms ComboBox, which needs a display.
+x=""; [ -z "${DISPLAY:-}" ] && command -v xvfb-run >/dev/null && x="xvfb-run -a"
+MONO_IOMAP=all $x mono "$runner" tests/bin/Debug/net48/eTimeTrackLiteLibrary.Tests.dll -noshadow -parallel none "$@" 2>&1 | tee "$out"
 summary=$(grep -Eo 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+' "$out" | tail -n 1)
 rm -f "$out"
 [ -n "$summary" ] || { echo "0 passed, 1 failed"; exit 1; }
