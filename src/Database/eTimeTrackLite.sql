@@ -46,6 +46,236 @@ CREATE TABLE Holidays (
 
 -- Area: users and the upgrade (issue 4)
 
+CREATE TABLE MasterSettings (
+    MasterSettingsId COUNTER PRIMARY KEY,
+    Version TEXT(50) DEFAULT 'eTimeTrackLite 12.7',
+    LastBackUpDate DATETIME
+);
+
+CREATE TABLE Users (
+    UserId COUNTER PRIMARY KEY,
+    LoginName TEXT(50),
+    LoginPassword TEXT(255),
+    Role TEXT(50),
+    IsAdmin YESNO,
+    AccessI YESNO,
+    C1 TEXT(255),
+    RecordStatus INTEGER DEFAULT 1,
+    IsWebAPI INTEGER DEFAULT 0,
+    TwoFactor INTEGER,
+    MigrateToOtherCryptography INTEGER DEFAULT 1
+);
+
+CREATE TABLE UserCompanies (
+    UserCompanyId COUNTER PRIMARY KEY,
+    UserId INTEGER,
+    CompanyId INTEGER
+);
+
+CREATE TABLE UserPermissions (
+    UserPermissionId COUNTER PRIMARY KEY,
+    UserId INTEGER,
+    PermissionId INTEGER
+);
+
+CREATE TABLE Permissions (
+    PermissionId INTEGER NOT NULL PRIMARY KEY,
+    Permission TEXT(255)
+);
+
+INSERT INTO Permissions (PermissionId, Permission) VALUES (1, 'ManageCompany');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (2, 'ManageDepartment');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (3, 'ManageCategory');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (4, 'ManageShift');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (5, 'ManageEmployee');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (6, 'ManageDevice');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (7, 'ManageHoliday');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (8, 'ManageLeaveType');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (9, 'ManageUser');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (10, 'ManageMasterSettings');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (11, 'ManageShiftCalendar');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (12, 'ManageEmployeeShift');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (13, 'ManageExtraHourShift');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (14, 'ManageLeaveEntry');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (15, 'Edit Leave Summary');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (16, 'ManualEntry');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (17, 'Edit Attendance');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (18, 'Edit Attendance Remarks');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (19, 'Online Downloader');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (20, 'Download Logs');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (21, 'Upload Employees');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (22, 'Download Employees');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (23, 'Import Employees');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (24, 'Export Employees');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (25, 'Clear Device Logs');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (26, 'Device Time Sync');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (27, 'Calculate Attendance');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (28, 'Visitor Management');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (29, 'Vehicle Management');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (30, 'Backup/Restore Old Logs');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (31, 'Backup Database');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (32, 'Restore Database');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (33, 'Change Database');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (34, 'Mail Settings');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (35, 'SMS Settings');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (36, 'Log Record Format');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (37, 'Daily Attendance Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (38, 'Daily Absent Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (39, 'Daily Late Arrival Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (40, 'Daily Early Departure Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (41, 'Daily OverTime Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (42, 'Daily Missed Punch Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (43, 'Daily Manual Punch Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (44, 'Daily Performance Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (45, 'Daily Department Summary Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (46, 'Monthly Attendance Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (47, 'Monthly Status Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (48, 'Monthly Late Arrival Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (49, 'Monthly Early Departure Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (50, 'Monthly OverTime Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (51, 'Monthly Leave Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (52, 'Monthly Performance Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (53, 'Monthly Summary Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (54, 'Monthly Muster Roll Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (55, 'Monthly Shift Schedule Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (56, 'Yearly Leave Summary Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (57, 'Employee List Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (58, 'Employee Card Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (59, 'Device Logs Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (60, 'Device List Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (61, 'Holiday List Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (62, 'Shift List Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (63, 'Category List Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (64, 'Department List Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (65, 'Company List Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (66, 'Visitor Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (67, 'Vehicle Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (68, 'Canteen Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (69, 'Access Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (70, 'Custom Report');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (71, 'Export Reports');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (72, 'Print Reports');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (73, 'Mail Reports');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (74, 'Scheduler');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (75, 'Auto Download Settings');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (76, 'Device Commands');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (77, 'Device Operation Logs');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (78, 'Device Error Messages');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (79, 'Employee Photos');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (80, 'Employee Finger Prints');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (81, 'Employee Login');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (82, 'Web Access');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (83, 'Dashboard');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (84, 'Audit Logs');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (85, 'ManageWorkCode');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (86, 'ManageCanteen');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (87, 'PayrollManagement');
+INSERT INTO Permissions (PermissionId, Permission) VALUES (93, 'FTPUploadSettings');
+
+CREATE TABLE Employees (
+    EmployeeId COUNTER PRIMARY KEY,
+    LoginPassword TEXT(255),
+    MigrateToOtherCryptography INTEGER DEFAULT 1,
+    MasterDeviceId TEXT(255),
+    DeviceExpiryRule INTEGER,
+    DeviceExpiryStartDate DATETIME,
+    DeviceExpiryEndDate DATETIME,
+    GeofenceId INTEGER DEFAULT 0,
+    EmployeeAadhaarPhoto LONGBINARY,
+    EmployeeIDCardPhoto LONGBINARY,
+    RegAadhaar TEXT(255),
+    RegCategory TEXT(255),
+    RegPosition TEXT(255),
+    RegDepartment TEXT(255),
+    RegPosting TEXT(255),
+    RegDate TEXT(255),
+    RegLocation TEXT(255),
+    RegOfficerName TEXT(255),
+    RegOdfficerDesignation TEXT(255),
+    RegPersonalName1 TEXT(255),
+    RegPersonalDesignation1 TEXT(255),
+    RegPersonalDepartment1 TEXT(255),
+    RegPersonalOrganization1 TEXT(255),
+    RegPersonalName2 TEXT(255),
+    RegPersonalDesignation2 TEXT(255),
+    RegPersonalDepartment2 TEXT(255),
+    RegPersonalOrganization2 TEXT(255),
+    RegPersonalName3 TEXT(255),
+    RegPersonalDesignation3 TEXT(255),
+    RegPersonalDepartment3 TEXT(255),
+    RegPersonalOrganization3 TEXT(255),
+    RegPersonalName4 TEXT(255),
+    RegPersonalDesignation4 TEXT(255),
+    RegPersonalDepartment4 TEXT(255),
+    RegPersonalOrganization4 TEXT(255)
+);
+
+CREATE TABLE Devices (
+    DeviceId COUNTER PRIMARY KEY,
+    AttPhotoStamp TEXT(255),
+    DeviceActivationCode TEXT(50),
+    FaceDeviceType TEXT(255)
+);
+
+CREATE TABLE DeviceLogs (
+    DeviceLogId COUNTER PRIMARY KEY,
+    IsApproved INTEGER DEFAULT -1,
+    EmployeeImage LONGBINARY,
+    FileName TEXT(255),
+    Longitude TEXT(255),
+    Latitude TEXT(255),
+    BodyTemperature DOUBLE DEFAULT 0,
+    IsMaskOn INTEGER DEFAULT 0,
+    LocationAddress MEMO
+);
+
+CREATE TABLE AttendanceLogs (
+    AttendanceLogId COUNTER PRIMARY KEY,
+    EarlyComingBy INTEGER
+);
+
+CREATE TABLE Shifts (
+    ShiftId COUNTER PRIMARY KEY,
+    PreviousDay INTEGER
+);
+
+CREATE TABLE DeviceCommands (
+    DeviceCommandId COUNTER PRIMARY KEY,
+    SerialNumber TEXT(255),
+    Status TEXT(255),
+    DeviceCommand MEMO,
+    DeviceCommandFace MEMO
+);
+
+CREATE UNIQUE INDEX ix_DCommands_DId_SN ON DeviceCommands (DeviceCommandId ASC, SerialNumber ASC);
+
+CREATE INDEX ix_DCommands_DStatus_SN ON DeviceCommands (Status ASC, SerialNumber ASC);
+
+CREATE TABLE CustomOTReportSettings (
+    CustomOTReportSettingsId COUNTER PRIMARY KEY,
+    WorkDurationTransactionCode TEXT(255),
+    NormalOTTransactionCode TEXT(255),
+    HolidayOTTransactionCode TEXT(255),
+    WeeklyOffOTTransactionCode TEXT(255),
+    NormalOTMultiplyBy TEXT(255),
+    WeekOffOTMultiplyBy TEXT(255),
+    HolidayOTMultiplyBy TEXT(255)
+);
+
+CREATE TABLE DeviceUsers (
+    DeviceUserId COUNTER PRIMARY KEY,
+    DeviceId TEXT(255),
+    EmployeeId INTEGER,
+    GroupId TEXT(255)
+);
+
+CREATE TABLE Geofences (
+    GeofenceId COUNTER PRIMARY KEY,
+    GeofenceName TEXT(255),
+    Description MEMO,
+    Locations MEMO
+);
+
 -- End of area: users and the upgrade (issue 4)
 
 -- Area: master settings and licence (issue 5)
