@@ -1,7 +1,3 @@
-Imports System.Data.OleDb
-Imports System.IO
-Imports eTimeTrackLiteLibrary.Data.Admin
-
 Namespace Manage
     Partial Public Class UserManagement
         Inherits DatabaseConnection
@@ -11,13 +7,13 @@ Namespace Manage
         ''' when it may be saved, otherwise the message that stops the save. The login name must be
         ''' given, fit the column and not belong to another active user (an update keeps its own).
         ''' </summary>
-        Public Shared Function ValidateUser(ByVal objUser As User) As String
+        Public Shared Function ValidateUser(ByVal objUser As Data.Admin.User) As String
             If Trim(objUser.Login) = "" Then Return "Please enter Login Name."
             If Len(Trim(objUser.Login)) > 50 Then Return "Please enter Login Name with less than 50 characters."
             If Trim(objUser.RoleName) = "" Then Return "Please enter Role."
             Try
                 setupDB()
-                Dim objCmd As New OleDbCommand("Select UserId From Users Where LoginName= ? and UserId <> " & CInt(objUser.UserId) & " and RecordStatus=1")
+                Dim objCmd As New OleDb.OleDbCommand("Select UserId From Users Where LoginName= ? and UserId <> " & CInt(objUser.UserId) & " and RecordStatus=1")
                 objCmd.Parameters.AddWithValue("?", Trim(objUser.Login))
                 Dim dt As New DataTable
                 MyTableFill(objCmd, dt)
@@ -53,9 +49,9 @@ Namespace Manage
                 "Export Reports", "Print Reports", "Mail Reports", "Scheduler", "Auto Download Settings", _
                 "Device Commands", "Device Operation Logs", "Device Error Messages", "Employee Photos", "Employee Finger Prints", _
                 "Employee Login", "Web Access", "Dashboard", "Audit Logs"}
-            Dim objCmd As OleDbCommand
+            Dim objCmd As OleDb.OleDbCommand
             For i As Integer = 0 To Permissions.Length - 1
-                objCmd = New OleDbCommand("insert into Permissions(PermissionId,Permission) values(?,?)")
+                objCmd = New OleDb.OleDbCommand("insert into Permissions(PermissionId,Permission) values(?,?)")
                 objCmd.Parameters.AddWithValue("?", i + 1)
                 objCmd.Parameters.AddWithValue("?", Permissions(i))
                 MyExecuteNonQuery(objCmd)
@@ -70,16 +66,16 @@ Namespace Manage
         Public Shared Sub AddCanteenDetails()
             Dim Items(,) As String = {{"Breakfast", "1", "BF", "06:00", "10:00"}, {"Lunch", "2", "LN", "12:00", "15:00"}, _
                                        {"Snacks", "3", "SN", "16:00", "18:00"}, {"Dinner", "4", "DN", "19:00", "22:00"}}
-            Dim objCmd As OleDbCommand
+            Dim objCmd As OleDb.OleDbCommand
             For i As Integer = 0 To Items.GetLength(0) - 1
-                objCmd = New OleDbCommand("insert into CanteenItems(CanteenItemName,CanteenItemCode,CanteenItemSName,EmployeeContribution,EmployerContribution) values(?,?,?,?,?)")
+                objCmd = New OleDb.OleDbCommand("insert into CanteenItems(CanteenItemName,CanteenItemCode,CanteenItemSName,EmployeeContribution,EmployerContribution) values(?,?,?,?,?)")
                 objCmd.Parameters.AddWithValue("?", Items(i, 0))
                 objCmd.Parameters.AddWithValue("?", Items(i, 1))
                 objCmd.Parameters.AddWithValue("?", Items(i, 2))
                 objCmd.Parameters.AddWithValue("?", "0")
                 objCmd.Parameters.AddWithValue("?", "0")
                 MyExecuteNonQuery(objCmd)
-                objCmd = New OleDbCommand("insert into CanteenTimings(CanteenTimingName,CanteenTimingCode,ItemsAllowed,BeginTime,EndTime,DefaultItem) values(?,?,?,?,?,?)")
+                objCmd = New OleDb.OleDbCommand("insert into CanteenTimings(CanteenTimingName,CanteenTimingCode,ItemsAllowed,BeginTime,EndTime,DefaultItem) values(?,?,?,?,?,?)")
                 objCmd.Parameters.AddWithValue("?", Items(i, 0))
                 objCmd.Parameters.AddWithValue("?", Items(i, 1))
                 objCmd.Parameters.AddWithValue("?", Items(i, 1))
@@ -102,8 +98,8 @@ Namespace Manage
             IsOK = False
             Try
                 Dim strFolder As String = AppDomain.CurrentDomain.BaseDirectory()
-                For Each strFile As String In Directory.GetFiles(strFolder, "*.lic")
-                    Dim strName As String = Path.GetFileNameWithoutExtension(strFile)
+                For Each strFile As String In IO.Directory.GetFiles(strFolder, "*.lic")
+                    Dim strName As String = IO.Path.GetFileNameWithoutExtension(strFile)
                     Dim strCode As String = ""
                     Try
                         ' A new name is the Base64 text of an old one, so it decodes to a name
@@ -117,11 +113,11 @@ Namespace Manage
                     Catch ex As Exception
                         Continue For
                     End Try
-                    Dim strNewFile As String = Path.Combine(strFolder, Utilities.EncryptPassword.getEncryptedPassword(strCode) & ".lic")
-                    If Not File.Exists(strNewFile) Then
-                        File.Copy(strFile, strNewFile)
+                    Dim strNewFile As String = IO.Path.Combine(strFolder, Utilities.EncryptPassword.getEncryptedPassword(strCode) & ".lic")
+                    If Not IO.File.Exists(strNewFile) Then
+                        IO.File.Copy(strFile, strNewFile)
                     End If
-                    File.Delete(strFile)
+                    IO.File.Delete(strFile)
                 Next
                 IsOK = True
             Catch ex As Exception
@@ -137,7 +133,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -182,7 +178,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -229,7 +225,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -284,7 +280,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -307,7 +303,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -330,7 +326,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -353,7 +349,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -376,7 +372,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -399,7 +395,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -422,7 +418,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -445,7 +441,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -468,7 +464,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -491,7 +487,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -514,7 +510,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -537,7 +533,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -560,7 +556,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -583,7 +579,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -653,7 +649,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -700,7 +696,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -723,7 +719,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -746,7 +742,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -769,7 +765,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -792,7 +788,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -815,7 +811,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -838,7 +834,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -910,7 +906,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -933,7 +929,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
@@ -956,7 +952,7 @@ Namespace Manage
             setupDB()
             Dim dt As New DataTable
             Dim Version As String = ""
-            Dim objOLECmd As New OleDbCommand("select Version from MasterSettings")
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
             MyTableFill(objOLECmd, dt)
             If dt.Rows.Count > 0 Then
                 Version = dt.Rows(0)("Version")
