@@ -5,7 +5,8 @@
 
 CREATE TABLE MasterSettings (
     MasterSettingsId COUNTER PRIMARY KEY,
-    Version TEXT(50)
+    Version TEXT(50) DEFAULT 'eTimeTrackLite 12.7',
+    LastBackUpDate DATETIME
 );
 
 INSERT INTO MasterSettings (MasterSettingsId) VALUES (1);
@@ -24,7 +25,16 @@ CREATE TABLE Companies (
 
 CREATE TABLE Users (
     UserId COUNTER PRIMARY KEY,
-    RecordStatus INTEGER DEFAULT 1
+    RecordStatus INTEGER DEFAULT 1,
+    LoginName TEXT(50),
+    LoginPassword TEXT(255),
+    Role TEXT(50),
+    IsAdmin YESNO,
+    AccessI YESNO,
+    C1 TEXT(255),
+    IsWebAPI INTEGER DEFAULT 0,
+    TwoFactor INTEGER,
+    MigrateToOtherCryptography INTEGER DEFAULT 1
 );
 
 CREATE TABLE UserCompanies (
@@ -36,7 +46,41 @@ CREATE TABLE UserCompanies (
 CREATE TABLE Employees (
     EmployeeId COUNTER PRIMARY KEY,
     CompanyId INTEGER,
-    RecordStatus INTEGER DEFAULT 1
+    RecordStatus INTEGER DEFAULT 1,
+    LoginPassword TEXT(255),
+    MigrateToOtherCryptography INTEGER DEFAULT 1,
+    MasterDeviceId TEXT(255),
+    DeviceExpiryRule INTEGER,
+    DeviceExpiryStartDate DATETIME,
+    DeviceExpiryEndDate DATETIME,
+    GeofenceId INTEGER DEFAULT 0,
+    EmployeeAadhaarPhoto LONGBINARY,
+    EmployeeIDCardPhoto LONGBINARY,
+    RegAadhaar TEXT(255),
+    RegCategory TEXT(255),
+    RegPosition TEXT(255),
+    RegDepartment TEXT(255),
+    RegPosting TEXT(255),
+    RegDate TEXT(255),
+    RegLocation TEXT(255),
+    RegOfficerName TEXT(255),
+    RegOdfficerDesignation TEXT(255),
+    RegPersonalName1 TEXT(255),
+    RegPersonalDesignation1 TEXT(255),
+    RegPersonalDepartment1 TEXT(255),
+    RegPersonalOrganization1 TEXT(255),
+    RegPersonalName2 TEXT(255),
+    RegPersonalDesignation2 TEXT(255),
+    RegPersonalDepartment2 TEXT(255),
+    RegPersonalOrganization2 TEXT(255),
+    RegPersonalName3 TEXT(255),
+    RegPersonalDesignation3 TEXT(255),
+    RegPersonalDepartment3 TEXT(255),
+    RegPersonalOrganization3 TEXT(255),
+    RegPersonalName4 TEXT(255),
+    RegPersonalDesignation4 TEXT(255),
+    RegPersonalDepartment4 TEXT(255),
+    RegPersonalOrganization4 TEXT(255)
 );
 
 CREATE TABLE Holidays (
@@ -45,32 +89,6 @@ CREATE TABLE Holidays (
 );
 
 -- Area: users and the upgrade (issue 4)
-
-CREATE TABLE MasterSettings (
-    MasterSettingsId COUNTER PRIMARY KEY,
-    Version TEXT(50) DEFAULT 'eTimeTrackLite 12.7',
-    LastBackUpDate DATETIME
-);
-
-CREATE TABLE Users (
-    UserId COUNTER PRIMARY KEY,
-    LoginName TEXT(50),
-    LoginPassword TEXT(255),
-    Role TEXT(50),
-    IsAdmin YESNO,
-    AccessI YESNO,
-    C1 TEXT(255),
-    RecordStatus INTEGER DEFAULT 1,
-    IsWebAPI INTEGER DEFAULT 0,
-    TwoFactor INTEGER,
-    MigrateToOtherCryptography INTEGER DEFAULT 1
-);
-
-CREATE TABLE UserCompanies (
-    UserCompanyId COUNTER PRIMARY KEY,
-    UserId INTEGER,
-    CompanyId INTEGER
-);
 
 CREATE TABLE UserPermissions (
     UserPermissionId COUNTER PRIMARY KEY,
@@ -171,44 +189,6 @@ INSERT INTO Permissions (PermissionId, Permission) VALUES (85, 'ManageWorkCode')
 INSERT INTO Permissions (PermissionId, Permission) VALUES (86, 'ManageCanteen');
 INSERT INTO Permissions (PermissionId, Permission) VALUES (87, 'PayrollManagement');
 INSERT INTO Permissions (PermissionId, Permission) VALUES (93, 'FTPUploadSettings');
-
-CREATE TABLE Employees (
-    EmployeeId COUNTER PRIMARY KEY,
-    LoginPassword TEXT(255),
-    MigrateToOtherCryptography INTEGER DEFAULT 1,
-    MasterDeviceId TEXT(255),
-    DeviceExpiryRule INTEGER,
-    DeviceExpiryStartDate DATETIME,
-    DeviceExpiryEndDate DATETIME,
-    GeofenceId INTEGER DEFAULT 0,
-    EmployeeAadhaarPhoto LONGBINARY,
-    EmployeeIDCardPhoto LONGBINARY,
-    RegAadhaar TEXT(255),
-    RegCategory TEXT(255),
-    RegPosition TEXT(255),
-    RegDepartment TEXT(255),
-    RegPosting TEXT(255),
-    RegDate TEXT(255),
-    RegLocation TEXT(255),
-    RegOfficerName TEXT(255),
-    RegOdfficerDesignation TEXT(255),
-    RegPersonalName1 TEXT(255),
-    RegPersonalDesignation1 TEXT(255),
-    RegPersonalDepartment1 TEXT(255),
-    RegPersonalOrganization1 TEXT(255),
-    RegPersonalName2 TEXT(255),
-    RegPersonalDesignation2 TEXT(255),
-    RegPersonalDepartment2 TEXT(255),
-    RegPersonalOrganization2 TEXT(255),
-    RegPersonalName3 TEXT(255),
-    RegPersonalDesignation3 TEXT(255),
-    RegPersonalDepartment3 TEXT(255),
-    RegPersonalOrganization3 TEXT(255),
-    RegPersonalName4 TEXT(255),
-    RegPersonalDesignation4 TEXT(255),
-    RegPersonalDepartment4 TEXT(255),
-    RegPersonalOrganization4 TEXT(255)
-);
 
 CREATE TABLE Devices (
     DeviceId COUNTER PRIMARY KEY,
