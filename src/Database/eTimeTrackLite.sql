@@ -80,7 +80,36 @@ CREATE TABLE Employees (
     RegPersonalName4 TEXT(255),
     RegPersonalDesignation4 TEXT(255),
     RegPersonalDepartment4 TEXT(255),
-    RegPersonalOrganization4 TEXT(255)
+    RegPersonalOrganization4 TEXT(255),
+    EmployeeName TEXT(255),
+    EmployeeCode TEXT(50),
+    StringCode TEXT(50),
+    NumericCode DOUBLE,
+    Gender TEXT(50),
+    DepartmentId INTEGER,
+    CategoryId INTEGER,
+    Designation TEXT(255),
+    EmployementType TEXT(50),
+    Status TEXT(50),
+    DOJ DATETIME,
+    DOR DATETIME,
+    DOC DATETIME,
+    EmployeeCodeInDevice TEXT(50),
+    Location TEXT(255),
+    Grade TEXT(255),
+    Team TEXT(255),
+    HolidayGroup INTEGER,
+    ShiftGroupId INTEGER,
+    ShiftRosterId INTEGER,
+    ContactNo TEXT(50),
+    EmployeeDevicePassword TEXT(50),
+    EmployeeRFIDNumber TEXT(50),
+    EmployeeDeviceGroup TEXT(50),
+    DeviceId INTEGER,
+    VerificationType TEXT(50),
+    BIOPhotoPic LONGBINARY,
+    BIOPhoto1 LONGBINARY,
+    C7 TEXT(255)
 );
 
 CREATE TABLE Holidays (
@@ -194,7 +223,33 @@ CREATE TABLE Devices (
     DeviceId COUNTER PRIMARY KEY,
     AttPhotoStamp TEXT(255),
     DeviceActivationCode TEXT(50),
-    FaceDeviceType TEXT(255)
+    FaceDeviceType TEXT(255),
+    DeviceFName TEXT(255),
+    DeviceSName TEXT(100),
+    SerialNumber TEXT(100),
+    DeviceDirection TEXT(50),
+    ConnectionType TEXT(50),
+    IpAddress TEXT(50),
+    BaudRate TEXT(50),
+    ComPort TEXT(50),
+    CommKey TEXT(50),
+    TransactionStamp TEXT(100),
+    OpStamp TEXT(100),
+    LastPing DATETIME,
+    LastLogDownloadDate DATETIME,
+    DeviceType TEXT(50),
+    DownLoadType INTEGER,
+    TimeZone TEXT(50),
+    DeviceLocation TEXT(255),
+    TimeOut TEXT(50),
+    C1 TEXT(255),
+    C2 TEXT(255),
+    C3 TEXT(255),
+    C4 TEXT(255),
+    C5 TEXT(255),
+    C6 TEXT(255),
+    C7 TEXT(255),
+    MasterId INTEGER DEFAULT 0
 );
 
 CREATE TABLE DeviceLogs (
@@ -206,7 +261,24 @@ CREATE TABLE DeviceLogs (
     Latitude TEXT(255),
     BodyTemperature DOUBLE DEFAULT 0,
     IsMaskOn INTEGER DEFAULT 0,
-    LocationAddress MEMO
+    LocationAddress MEMO,
+    DownloadDate DATETIME,
+    DeviceId INTEGER,
+    UserId TEXT(50),
+    LogDate DATETIME,
+    Direction TEXT(100),
+    AttDirection TEXT(255),
+    C1 TEXT(255),
+    C2 TEXT(255),
+    C3 TEXT(255),
+    C4 TEXT(255),
+    C5 TEXT(255),
+    C6 TEXT(255),
+    C7 TEXT(255),
+    WorkCode TEXT(100),
+    UpdateFlag INTEGER,
+    CreatedDate DATETIME,
+    LastModifiedDate DATETIME
 );
 
 CREATE TABLE AttendanceLogs (
@@ -276,39 +348,6 @@ CREATE TABLE Geofences (
 
 -- Area: devices, punches, parallel export (issues 9, 11)
 
-CREATE TABLE Devices (
-    DeviceId COUNTER PRIMARY KEY,
-    DeviceFName TEXT(255),
-    DeviceSName TEXT(100),
-    SerialNumber TEXT(100),
-    DeviceDirection TEXT(50),
-    ConnectionType TEXT(50),
-    IpAddress TEXT(50),
-    BaudRate TEXT(50),
-    ComPort TEXT(50),
-    CommKey TEXT(50),
-    TransactionStamp TEXT(100),
-    OpStamp TEXT(100),
-    AttPhotoStamp TEXT(100),
-    LastPing DATETIME,
-    LastLogDownloadDate DATETIME,
-    DeviceType TEXT(50),
-    DownLoadType INTEGER,
-    TimeZone TEXT(50),
-    DeviceLocation TEXT(255),
-    TimeOut TEXT(50),
-    C1 TEXT(255),
-    C2 TEXT(255),
-    C3 TEXT(255),
-    C4 TEXT(255),
-    C5 TEXT(255),
-    C6 TEXT(255),
-    C7 TEXT(255),
-    FaceDeviceType TEXT(50),
-    DeviceActivationCode TEXT(255),
-    MasterId INTEGER DEFAULT 0
-);
-
 INSERT INTO Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, ConnectionType, IpAddress, BaudRate, ComPort, CommKey, TransactionStamp, OpStamp, AttPhotoStamp, LastPing, DeviceType, DownLoadType, TimeZone, DeviceLocation, TimeOut, FaceDeviceType, DeviceActivationCode) VALUES ('Manual Entry(Attendance)', 'ME(Attendance)', '', 'inout', 'Tcp/IP', '', '', '', '0', '0', '0', '0', '1900-01-01', 'Attendance', 0, '330', '', '300', 'Normal', '0');
 
 INSERT INTO Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, ConnectionType, IpAddress, BaudRate, ComPort, CommKey, TransactionStamp, OpStamp, AttPhotoStamp, LastPing, DeviceType, DownLoadType, TimeZone, DeviceLocation, TimeOut, FaceDeviceType, DeviceActivationCode) VALUES ('Manual Entry(Canteen)', 'ME(Canteen)', '', 'inout', 'Tcp/IP', '', '', '', '0', '0', '0', '0', '1900-01-01', 'Canteen', 0, '330', '', '300', 'Normal', '0');
@@ -342,35 +381,6 @@ CREATE TABLE DeviceErrorMessages (
     CreatedDate DATETIME
 );
 
-CREATE TABLE DeviceLogs (
-    DeviceLogId COUNTER PRIMARY KEY,
-    DownloadDate DATETIME,
-    DeviceId INTEGER,
-    UserId TEXT(50),
-    LogDate DATETIME,
-    Direction TEXT(100),
-    AttDirection TEXT(255),
-    C1 TEXT(255),
-    C2 TEXT(255),
-    C3 TEXT(255),
-    C4 TEXT(255),
-    C5 TEXT(255),
-    C6 TEXT(255),
-    C7 TEXT(255),
-    WorkCode TEXT(100),
-    UpdateFlag INTEGER,
-    IsApproved INTEGER DEFAULT -1,
-    EmployeeImage LONGBINARY,
-    FileName TEXT(255),
-    Longitude TEXT(255),
-    Latitude TEXT(255),
-    CreatedDate DATETIME,
-    LastModifiedDate DATETIME,
-    LocationAddress MEMO,
-    BodyTemperature DOUBLE DEFAULT 0,
-    IsMaskOn INTEGER DEFAULT 0
-);
-
 CREATE TABLE PunchTimeDetails (
     PunchTimeDetailsId COUNTER PRIMARY KEY,
     tktno TEXT(255),
@@ -381,45 +391,6 @@ CREATE TABLE PunchTimeDetails (
     [date] DATETIME,
     sno DOUBLE,
     INOUT TEXT(255)
-);
-
-CREATE TABLE Employees (
-    EmployeeId COUNTER PRIMARY KEY,
-    EmployeeName TEXT(255),
-    EmployeeCode TEXT(50),
-    StringCode TEXT(50),
-    NumericCode DOUBLE,
-    Gender TEXT(50),
-    CompanyId INTEGER,
-    DepartmentId INTEGER,
-    CategoryId INTEGER,
-    Designation TEXT(255),
-    EmployementType TEXT(50),
-    Status TEXT(50),
-    DOJ DATETIME,
-    DOR DATETIME,
-    DOC DATETIME,
-    EmployeeCodeInDevice TEXT(50),
-    Location TEXT(255),
-    Grade TEXT(255),
-    Team TEXT(255),
-    HolidayGroup INTEGER,
-    ShiftGroupId INTEGER,
-    ShiftRosterId INTEGER,
-    ContactNo TEXT(50),
-    EmployeeDevicePassword TEXT(50),
-    EmployeeRFIDNumber TEXT(50),
-    EmployeeDeviceGroup TEXT(50),
-    DeviceId INTEGER,
-    MasterDeviceId TEXT(50),
-    DeviceExpiryRule INTEGER,
-    DeviceExpiryStartDate TEXT(50),
-    DeviceExpiryEndDate TEXT(50),
-    VerificationType TEXT(50),
-    BIOPhotoPic LONGBINARY,
-    BIOPhoto1 LONGBINARY,
-    C7 TEXT(255),
-    RecordStatus INTEGER DEFAULT 1
 );
 
 CREATE TABLE EmployeesBio (
