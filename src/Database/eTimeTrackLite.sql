@@ -109,7 +109,8 @@ CREATE TABLE Employees (
     VerificationType TEXT(50),
     BIOPhotoPic LONGBINARY,
     BIOPhoto1 LONGBINARY,
-    C7 TEXT(255)
+    C7 TEXT(255),
+    EnrolledDate DATETIME
 );
 
 CREATE TABLE Holidays (
@@ -296,7 +297,11 @@ CREATE TABLE DeviceCommands (
     SerialNumber TEXT(255),
     Status TEXT(255),
     DeviceCommand MEMO,
-    DeviceCommandFace MEMO
+    DeviceCommandFace MEMO,
+    Title TEXT(255),
+    Type TEXT(255),
+    CreationDate DATETIME,
+    ExecutionDate DATETIME
 );
 
 CREATE UNIQUE INDEX ix_DCommands_DId_SN ON DeviceCommands (DeviceCommandId ASC, SerialNumber ASC);
