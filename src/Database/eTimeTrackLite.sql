@@ -62,6 +62,168 @@ CREATE TABLE Holidays (
 
 -- Area: employees (issue 8)
 
+CREATE TABLE Employees (
+    EmployeeId COUNTER PRIMARY KEY,
+    EmployeeName TEXT(255),
+    EmployeeCode TEXT(50),
+    StringCode TEXT(50),
+    NumericCode INTEGER,
+    Gender TEXT(50),
+    CompanyId INTEGER,
+    DepartmentId INTEGER,
+    CategoryId INTEGER,
+    Designation TEXT(255),
+    EmployementType TEXT(50),
+    Status TEXT(50),
+    DOJ DATETIME,
+    DOR DATETIME,
+    DOC DATETIME,
+    DOB DATETIME DEFAULT '1900-01-01',
+    EmployeeCodeInDevice TEXT(50),
+    EmployeeRFIDNumber TEXT(255),
+    EmployeeDevicePassword TEXT(255) DEFAULT '',
+    EmployeeDeviceGroup TEXT(255) DEFAULT '',
+    VerificationType TEXT(50) DEFAULT '0',
+    Location TEXT(255),
+    Grade TEXT(255),
+    Team TEXT(255),
+    SubDepartment TEXT(255),
+    Division TEXT(255),
+    HolidayGroup INTEGER DEFAULT 0,
+    ShiftGroupId INTEGER DEFAULT 0,
+    ShiftRosterId INTEGER DEFAULT 0,
+    LastModifiedBy TEXT(50),
+    AadhaarNumber TEXT(255),
+    C1 TEXT(255),
+    C7 TEXT(255),
+    DeviceExpiryRule INTEGER DEFAULT 0,
+    DeviceExpiryStartDate DATETIME,
+    DeviceExpiryEndDate DATETIME,
+    GeofenceId INTEGER DEFAULT 0,
+    EmployeePhoto LONGBINARY,
+    LoginName TEXT(255),
+    LoginPassword TEXT(255),
+    MigrateToOtherCryptography INTEGER DEFAULT 1,
+    IsRecieveNotification INTEGER DEFAULT 0,
+    Email TEXT(255) DEFAULT '',
+    ContactNo TEXT(255),
+    FatherName TEXT(255),
+    MotherName TEXT(255),
+    PlaceOfBirth TEXT(255),
+    Nomenee1 TEXT(255),
+    Nomenee2 TEXT(255),
+    ResidentialAddress MEMO,
+    PermanentAddress MEMO,
+    Remarks MEMO,
+    BloodGroup TEXT(255),
+    WorkPlace TEXT(255),
+    ExtensionNo TEXT(255),
+    EmployeeAadhaarPhoto LONGBINARY,
+    EmployeeIDCardPhoto LONGBINARY,
+    RegAadhaar TEXT(255),
+    RegCategory TEXT(255),
+    RegPosition TEXT(255),
+    RegDepartment TEXT(255),
+    RegPosting TEXT(255),
+    RegDate TEXT(255),
+    RegLocation TEXT(255),
+    RegOfficerName TEXT(255),
+    RegOdfficerDesignation TEXT(255),
+    RegPersonalName1 TEXT(255),
+    RegPersonalDesignation1 TEXT(255),
+    RegPersonalDepartment1 TEXT(255),
+    RegPersonalOrganization1 TEXT(255),
+    RegPersonalName2 TEXT(255),
+    RegPersonalDesignation2 TEXT(255),
+    RegPersonalDepartment2 TEXT(255),
+    RegPersonalOrganization2 TEXT(255),
+    RegPersonalName3 TEXT(255),
+    RegPersonalDesignation3 TEXT(255),
+    RegPersonalDepartment3 TEXT(255),
+    RegPersonalOrganization3 TEXT(255),
+    RegPersonalName4 TEXT(255),
+    RegPersonalDesignation4 TEXT(255),
+    RegPersonalDepartment4 TEXT(255),
+    RegPersonalOrganization4 TEXT(255),
+    RecordStatus INTEGER DEFAULT 1
+);
+
+CREATE TABLE Departments (
+    DepartmentId COUNTER PRIMARY KEY,
+    DepartmentFName TEXT(255),
+    DepartmentSName TEXT(50),
+    Description TEXT(255),
+    RecordStatus INTEGER DEFAULT 1
+);
+
+CREATE TABLE Categories (
+    CategoryId COUNTER PRIMARY KEY,
+    CategoryFName TEXT(255),
+    CategorySName TEXT(50),
+    OTFormula TEXT(255),
+    MinOT INTEGER,
+    MaxOT INTEGER,
+    GraceTime INTEGER,
+    EarlyGoingGraceTime INTEGER,
+    ConsiderFirstLastPunch YESNO,
+    ConsiderEarlyPunch YESNO,
+    ConsiderLatePunch YESNO,
+    SundayWeeklyOff YESNO,
+    SaturdayWeeklyOff YESNO,
+    WhichSaturday TEXT(50),
+    CalculateHalfDay YESNO,
+    HalfDayMins INTEGER,
+    CalculateAbsentDay YESNO,
+    AbsentDayMins INTEGER,
+    PCalculateHalfDay YESNO,
+    PHalfDayMins INTEGER,
+    PCalculateAbsentDay YESNO,
+    PAbsentDayMins INTEGER,
+    DeductBreakHours YESNO,
+    TransferHPintoCompOff YESNO,
+    TransferWOPintoCompOff YESNO,
+    ForMissedPunch YESNO,
+    WeeklyOff1 INTEGER,
+    WeeklyOff2 INTEGER,
+    MarkWOandHAsAbsent YESNO,
+    MarkAsAbsentForLate YESNO,
+    ContiousLateDay INTEGER,
+    AbsentDayType TEXT(50),
+    MarkWOandHAsPreDayAbsent YESNO,
+    MarkWOandHAsBothDayAbsent YESNO,
+    MarkHalfDayForLate YESNO,
+    MarkHalfDayForEarlyGoing YESNO,
+    HalfDayLateByMins INTEGER,
+    HalfDayEarlyGoingMins INTEGER,
+    RecordStatus INTEGER DEFAULT 1
+);
+
+CREATE TABLE ShiftRotationMasters (
+    ShiftRotationMasterId COUNTER PRIMARY KEY,
+    ShiftRotationMasterName TEXT(50),
+    RecordStatus INTEGER DEFAULT 1
+);
+
+CREATE TABLE EmployeeDepartments (
+    EmployeeDepartmentId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    DepartmentId INTEGER
+);
+
+CREATE TABLE EmployeePayDetails (
+    EmployeePayDetailId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    PaymentType TEXT(50),
+    PANCardNumber TEXT(255),
+    BankName TEXT(255),
+    BankAccountNumber TEXT(255),
+    ISCECode TEXT(255),
+    PFNumber TEXT(255),
+    ESICNumber TEXT(255),
+    PFScheme TEXT(255)
+);
+
+
 -- End of area: employees (issue 8)
 
 -- Area: devices, punches, parallel export (issues 9, 11)
@@ -89,6 +251,134 @@ CREATE TABLE Holidays (
 -- End of area: access control (issue 15)
 
 -- Area: payroll (issue 16)
+
+CREATE TABLE SalaryStructures (
+    SalaryStructureId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    EffectiveDate DATETIME,
+    Basic DOUBLE,
+    HRA DOUBLE,
+    DA DOUBLE,
+    Conveyance DOUBLE,
+    TDSApplicable YESNO,
+    TDS DOUBLE,
+    ESICApplicable YESNO,
+    ESIC DOUBLE,
+    ESICEmployerContribution DOUBLE,
+    PFApplicable YESNO,
+    PF DOUBLE,
+    PFEmployerContribution DOUBLE,
+    PTApplicable YESNO,
+    PT DOUBLE,
+    OTApplicable YESNO,
+    OTPerHour DOUBLE,
+    LOPApplicable YESNO,
+    LOP DOUBLE,
+    IsLOPFixed YESNO,
+    IsPFFloating YESNO,
+    IsESICFloating YESNO,
+    IsPTFloating YESNO,
+    BankName TEXT(255)
+);
+
+CREATE TABLE SalaryStructureEarnings (
+    SalaryStructureEarningId COUNTER PRIMARY KEY,
+    SalaryStructureId INTEGER,
+    EarningType TEXT(255),
+    Amount DOUBLE,
+    Remarks TEXT(255),
+    IsTaxable YESNO
+);
+
+CREATE TABLE SalaryStructureDeductions (
+    SalaryStructureDeductionId COUNTER PRIMARY KEY,
+    SalaryStructureId INTEGER,
+    DeductionType TEXT(255),
+    Amount DOUBLE,
+    Remarks TEXT(255),
+    IsTaxable YESNO
+);
+
+CREATE TABLE PayrollFormulas (
+    PayrollFormulaId COUNTER PRIMARY KEY,
+    FormulaName TEXT(255),
+    FormulaValue MEMO
+);
+
+CREATE TABLE PayslipRecords (
+    PaySlipRecordId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    IsFreezed YESNO,
+    PaySlipDate DATETIME,
+    Basic DOUBLE,
+    HRA DOUBLE,
+    DA DOUBLE,
+    Conveyance DOUBLE,
+    TDS DOUBLE,
+    PF DOUBLE,
+    ESIC DOUBLE,
+    PT DOUBLE,
+    OTHours TEXT(50),
+    OTPerHour DOUBLE,
+    TotalOT DOUBLE,
+    AbsentDays DOUBLE,
+    LWOPDays DOUBLE,
+    LOPPerDay DOUBLE,
+    TotalLOP DOUBLE,
+    PFEmployerContribution DOUBLE,
+    ESICEmployerContribution DOUBLE
+);
+
+CREATE TABLE PayslipEarnings (
+    PaySlipEarningId COUNTER PRIMARY KEY,
+    PaySlipRecordId INTEGER,
+    EarningType TEXT(255),
+    Amount DOUBLE,
+    Remarks TEXT(255),
+    IsTaxable YESNO
+);
+
+CREATE TABLE PayslipDeductions (
+    PaySlipDeductionId COUNTER PRIMARY KEY,
+    PaySlipRecordId INTEGER,
+    DeductionType TEXT(255),
+    Amount DOUBLE,
+    Remarks TEXT(255),
+    IsTaxable YESNO
+);
+
+CREATE TABLE LoanDetails (
+    LoanId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    LoanDate DATETIME,
+    LoanType TEXT(255),
+    LoanAmount DOUBLE,
+    InterestRate DOUBLE,
+    TotalAmount DOUBLE,
+    Remarks TEXT(255),
+    IsSalaryAdvance YESNO
+);
+
+CREATE TABLE LoanRepayments (
+    LoanRepaymentId COUNTER PRIMARY KEY,
+    LoanId INTEGER,
+    RepaymentMonth INTEGER,
+    RepaymentYear INTEGER,
+    TotalAmount DOUBLE,
+    IsAutoDeduct YESNO,
+    Remarks TEXT(255)
+);
+
+CREATE TABLE Reimbursements (
+    ReimbursementId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    ReimbursementDate DATETIME,
+    ReimbursementReason TEXT(255),
+    ReimbursementAmount DOUBLE,
+    IsApproved YESNO,
+    Remarks TEXT(255)
+);
+
 
 -- End of area: payroll (issue 16)
 

@@ -206,7 +206,7 @@ Namespace Manage
                 tempDT = New DataTable
                 MyTableFill(cmd, tempDT)
                 If tempDT.Rows.Count > 0 Then
-                    objDeductableDetails.SalaryStructureDeductionId = tempDT.Rows(0).Item("PaySlipDeductionId")
+                    objDeductableDetails.PaySlipDeductionId = tempDT.Rows(0).Item("PaySlipDeductionId")
                 End If
 
             Catch ex As Exception

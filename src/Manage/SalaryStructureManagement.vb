@@ -552,7 +552,7 @@ Public Class SalaryStructureManagement
             Dim objOleCmd As New OleDbCommand
             objOleCmd.CommandText = "select EmployeeCode ,EffectiveDate, Basic, HRA, DA, Conveyance ,TDS,PF,PFEmployerContribution,ESIC,ESICEmployerContribution,PT,OTPerHour,LOP from  ( " & vw_SalaryStructure & " )  a " & _
                                     "where  CompanyId In(" & ObjCompanyIdList & ") and " & _
-                                    FilterExpression & "order by StringCode,NumericCode"
+                                    FilterExpression & " order by StringCode,NumericCode"
             Dim objDs As New DataSet
             MyFill(objOleCmd, objDs)
             ObjDataview = objDs.Tables(0).DefaultView

@@ -414,6 +414,17 @@ Public Class ExportImport
             strNewVals = cline.Split(",")
         Next
 
+        ' The text driver reads the file as a table of its folder; the header line names the
+        ' columns. Each data row is handed back in values(), one row an element, its fields joined
+        ' by commas, as far as values() reaches.
+        Dim objTable As New DataTable
+        Using objConnection As New OleDb.OleDbConnection(strConnString)
+            Dim objAdapter As New OleDb.OleDbDataAdapter("select * from [" & Path.GetFileName(FilePath) & "]", objConnection)
+            objAdapter.Fill(objTable)
+        End Using
+        For i As Integer = 0 To Math.Min(objTable.Rows.Count, values.Length) - 1
+            values(i) = String.Join(",", objTable.Rows(i).ItemArray.Select(Function(objField) objField.ToString()))
+        Next
     End Sub
     ''' <summary>
     ''' Builds the salary-structure line for the row. Every matched field, the last included, ends

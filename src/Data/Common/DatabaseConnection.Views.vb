@@ -14,8 +14,33 @@ Namespace Data.Common
         ' End of views: shifts (issue 7)
 
         ' Views: employees (issue 8)
-        Public Shared vw_EmployeeAndCategoryDetails As String = "" ' PLACEHOLDER
-        Public Shared vw_EmployeePayDetails As String = "" ' PLACEHOLDER
+        Public Shared vw_EmployeeAndCategoryDetails As String = "SELECT Employees.*, Categories.CategoryFName, Categories.CategorySName, " & _
+            "Categories.OTFormula, Categories.MinOT, Categories.MaxOT, Categories.GraceTime, " & _
+            "Categories.EarlyGoingGraceTime, Categories.ConsiderFirstLastPunch, " & _
+            "Categories.ConsiderEarlyPunch, Categories.ConsiderLatePunch, " & _
+            "Categories.SundayWeeklyOff, Categories.SaturdayWeeklyOff, " & _
+            "Categories.WhichSaturday, Categories.CalculateHalfDay, Categories.HalfDayMins, " & _
+            "Categories.CalculateAbsentDay, Categories.AbsentDayMins, " & _
+            "Categories.PCalculateHalfDay, Categories.PHalfDayMins, " & _
+            "Categories.PCalculateAbsentDay, Categories.PAbsentDayMins, " & _
+            "Categories.DeductBreakHours, Categories.TransferHPintoCompOff, " & _
+            "Categories.TransferWOPintoCompOff, Categories.ForMissedPunch, " & _
+            "Categories.WeeklyOff1, Categories.WeeklyOff2, Categories.MarkWOandHAsAbsent, " & _
+            "Categories.MarkAsAbsentForLate, Categories.ContiousLateDay, " & _
+            "Categories.AbsentDayType, Categories.MarkWOandHAsPreDayAbsent, " & _
+            "Categories.MarkWOandHAsBothDayAbsent, Categories.MarkHalfDayForLate, " & _
+            "Categories.MarkHalfDayForEarlyGoing, Categories.HalfDayLateByMins, " & _
+            "Categories.HalfDayEarlyGoingMins FROM Employees INNER JOIN Categories ON " & _
+            "Employees.CategoryId = Categories.CategoryId"
+        Public Shared vw_EmployeePayDetails As String = "SELECT EmployeePayDetails.*, Employees.EmployeeCode, Employees.EmployeeName, " & _
+            "Employees.EmployeeCodeInDevice, Employees.Designation, Employees.CompanyId, " & _
+            "Employees.DepartmentId, Employees.CategoryId, Employees.Status, " & _
+            "Employees.StringCode, Employees.NumericCode, Employees.RecordStatus, " & _
+            "Companies.CompanyFName, Companies.CompanySName, Departments.DepartmentFName, " & _
+            "Departments.DepartmentSName FROM ((EmployeePayDetails INNER JOIN Employees ON " & _
+            "EmployeePayDetails.EmployeeId = Employees.EmployeeId) LEFT JOIN Companies ON " & _
+            "Employees.CompanyId = Companies.CompanyId) LEFT JOIN Departments ON " & _
+            "Employees.DepartmentId = Departments.DepartmentId"
         ' End of views: employees (issue 8)
 
         ' Views: devices and punches (issue 9)
@@ -41,11 +66,54 @@ Namespace Data.Common
         ' End of views: access control (issue 15)
 
         ' Views: payroll (issue 16)
-        Public Shared vw_SalaryStructure As String = "" ' PLACEHOLDER
-        Public Shared vw_Payslip As String = "" ' PLACEHOLDER
-        Public Shared vw_LoanDetails As String = "" ' PLACEHOLDER
-        Public Shared vw_LoanRepayment As String = "" ' PLACEHOLDER
-        Public Shared vw_Reimbursement As String = "" ' PLACEHOLDER
+        Public Shared vw_SalaryStructure As String = "SELECT SalaryStructures.*, Employees.EmployeeCode, Employees.EmployeeName, " & _
+            "Employees.EmployeeCodeInDevice, Employees.Designation, Employees.CompanyId, " & _
+            "Employees.DepartmentId, Employees.CategoryId, Employees.Status, " & _
+            "Employees.StringCode, Employees.NumericCode, Employees.RecordStatus, " & _
+            "Companies.CompanyFName, Companies.CompanySName, Departments.DepartmentFName, " & _
+            "Departments.DepartmentSName FROM ((SalaryStructures INNER JOIN Employees ON " & _
+            "SalaryStructures.EmployeeId = Employees.EmployeeId) LEFT JOIN Companies ON " & _
+            "Employees.CompanyId = Companies.CompanyId) LEFT JOIN Departments ON " & _
+            "Employees.DepartmentId = Departments.DepartmentId"
+        Public Shared vw_Payslip As String = "SELECT PayslipRecords.*, Employees.EmployeeCode, Employees.EmployeeName, " & _
+            "Employees.EmployeeCodeInDevice, Employees.Designation, Employees.CompanyId, " & _
+            "Employees.DepartmentId, Employees.CategoryId, Employees.Status, " & _
+            "Employees.StringCode, Employees.NumericCode, Employees.RecordStatus, " & _
+            "Companies.CompanyFName, Companies.CompanySName, Departments.DepartmentFName, " & _
+            "Departments.DepartmentSName FROM ((PayslipRecords INNER JOIN Employees ON " & _
+            "PayslipRecords.EmployeeId = Employees.EmployeeId) LEFT JOIN Companies ON " & _
+            "Employees.CompanyId = Companies.CompanyId) LEFT JOIN Departments ON " & _
+            "Employees.DepartmentId = Departments.DepartmentId"
+        Public Shared vw_LoanDetails As String = "SELECT LoanDetails.*, Employees.EmployeeCode, Employees.EmployeeName, " & _
+            "Employees.EmployeeCodeInDevice, Employees.Designation, Employees.CompanyId, " & _
+            "Employees.DepartmentId, Employees.CategoryId, Employees.Status, " & _
+            "Employees.StringCode, Employees.NumericCode, Employees.RecordStatus, " & _
+            "Companies.CompanyFName, Companies.CompanySName, Departments.DepartmentFName, " & _
+            "Departments.DepartmentSName FROM ((LoanDetails INNER JOIN Employees ON " & _
+            "LoanDetails.EmployeeId = Employees.EmployeeId) LEFT JOIN Companies ON " & _
+            "Employees.CompanyId = Companies.CompanyId) LEFT JOIN Departments ON " & _
+            "Employees.DepartmentId = Departments.DepartmentId"
+        Public Shared vw_LoanRepayment As String = "SELECT LoanRepayments.*, LoanDetails.EmployeeId, LoanDetails.LoanDate, " & _
+            "LoanDetails.LoanType, LoanDetails.LoanAmount, LoanDetails.InterestRate, " & _
+            "LoanDetails.IsSalaryAdvance, Employees.EmployeeCode, Employees.EmployeeName, " & _
+            "Employees.EmployeeCodeInDevice, Employees.Designation, Employees.CompanyId, " & _
+            "Employees.DepartmentId, Employees.CategoryId, Employees.Status, " & _
+            "Employees.StringCode, Employees.NumericCode, Employees.RecordStatus, " & _
+            "Companies.CompanyFName, Companies.CompanySName, Departments.DepartmentFName, " & _
+            "Departments.DepartmentSName FROM (((LoanRepayments INNER JOIN LoanDetails ON " & _
+            "LoanRepayments.LoanId = LoanDetails.LoanId) INNER JOIN Employees ON " & _
+            "LoanDetails.EmployeeId = Employees.EmployeeId) LEFT JOIN Companies ON " & _
+            "Employees.CompanyId = Companies.CompanyId) LEFT JOIN Departments ON " & _
+            "Employees.DepartmentId = Departments.DepartmentId"
+        Public Shared vw_Reimbursement As String = "SELECT Reimbursements.*, Employees.EmployeeCode, Employees.EmployeeName, " & _
+            "Employees.EmployeeCodeInDevice, Employees.Designation, Employees.CompanyId, " & _
+            "Employees.DepartmentId, Employees.CategoryId, Employees.Status, " & _
+            "Employees.StringCode, Employees.NumericCode, Employees.RecordStatus, " & _
+            "Companies.CompanyFName, Companies.CompanySName, Departments.DepartmentFName, " & _
+            "Departments.DepartmentSName FROM ((Reimbursements INNER JOIN Employees ON " & _
+            "Reimbursements.EmployeeId = Employees.EmployeeId) LEFT JOIN Companies ON " & _
+            "Employees.CompanyId = Companies.CompanyId) LEFT JOIN Departments ON " & _
+            "Employees.DepartmentId = Departments.DepartmentId"
         ' End of views: payroll (issue 16)
 
     End Class
