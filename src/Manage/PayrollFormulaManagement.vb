@@ -237,19 +237,6 @@ Public Class PayrollFormulaManagement
             ElseIf token = "]" Then
                 openBrackets -= 1
                 isOperator = False
-
-                If openParens < 0 Then
-                    objError.Message &= vbCrLf & "Too many close parentheses ) in '" & expression.Replace("B", "Basic").Replace("H", "HRA").Replace("D", "DA").Replace("C", "Conveyance") & "'"
-                    Return 0
-                End If
-                If openBraces < 0 Then
-                    objError.Message &= vbCrLf & "Too many close parentheses } in '" & expression.Replace("B", "Basic").Replace("H", "HRA").Replace("D", "DA").Replace("C", "Conveyance") & "'"
-                    Return 0
-                End If
-                If openBrackets < 0 Then
-                    objError.Message &= vbCrLf & "Too many close parentheses ] in '" & expression.Replace("B", "Basic").Replace("H", "HRA").Replace("D", "DA").Replace("C", "Conveyance") & "'"
-                    Return 0
-                End If
             ElseIf openParens = 0 And openBraces = 0 And openBrackets = 0 AndAlso
                     (token = "^" Or token = "*" Or token = "/" Or token = "\" Or token = "%" Or token = "+" Or token = "-") Then
                 ' This token is an operator.  Is it any lower-precedence then what we've encountered so far?
@@ -302,6 +289,18 @@ Public Class PayrollFormulaManagement
                 End Select
             End If
 
+            If openParens < 0 Then
+                objError.Message &= vbCrLf & "Too many close parentheses ) in '" & expression.Replace("B", "Basic").Replace("H", "HRA").Replace("D", "DA").Replace("C", "Conveyance") & "'"
+                Return 0
+            End If
+            If openBraces < 0 Then
+                objError.Message &= vbCrLf & "Too many close parentheses } in '" & expression.Replace("B", "Basic").Replace("H", "HRA").Replace("D", "DA").Replace("C", "Conveyance") & "'"
+                Return 0
+            End If
+            If openBrackets < 0 Then
+                objError.Message &= vbCrLf & "Too many close parentheses ] in '" & expression.Replace("B", "Basic").Replace("H", "HRA").Replace("D", "DA").Replace("C", "Conveyance") & "'"
+                Return 0
+            End If
             prevWasOperator = isOperator
         Next
 
@@ -390,7 +389,7 @@ Public Class PayrollFormulaManagement
             ' Leading unary plus (does nothing but added for clarity).
             retVal = EvaluateExpression(expr.Substring(1), m_Primatives, objError)
             Return (Math.Round(retVal, 2))
-        ElseIf exprLen > 5 And expr.EndsWith(")") Then
+        ElseIf exprLen > 3 And expr.EndsWith(")") Then
             ' The expression must be a function call?
             Dim argPos As Integer = expr.IndexOf("(")
             If argPos > 0 Then
