@@ -151,6 +151,11 @@ Public Class EmployeeTests
         dtEmployees = Query("select EmployeeName, DepartmentId from Employees where EmployeeCode='E7'")
         Assert.Equal("Carla Ruiz", dtEmployees.Rows(0)("EmployeeName"))
         Assert.Equal(CInt(dtSales.Rows(0)(0)), CInt(dtEmployees.Rows(0)("DepartmentId")))
+
+        ' The personal details of a known code.
+        Assert.Equal("", EmployeeManagement.ImportEmployeeOther(New Employee With {.EmployeeCode = "E8", .FatherName = "Tom", .Email = "dan@acme.example", .DOB = #3/4/1990#}, 1))
+        Dim dtOther As DataTable = Query("select EmployeeCode, FatherName, Email, DOB from Employees where EmployeeCode='E8'")
+        Assert.Equal("E8,Tom,dan@acme.example,1990-03-04,", ExportImport.FormatEmployeeRecordOther(dtOther, 0, "yyyy-MM-dd"))
     End Sub
 
     <Fact>

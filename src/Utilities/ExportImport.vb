@@ -419,7 +419,7 @@ Public Class ExportImport
         ' by commas, as far as values() reaches.
         Dim objTable As New DataTable
         Using objConnection As New OleDb.OleDbConnection(strConnString)
-            Dim objAdapter As New OleDb.OleDbDataAdapter("select * from [" & Path.GetFileName(FilePath) & "]", objConnection)
+            Dim objAdapter As New OleDb.OleDbDataAdapter(New OleDb.OleDbCommand("select * from [" & Path.GetFileName(FilePath) & "]", objConnection))
             objAdapter.Fill(objTable)
         End Using
         For i As Integer = 0 To Math.Min(objTable.Rows.Count, values.Length) - 1
