@@ -171,7 +171,9 @@ Namespace Manage
                 MyFill(objoledbcommand, objdataset)
                 objdataview = objdataset.Tables(0).DefaultView
             Catch ex As Exception
+                objError.Message = ex.Message
             Finally
+                UnloadDB(False)
             End Try
 
         End Sub
@@ -371,7 +373,8 @@ Namespace Manage
                 End While
 
             Catch ex As Exception
-                Return objError.Message = ex.Message
+                objError.Message = ex.Message
+                Return objError.Message
             Finally
                 UnloadDB(False)
             End Try
@@ -515,7 +518,8 @@ Namespace Manage
                 MyFill(objoledbcommand, varDataSet)
 
             Catch ex As Exception
-                Return objError.Message = ex.Message
+                objError.Message = ex.Message
+                Return objError.Message
             Finally
                 UnloadDB(False)
             End Try

@@ -127,7 +127,7 @@ Public Class ExtraHourShiftManagement
         Try
             setupDB()
             Dim cmd As New OleDb.OleDbCommand()
-            cmd.CommandText = "select * from  ( " & DatabaseConnection.vw_MultiShiftDetails & " )  a  where Companies_1.CompanyId In(" & ObjCompanyIdList & ") and Companies.CompanyId In(" & ObjCompanyIdList & ")"
+            cmd.CommandText = "select * from  ( " & DatabaseConnection.vw_MultiShiftDetails & " )  a  where OnBehalfCompanyId In(" & ObjCompanyIdList & ") and CompanyId In(" & ObjCompanyIdList & ")"
             Dim ds As New DataSet()
             MyFill(cmd, ds)
             objdataView = ds.Tables(0).DefaultView
@@ -145,9 +145,9 @@ Public Class ExtraHourShiftManagement
             setupDB()
             Dim cmd As New OleDb.OleDbCommand()
             If Not AccessI Then
-                cmd.CommandText = "select * from  ( " & DatabaseConnection.vw_MultiShiftDetails & " )  a  where Companies_1.CompanyId In(" & ObjCompanyIdList & ") and Companies.CompanyId In(" & ObjCompanyIdList & ") and Companies.CompanyIsVisible<>" & CInt(AccessI) & " And Companies_1.CompanyIsVisible<>" & CInt(AccessI) & " and" + FilterExperession + ""
+                cmd.CommandText = "select * from  ( " & DatabaseConnection.vw_MultiShiftDetails & " )  a  where OnBehalfCompanyId In(" & ObjCompanyIdList & ") and CompanyId In(" & ObjCompanyIdList & ") and CompanyIsVisible<>" & CInt(AccessI) & " And OnBehalfCompanyIsVisible<>" & CInt(AccessI) & " and " + FilterExperession + ""
             Else
-                cmd.CommandText = "select * from  ( " & DatabaseConnection.vw_MultiShiftDetails & " )  a  where Companies_1.CompanyId In(" & ObjCompanyIdList & ") and Companies.CompanyId In(" & ObjCompanyIdList & ") and " + FilterExperession + ""
+                cmd.CommandText = "select * from  ( " & DatabaseConnection.vw_MultiShiftDetails & " )  a  where OnBehalfCompanyId In(" & ObjCompanyIdList & ") and CompanyId In(" & ObjCompanyIdList & ") and " + FilterExperession + ""
             End If
 
             Dim ds As New DataSet()

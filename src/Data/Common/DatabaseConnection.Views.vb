@@ -3,14 +3,23 @@ Namespace Data.Common
         ' The vw_ SELECTs that callers nest as "( vw_X ) a", one section an area.
 
         ' Views: organisation, leave (issue 6)
-        Public Shared vw_CompanyDepartmentShifts As String = "" ' PLACEHOLDER
-        Public Shared vw_LeaveEntries As String = "" ' PLACEHOLDER
+        Public Shared vw_CompanyDepartmentShifts As String = "SELECT CompanyDepartmentShifts.CompanyDepartmentShiftId, CompanyDepartmentShifts.CompanyId, CompanyDepartmentShifts.DepartmentId, CompanyDepartmentShifts.ShiftId, CompanyDepartmentShifts.ShiftType, CompanyDepartmentShifts.FromDate, CompanyDepartmentShifts.ToDate, CompanyDepartmentShifts.LastModifiedDate, Companies.CompanySName, Companies.CompanyIsVisible, Departments.DepartmentSName, Departments.DepartmentFName, Shifts.ShiftSName, Shifts.ShiftFName " & _
+            "FROM ((CompanyDepartmentShifts INNER JOIN Companies ON CompanyDepartmentShifts.CompanyId = Companies.CompanyId) INNER JOIN Departments ON CompanyDepartmentShifts.DepartmentId = Departments.DepartmentId) LEFT JOIN Shifts ON CompanyDepartmentShifts.ShiftId = Shifts.ShiftId"
+        Public Shared vw_LeaveEntries As String = "SELECT LeaveEntries.LeaveEntryId, LeaveEntries.LeaveTypeId, LeaveEntries.EmployeeId, LeaveEntries.FromDate, LeaveEntries.ToDate, LeaveEntries.LeaveDuration, LeaveEntries.LeaveStatus, LeaveEntries.IsApproved, LeaveEntries.ApprovedBy, LeaveEntries.Remarks, LeaveEntries.LastModifiedBy, LeaveEntries.CreatedDate, LeaveEntries.LastModifiedDate, LeaveTypes.LeaveTypeFName, LeaveTypes.LeaveTypeSName, LeaveTypes.MarkedAs, LeaveTypes.ConsiderWeeklyOff, LeaveTypes.ConsiderHoliday, " & _
+            "Employees.EmployeeName, Employees.EmployeeCode, Employees.StringCode, Employees.NumericCode, Employees.CompanyId, Employees.DepartmentId, Employees.CategoryId, Employees.RecordStatus " & _
+            "FROM (LeaveEntries INNER JOIN LeaveTypes ON LeaveEntries.LeaveTypeId = LeaveTypes.LeaveTypeId) INNER JOIN Employees ON LeaveEntries.EmployeeId = Employees.EmployeeId"
         ' End of views: organisation, leave (issue 6)
 
         ' Views: shifts (issue 7)
-        Public Shared vw_ShiftCalendarShifts As String = "" ' PLACEHOLDER
-        Public Shared vw_EmployeeShiftDetails As String = "" ' PLACEHOLDER
-        Public Shared vw_MultiShiftDetails As String = "" ' PLACEHOLDER
+        Public Shared vw_ShiftCalendarShifts As String = "SELECT ShiftCalendarShifts.ShiftCalendarShiftId, ShiftCalendarShifts.ShiftCalendarId, ShiftCalendarShifts.ShiftId, ShiftCalendarShifts.ShiftDate, Shifts.ShiftSName, Shifts.ShiftFName, Shifts.BeginTime, Shifts.EndTime " & _
+            "FROM ShiftCalendarShifts INNER JOIN Shifts ON ShiftCalendarShifts.ShiftId = Shifts.ShiftId"
+        Public Shared vw_EmployeeShiftDetails As String = "SELECT EmployeeShift.EmployeeShiftId, EmployeeShift.EmployeeId, EmployeeShift.ShiftId, EmployeeShift.FromDate, EmployeeShift.ToDate, EmployeeShift.ShiftType, EmployeeShift.LastModifiedBy, Employees.EmployeeName, Employees.EmployeeCode, Employees.StringCode, Employees.NumericCode, Employees.EmployeeCodeInDevice, Employees.CompanyId, Employees.DepartmentId, Employees.CategoryId, Employees.RecordStatus, " & _
+            "Companies.CompanySName, Companies.CompanyIsVisible, Departments.DepartmentSName, Shifts.ShiftSName, Shifts.ShiftFName " & _
+            "FROM (((EmployeeShift INNER JOIN Employees ON EmployeeShift.EmployeeId = Employees.EmployeeId) INNER JOIN Companies ON Employees.CompanyId = Companies.CompanyId) LEFT JOIN Departments ON Employees.DepartmentId = Departments.DepartmentId) LEFT JOIN Shifts ON EmployeeShift.ShiftId = Shifts.ShiftId"
+        Public Shared vw_MultiShiftDetails As String = "SELECT ExtraHourShift.ExtraHourShiftId, ExtraHourShift.EmployeeId, ExtraHourShift.MultiShiftdate, ExtraHourShift.OnBehalfEmployeeId, ExtraHourShift.Remarks, ExtraHourShift.IsCompensated, ExtraHourShift.CompensatedDate, " & _
+            "Employees.EmployeeName, Employees.EmployeeCode, Employees.StringCode, Employees.NumericCode, Employees.CompanyId, Employees.DepartmentId, Employees.CategoryId, Companies.CompanySName, Companies.CompanyIsVisible, " & _
+            "Employees_1.EmployeeName AS OnBehalfEmployeeName, Employees_1.EmployeeCode AS OnBehalfEmployeeCode, Employees_1.CompanyId AS OnBehalfCompanyId, Companies_1.CompanySName AS OnBehalfCompanySName, Companies_1.CompanyIsVisible AS OnBehalfCompanyIsVisible " & _
+            "FROM (((ExtraHourShift INNER JOIN Employees ON ExtraHourShift.EmployeeId = Employees.EmployeeId) INNER JOIN Companies ON Employees.CompanyId = Companies.CompanyId) INNER JOIN Employees AS Employees_1 ON ExtraHourShift.OnBehalfEmployeeId = Employees_1.EmployeeId) INNER JOIN Companies AS Companies_1 ON Employees_1.CompanyId = Companies_1.CompanyId"
         ' End of views: shifts (issue 7)
 
         ' Views: employees (issue 8)
