@@ -133,7 +133,7 @@ Namespace Manage
                     MyExecuteNonQuery(cmddot)
                 Next
 
-                cmdselect = New OleDbCommand("Select CompanyDepartmentShiftId From CompanyDepartmentShifts Where ToDate  >= #" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and FromDate  <=#" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and ToDate  <= #" & objCompanyDepartmentShift.ToDate.ToString("yyyy-MM-dd") & "# and DepartmentId=" & objCompanyDepartmentShift.DepartmentId & " and CompanyId=" & objCompanyDepartmentShift.CompanyId & "and CompanyDepartmentShiftId<>" & objCompanyDepartmentShift.CompanyDepartmentShiftId & "")
+                cmdselect = New OleDbCommand("Select CompanyDepartmentShiftId From CompanyDepartmentShifts Where ToDate  >= #" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and FromDate  <=#" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and ToDate  <= #" & objCompanyDepartmentShift.ToDate.ToString("yyyy-MM-dd") & "# and DepartmentId=" & objCompanyDepartmentShift.DepartmentId & " and CompanyId=" & objCompanyDepartmentShift.CompanyId & " and CompanyDepartmentShiftId<>" & objCompanyDepartmentShift.CompanyDepartmentShiftId & "")
                 dt = New DataTable
                 MyTableFill(cmdselect, dt)
                 For i = 0 To dt.Rows.Count - 1
@@ -141,7 +141,7 @@ Namespace Manage
                     MyExecuteNonQuery(cmddot)
                 Next
 
-                cmdselect = New OleDbCommand("Select CompanyDepartmentShiftId From CompanyDepartmentShifts Where FromDate  >= #" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and FromDate  <=#" & objCompanyDepartmentShift.ToDate.ToString("yyyy-MM-dd") & "#  and DepartmentId=" & objCompanyDepartmentShift.DepartmentId & "and CompanyId=" & objCompanyDepartmentShift.CompanyId & " and CompanyDepartmentShiftId<>" & objCompanyDepartmentShift.CompanyDepartmentShiftId & "")
+                cmdselect = New OleDbCommand("Select CompanyDepartmentShiftId From CompanyDepartmentShifts Where FromDate  >= #" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and FromDate  <=#" & objCompanyDepartmentShift.ToDate.ToString("yyyy-MM-dd") & "#  and DepartmentId=" & objCompanyDepartmentShift.DepartmentId & " and CompanyId=" & objCompanyDepartmentShift.CompanyId & " and CompanyDepartmentShiftId<>" & objCompanyDepartmentShift.CompanyDepartmentShiftId & "")
                 dt = New DataTable
                 MyTableFill(cmdselect, dt)
                 For i = 0 To dt.Rows.Count - 1
@@ -149,7 +149,7 @@ Namespace Manage
                     MyExecuteNonQuery(cmddot)
                 Next
 
-                cmdselect = New OleDbCommand("Select CompanyDepartmentShiftId,ToDate,ShiftId,ShiftType From CompanyDepartmentShifts Where FromDate  <= #" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and ToDate  >=#" & objCompanyDepartmentShift.ToDate.ToString("yyyy-MM-dd") & "#  and DepartmentId=" & objCompanyDepartmentShift.DepartmentId & "and CompanyId=" & objCompanyDepartmentShift.CompanyId & " and CompanyDepartmentShiftId<>" & objCompanyDepartmentShift.CompanyDepartmentShiftId & "")
+                cmdselect = New OleDbCommand("Select CompanyDepartmentShiftId,ToDate,ShiftId,ShiftType From CompanyDepartmentShifts Where FromDate  <= #" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and ToDate  >=#" & objCompanyDepartmentShift.ToDate.ToString("yyyy-MM-dd") & "#  and DepartmentId=" & objCompanyDepartmentShift.DepartmentId & " and CompanyId=" & objCompanyDepartmentShift.CompanyId & " and CompanyDepartmentShiftId<>" & objCompanyDepartmentShift.CompanyDepartmentShiftId & "")
                 dt = New DataTable
                 MyTableFill(cmdselect, dt)
                 For i = 0 To dt.Rows.Count - 1
