@@ -60,6 +60,9 @@ Public Class OrganisationTests
         Assert.Equal("3", objRead.ContiousLateDay)
         Assert.True(CBool(objRead.ConsiderFirstLastPunch))
 
+        ' The form sets the flags from its check boxes before it saves.
+        objRead.MarkWOandHAsAbsent = "0"
+        objRead.MarkAsAbsentForLate = "0"
         objRead.GraceTime = "15"
         CategoryManagement.UpdateCategoryById(objRead, objError)
         Assert.Equal("", objError.Message)
@@ -148,7 +151,7 @@ Public Class OrganisationTests
         DepartmentManagement.AddDepartment(objDepartment, objError)
         Assert.Equal("Please enter Department Name.", objError.Message)
         objError.Message = ""
-        DepartmentManagement.AddDepartment(New Department With {.DepartmentFullName = "Sales", .DepartmentShortName = "S2"}, objError)
+        DepartmentManagement.AddDepartment(New Department With {.DepartmentFullName = "Retail", .DepartmentShortName = "Sales"}, objError)
         Assert.Equal("Department Full Name or Department Short Name already exists", objError.Message)
     End Sub
 
