@@ -171,7 +171,7 @@ Public Class OrganisationTests
         HolidayManagement.GetHolidayDetails(dvHolidays, CStr(intCompanyId), objError)
         Assert.Equal(2, dvHolidays.Count)
         Assert.Equal("Acme", dvHolidays(0)("CompanySName"))
-        HolidayManagement.GetHolidayDetailsWithFilterExperession(dvHolidays, True, CStr(intCompanyId), "HolidayName like 'Rep%' ", objError)
+        HolidayManagement.GetHolidayDetailsWithFilterExperession(dvHolidays, True, CStr(intCompanyId), "HolidayName like 'Rep%' and Holidays.CompanyId=" & intCompanyId, objError)
         Assert.Equal("", objError.Message)
         Assert.Equal(1, dvHolidays.Count)
         Assert.Equal("Acme", dvHolidays(0)("CompanySName"))

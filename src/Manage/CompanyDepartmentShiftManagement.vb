@@ -103,7 +103,7 @@ Namespace Manage
                 setupDB()
                 Dim cmdSelect As New OleDbCommand
                 cmdSelect.CommandText = "select * from  ( " & DatabaseConnection.vw_CompanyDepartmentShifts & " )  a " & _
-                " where CompanyId In(" & ObjCompanyIdList & ") and " & FilterExperession & "order by FromDate Desc,ToDate Desc"
+                " where CompanyId In(" & ObjCompanyIdList & ") and " & FilterExperession & " order by FromDate Desc,ToDate Desc"
                 Dim ds As New DataSet
                 MyFill(cmdSelect, ds)
                 objdataview = ds.Tables(0).DefaultView

@@ -213,11 +213,11 @@ Public Class HolidayManagement
 
 
             objoledbcommand.CommandType = CommandType.Text
-            objoledbcommand.CommandText = "SELECT Holidays.HolidayName, Holidays.HolidayId, HolidayDate,Holidays.CompanyId,Holidays.HolidayGroups,Holidays.Description, IIF(IsNull( Companies.CompanySName),'All',Companies.CompanySName) AS CompanySName FROM Holidays LEFT JOIN Companies ON Holidays.CompanyId = Companies.CompanyId where Holidays.CompanyId in(" + CompaniesAllowedList + ") and " + FilterExperession + "order by HolidayDate"
+            objoledbcommand.CommandText = "SELECT Holidays.HolidayName, Holidays.HolidayId, HolidayDate,Holidays.CompanyId,Holidays.HolidayGroups,Holidays.Description, IIF(IsNull( Companies.CompanySName),'All',Companies.CompanySName) AS CompanySName FROM Holidays LEFT JOIN Companies ON Holidays.CompanyId = Companies.CompanyId where Holidays.CompanyId in(" + CompaniesAllowedList + ") and " + FilterExperession + " order by HolidayDate"
             If (DatabaseConnection.objOLEConnection.Provider = SQLProviderString) Then
-                objoledbcommand.CommandText = "SELECT Holidays.HolidayName, Holidays.HolidayId, HolidayDate,Holidays.CompanyId,Holidays.HolidayGroups,Holidays.Description, IsNull( Companies.CompanySName,'All') AS CompanySName FROM Holidays LEFT JOIN Companies ON Holidays.CompanyId = Companies.CompanyId where Holidays.CompanyId in(" + CompaniesAllowedList + ") and " + FilterExperession + "order by HolidayDate"
+                objoledbcommand.CommandText = "SELECT Holidays.HolidayName, Holidays.HolidayId, HolidayDate,Holidays.CompanyId,Holidays.HolidayGroups,Holidays.Description, IsNull( Companies.CompanySName,'All') AS CompanySName FROM Holidays LEFT JOIN Companies ON Holidays.CompanyId = Companies.CompanyId where Holidays.CompanyId in(" + CompaniesAllowedList + ") and " + FilterExperession + " order by HolidayDate"
             ElseIf (DatabaseConnection.objOLEConnection.Provider = "OraOLEDB.Oracle") Then
-                objoledbcommand.CommandText = "SELECT Holidays.HolidayName, Holidays.HolidayId, HolidayDate,Holidays.CompanyId,Holidays.HolidayGroups,Holidays.Description, NVL( Companies.CompanySName,'All') AS CompanySName FROM Holidays LEFT JOIN Companies ON Holidays.CompanyId = Companies.CompanyId where Holidays.CompanyId in(" + CompaniesAllowedList + ") and " + FilterExperession + "order by HolidayDate"
+                objoledbcommand.CommandText = "SELECT Holidays.HolidayName, Holidays.HolidayId, HolidayDate,Holidays.CompanyId,Holidays.HolidayGroups,Holidays.Description, NVL( Companies.CompanySName,'All') AS CompanySName FROM Holidays LEFT JOIN Companies ON Holidays.CompanyId = Companies.CompanyId where Holidays.CompanyId in(" + CompaniesAllowedList + ") and " + FilterExperession + " order by HolidayDate"
             End If
 
             objoledbadapter.SelectCommand = objoledbcommand
