@@ -31,7 +31,6 @@ Public Class UpgradeTests
         Execute("insert into Users(LoginName,LoginPassword,RoleName,IsAdmin,AccessI) values('clerk','x','Clerk',0,0)")
         Execute("insert into Employees(LoginPassword) values('x')")
         Execute("insert into Devices(AttPhotoStamp) values('5')")
-        Execute("insert into Shifts(ShiftId) values(1)")
     End Sub
 
     <Fact>
