@@ -86,10 +86,10 @@ Partial Public Class CalculateAttendenceManagement
             MyTableFill(objOleCommand, GlobalDataSet.Tables("HolidayDetails"), objOLEAttConnection)
             'Fill Leave Details dataset
 
-            objOleCommand.CommandText = "select * from  ( " & DatabaseConnection.vw_LeaveEntries & " )  a  where " & DatewiseFilterExpressionwithFromDateAndTodate(FilterExpression, FromDate, ToDate)
+            objOleCommand.CommandText = "select * from  ( " & DatabaseConnection.vw_LeaveEntries & " )  a  where " & ReportManagement.DatewiseFilterExpressionwithFromDateAndTodate(FilterExpression, FromDate, ToDate)
             MyTableFill(objOleCommand, GlobalDataSet.Tables("LeaveEntriesDetails"), objOLEAttConnection)
             'Fill Special Details dataset
-            objOleCommand.CommandText = "select * from  ( " & DatabaseConnection.vw_SpecialEntries & " )  a  where " & DatewiseFilterExpressionwithFromDateAndTodate(FilterExpression, FromDate, ToDate)
+            objOleCommand.CommandText = "select * from  ( " & DatabaseConnection.vw_SpecialEntries & " )  a  where " & ReportManagement.DatewiseFilterExpressionwithFromDateAndTodate(FilterExpression, FromDate, ToDate)
             MyTableFill(objOleCommand, GlobalDataSet.Tables("SpecialEntriesDetails"), objOLEAttConnection)
 
             Dim strFilterExpression As String = FilterExpression
@@ -111,11 +111,11 @@ Partial Public Class CalculateAttendenceManagement
             'Load EmployeeShift ,CompanyDepartmentShifts  and ShiftGroups
             'EmployeeShift
             If Not CBool(GlobalDataSet.Tables("MasterSettings").Rows(0).Item("IsFixedShift")) Then
-                objOleCommand.CommandText = "Select EmployeeId,ShiftId,FromDate,ToDate from  ( " & DatabaseConnection.vw_EmployeeShiftDetails & " ) a where " & DatewiseFilterExpressionwithFromDateAndTodate(FilterExpression, FromDate, ToDate)
+                objOleCommand.CommandText = "Select EmployeeId,ShiftId,FromDate,ToDate from  ( " & DatabaseConnection.vw_EmployeeShiftDetails & " ) a where " & ReportManagement.DatewiseFilterExpressionwithFromDateAndTodate(FilterExpression, FromDate, ToDate)
                 GlobalDataSet.Tables.Add("EmployeeShift")
                 MyTableFill(objOleCommand, GlobalDataSet.Tables("EmployeeShift"), objOLEAttConnection)
 
-                objOleCommand.CommandText = "Select DepartmentId,ShiftId,FromDate,ToDate,CompanyId from CompanyDepartmentShifts where " & DatewiseFilterExpressionwithFromDateAndTodate("DepartmentId>0", FromDate, ToDate)
+                objOleCommand.CommandText = "Select DepartmentId,ShiftId,FromDate,ToDate,CompanyId from CompanyDepartmentShifts where " & ReportManagement.DatewiseFilterExpressionwithFromDateAndTodate("DepartmentId>0", FromDate, ToDate)
                 GlobalDataSet.Tables.Add("Departmentshift")
                 MyTableFill(objOleCommand, GlobalDataSet.Tables("Departmentshift"), objOLEAttConnection)
 
