@@ -48,7 +48,7 @@ Namespace Manage
 
             ObjAttendanceLog.MarkAsAbsentForContiousdays = ObjCategory.MarkAsAbsentForLate
             ' The previous day absent flag is only cleared here, never set.
-            If Not ObjCategory.MarkWOandHAsPreDayAbsent Then
+            If Not CBool(ObjCategory.MarkWOandHAsPreDayAbsent) Then
                 ObjAttendanceLog.IsPreDayMarkAsAbsent = False
             End If
             ' Continuous late days and absent day type are copied only when marking absent for

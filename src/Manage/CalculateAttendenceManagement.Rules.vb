@@ -120,17 +120,16 @@ Namespace Manage
                 End If
             End If
 
-            ' Approved leave covering the day; a half-day leave counts 0.5.
+            ' Approved leave covering the day, for its duration (a whole day unless stored).
             For Each drLeave As DataRow In LocalDataset.Tables("LeaveEntriesDetails").Rows
                 If Not IsDBNull(drLeave("IsApproved")) AndAlso CBool(drLeave("IsApproved")) Then
                     objAttendanceLog.IsOnLeave = 1
                     objAttendanceLog.LeaveTypeId = CInt(drLeave("LeaveTypeId"))
                     objAttendanceLog.LeaveType = Convert.ToString(drLeave("LeaveTypeSName"))
                     objAttendanceLog.LeaveRemarks = Convert.ToString(drLeave("Remarks"))
-                    If Convert.ToString(drLeave("LeaveStatus")).ToLower.Contains("half") Then
-                        objAttendanceLog.LeaveDuration = 0.5
-                    Else
-                        objAttendanceLog.LeaveDuration = 1
+                    objAttendanceLog.LeaveDuration = 1
+                    If Not IsDBNull(drLeave("LeaveDuration")) AndAlso CDbl(drLeave("LeaveDuration")) > 0 Then
+                        objAttendanceLog.LeaveDuration = CDbl(drLeave("LeaveDuration"))
                     End If
                     Exit For
                 End If

@@ -4,7 +4,9 @@ Namespace Data.Common
 
         ' Views: organisation, leave (issue 6)
         Public Shared vw_CompanyDepartmentShifts As String = "" ' PLACEHOLDER
-        Public Shared vw_LeaveEntries As String = "" ' PLACEHOLDER
+        Public Shared vw_LeaveEntries As String = "SELECT LeaveEntries.LeaveEntryId, LeaveEntries.LeaveTypeId, LeaveEntries.EmployeeId, LeaveEntries.FromDate, LeaveEntries.ToDate, LeaveEntries.LeaveDuration, LeaveEntries.LeaveStatus, LeaveEntries.IsApproved, LeaveEntries.ApprovedBy, LeaveEntries.Remarks, LeaveEntries.LastModifiedBy, LeaveEntries.CreatedDate, LeaveEntries.LastModifiedDate, LeaveTypes.LeaveTypeFName, LeaveTypes.LeaveTypeSName, LeaveTypes.MarkedAs, LeaveTypes.ConsiderWeeklyOff, LeaveTypes.ConsiderHoliday, " & _
+            "Employees.EmployeeName, Employees.EmployeeCode, Employees.StringCode, Employees.NumericCode, Employees.CompanyId, Employees.DepartmentId, Employees.CategoryId, Employees.RecordStatus " & _
+            "FROM (LeaveEntries INNER JOIN LeaveTypes ON LeaveEntries.LeaveTypeId = LeaveTypes.LeaveTypeId) INNER JOIN Employees ON LeaveEntries.EmployeeId = Employees.EmployeeId"
         ' End of views: organisation, leave (issue 6)
 
         ' Views: shifts (issue 7)
@@ -14,7 +16,24 @@ Namespace Data.Common
         ' End of views: shifts (issue 7)
 
         ' Views: employees (issue 8)
-        Public Shared vw_EmployeeAndCategoryDetails As String = "" ' PLACEHOLDER
+        Public Shared vw_EmployeeAndCategoryDetails As String = "SELECT Employees.*, Categories.CategoryFName, Categories.CategorySName, " & _
+            "Categories.OTFormula, Categories.MinOT, Categories.MaxOT, Categories.GraceTime, " & _
+            "Categories.EarlyGoingGraceTime, Categories.ConsiderFirstLastPunch, " & _
+            "Categories.ConsiderEarlyPunch, Categories.ConsiderLatePunch, " & _
+            "Categories.SundayWeeklyOff, Categories.SaturdayWeeklyOff, " & _
+            "Categories.WhichSaturday, Categories.CalculateHalfDay, Categories.HalfDayMins, " & _
+            "Categories.CalculateAbsentDay, Categories.AbsentDayMins, " & _
+            "Categories.PCalculateHalfDay, Categories.PHalfDayMins, " & _
+            "Categories.PCalculateAbsentDay, Categories.PAbsentDayMins, " & _
+            "Categories.DeductBreakHours, Categories.TransferHPintoCompOff, " & _
+            "Categories.TransferWOPintoCompOff, Categories.ForMissedPunch, " & _
+            "Categories.WeeklyOff1, Categories.WeeklyOff2, Categories.MarkWOandHAsAbsent, " & _
+            "Categories.MarkAsAbsentForLate, Categories.ContiousLateDay, " & _
+            "Categories.AbsentDayType, Categories.MarkWOandHAsPreDayAbsent, " & _
+            "Categories.MarkWOandHAsBothDayAbsent, Categories.MarkHalfDayForLate, " & _
+            "Categories.MarkHalfDayForEarlyGoing, Categories.HalfDayLateByMins, " & _
+            "Categories.HalfDayEarlyGoingMins FROM Employees INNER JOIN Categories ON " & _
+            "Employees.CategoryId = Categories.CategoryId"
         Public Shared vw_EmployeePayDetails As String = "" ' PLACEHOLDER
         ' End of views: employees (issue 8)
 
@@ -25,14 +44,14 @@ Namespace Data.Common
         ' End of views: devices and punches (issue 9)
 
         ' Views: attendance (issue 12)
-        Public Shared vw_LogRecords As String = "" ' PLACEHOLDER
-        Public Shared vw_AttendanceUpdatedLogs As String = "" ' PLACEHOLDER
-        Public Shared vw_AttendanceLogs As String = "" ' PLACEHOLDER
-        Public Shared vw_SpecialEntries As String = "" ' PLACEHOLDER
+        Public Shared vw_LogRecords As String = "SELECT DeviceLogs.*, Devices.DeviceFName, Devices.DeviceSName, Devices.DeviceType, Devices.SerialNumber FROM DeviceLogs INNER JOIN Devices ON DeviceLogs.DeviceId = Devices.DeviceId"
+        Public Shared vw_AttendanceUpdatedLogs As String = "SELECT AttendanceLogUpdateDetails.*, Employees.EmployeeCode, Employees.EmployeeName, Employees.EmployeeCodeInDevice, Employees.StringCode, Employees.NumericCode, Employees.CompanyId, Employees.DepartmentId, Employees.CategoryId, Employees.Designation, Employees.EmployementType, Employees.Location, Employees.Grade, Employees.Team, Employees.RecordStatus, Employees.Status FROM AttendanceLogUpdateDetails INNER JOIN Employees ON AttendanceLogUpdateDetails.EmployeeId = Employees.EmployeeId"
+        Public Shared vw_AttendanceLogs As String = "SELECT AttendanceLogs.*, Employees.EmployeeCode, Employees.EmployeeName, Employees.EmployeeCodeInDevice, Employees.StringCode, Employees.NumericCode, Employees.CompanyId, Employees.DepartmentId, Employees.CategoryId, Employees.Designation, Employees.EmployementType, Employees.Location, Employees.Grade, Employees.Team, Employees.RecordStatus, Employees.DOB, Employees.Gender, Employees.ContactNo, Employees.PermanentAddress, Employees.Status AS EmployeeStatus, Companies.CompanyFName, Companies.CompanySName, Companies.CompanyAddress, Companies.CompanyIsVisible, Companies.Logo, Departments.DepartmentFName, Departments.DepartmentSName, Categories.CategoryFName, Categories.CategorySName, Shifts.ShiftFName, Shifts.ShiftSName, Shifts.BeginTime, Shifts.EndTime, Shifts.Break1BeginTime, Shifts.Break1EndTime, Shifts.Break2BeginTime, Shifts.Break2EndTime, Shifts.ShiftDuration, Shifts.Break1Duration, Shifts.Break2Duration, Shifts.IsPartialDayApplicable, Shifts.PartialDay, Shifts.PartialDayBeginTime, Shifts.PartialDayEndTime FROM ((((AttendanceLogs INNER JOIN Employees ON AttendanceLogs.EmployeeId = Employees.EmployeeId) INNER JOIN Companies ON Employees.CompanyId = Companies.CompanyId) LEFT JOIN Departments ON Employees.DepartmentId = Departments.DepartmentId) LEFT JOIN Categories ON Employees.CategoryId = Categories.CategoryId) LEFT JOIN Shifts ON AttendanceLogs.ShiftId = Shifts.ShiftId"
+        Public Shared vw_SpecialEntries As String = "SELECT SpecialEntries.*, Employees.EmployeeCode, Employees.EmployeeName, Employees.EmployeeCodeInDevice, Employees.StringCode, Employees.NumericCode, Employees.CompanyId, Employees.DepartmentId, Employees.CategoryId, Employees.Designation, Employees.EmployementType, Employees.Location, Employees.Grade, Employees.Team, Employees.RecordStatus, Employees.Status AS EmployeeStatus FROM SpecialEntries INNER JOIN Employees ON SpecialEntries.EmployeeId = Employees.EmployeeId"
         ' End of views: attendance (issue 12)
 
         ' Views: reports (issue 13)
-        Public Shared vw_VehicleLogs As String = "" ' PLACEHOLDER
+        Public Shared vw_VehicleLogs As String = "select * from (SELECT VehicleLogs.*, Vehicles.VehicleNumber, Vehicles.VehicleBrand, Vehicles.VehicleModel, Vehicles.VehicleEdition, Vehicles.VehicleOwnerName, Vehicles.VehicleOwnerPhoneNumber, Vehicles.VehicleType, Employees.EmployeeCode, Employees.EmployeeName, Employees.CompanyId, Employees.DepartmentId FROM (VehicleLogs INNER JOIN Vehicles ON VehicleLogs.VehicleId = Vehicles.VehicleId) LEFT JOIN Employees ON VehicleLogs.ConcernPerson = Employees.EmployeeId) a"
         ' End of views: reports (issue 13)
 
         ' Views: access control (issue 15)
