@@ -382,6 +382,85 @@ CREATE TABLE CompanyDepartmentShifts (
 
 -- Area: reports and other database (issue 13)
 
+CREATE TABLE Devices (
+    DeviceId COUNTER PRIMARY KEY,
+    DeviceFName TEXT(255),
+    DeviceSName TEXT(50),
+    SerialNumber TEXT(255),
+    DeviceDirection TEXT(50),
+    ConnectionType TEXT(50),
+    IpAddress TEXT(50),
+    BaudRate TEXT(50),
+    ComPort TEXT(50),
+    CommKey TEXT(50),
+    TransactionStamp TEXT(50),
+    OpStamp TEXT(50),
+    LastPing TEXT(50),
+    DeviceType TEXT(50),
+    DownLoadType INTEGER,
+    TimeZone TEXT(50),
+    DeviceLocation TEXT(50),
+    TimeOut TEXT(50),
+    C5 TEXT(255),
+    C6 TEXT(255),
+    C7 TEXT(255),
+    FaceDeviceType TEXT(50)
+);
+
+CREATE TABLE EmployeesBio (
+    EmployeeBioId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    BioType TEXT(50),
+    BioVersion TEXT(50),
+    BioId INTEGER,
+    Bio MEMO
+);
+
+CREATE TABLE CustomOTReportSettings (
+    CustomOTReportSettingId COUNTER PRIMARY KEY,
+    WorkDurationTransactionCode TEXT(50),
+    NormalOTTransactionCode TEXT(50),
+    HolidayOTTransactionCode TEXT(50),
+    WeeklyOffOTTransactionCode TEXT(50),
+    NormalOTMultiplyBy TEXT(50),
+    WeekOffOTMultiplyBy TEXT(50),
+    HolidayOTMultiplyBy TEXT(50)
+);
+
+CREATE TABLE ReportCustom (
+    ReportCustomId COUNTER PRIMARY KEY,
+    ReportName TEXT(255),
+    ReportFieldDisplayName TEXT(255),
+    ReportFieldValueName TEXT(255),
+    FieldOrder INTEGER
+);
+
+CREATE TABLE Vehicles (
+    VehicleId COUNTER PRIMARY KEY,
+    VehicleNumber TEXT(255),
+    VehicleBrand TEXT(255),
+    VehicleModel TEXT(255),
+    VehicleEdition TEXT(255),
+    VehicleOwnerName TEXT(255),
+    VehicleOwnerPhoneNumber TEXT(255),
+    VehicleType TEXT(255),
+    RecordStatus INTEGER DEFAULT 1
+);
+
+CREATE TABLE VehicleLogs (
+    VehicleLogId COUNTER PRIMARY KEY,
+    VehicleId INTEGER,
+    ConcernPerson INTEGER,
+    PurposeOfEntry TEXT(255),
+    VehicleInTime DATETIME,
+    VehicleOutTime DATETIME,
+    GateNumber TEXT(255),
+    MaterialCarriedInside MEMO,
+    Status TEXT(255),
+    BadgeValidity TEXT(255),
+    BadgeRemarks MEMO
+);
+
 -- End of area: reports and other database (issue 13)
 
 -- Area: mail, SMS, device status (issue 14)

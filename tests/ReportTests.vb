@@ -1,0 +1,116 @@
+Imports eTimeTrackLiteLibrary.Data.Master
+
+' J23: reports; J36: import from another database.
+Public Class ReportTests
+    <Fact>
+    Public Sub ReportsReturnTheCalculatedAndStoredRows()
+        NewDatabase()
+        Dim intFirst As Integer = AttendanceTests.NewEmployeeWithPunches("101")
+        Dim intSecond As Integer = AttendanceTests.NewEmployeeWithPunches("102")
+        AttendanceTests.Calculate(intFirst)
+        AttendanceTests.Calculate(intSecond)
+        Dim objError As New ErrorObj
+        Dim strWeek As String = "AttendanceDate >= #2024-03-04# and AttendanceDate <= #2024-03-10#"
+
+        Dim ds As DataSet = Nothing
+        ReportManagement.LoadReportData(strWeek & " and EmployeeId=" & intFirst, objError, ds)
+        Assert.Equal("", objError.Message)
+        Assert.Equal(7, ds.Tables(0).Rows.Count)
+        Assert.True(ds.Tables(0).Rows.Cast(Of DataRow).All(Function(r) CInt(r("EmployeeId")) = intFirst AndAlso CStr(r("CompanySName")) = "Acme"))
+        ReportManagement.LoadReportDataForMatrix(strWeek & " and EmployeeId in (" & intFirst & "," & intSecond & ")", objError, ds)
+        Assert.Equal(14, ds.Tables(0).Rows.Count)
+        ReportManagement.LoadReportDataForYearlySummary(strWeek & " and EmployeeId=" & intSecond, objError, ds)
+        Assert.Equal(7, ds.Tables(0).Rows.Count)
+        ReportManagement.LoadReportData("AttendanceDate >= #2023-03-04# and AttendanceDate <= #2023-03-10#", objError, ds)
+        Assert.Equal(0, ds.Tables(0).Rows.Count)
+        Assert.Equal("", objError.Message)
+
+        ' Manual entries read the monthly punch tables; a punch is found again by user and time.
+        ds = New DataSet
+        ReportManagement.GetManualEntryDetailsWithFilterExperession("UserId='101'", objError, ds, "2024-03-04", "2024-03-10")
+        Assert.Equal(6, ds.Tables(0).Rows.Count)
+        Assert.NotNull(ReportManagement.GetDuplicateLogDetail("2024-03-05 09:40:00", ds.Tables(0), "101"))
+
+        ' Leave and outdoor lists.
+        Execute("insert into LeaveTypes (LeaveTypeFName, LeaveTypeSName) values ('Casual Leave', 'CL')")
+        Execute("insert into LeaveEntries (LeaveTypeId, EmployeeId, FromDate, ToDate, LeaveDuration, LeaveStatus, IsApproved, Remarks) values (1, " & intFirst & ", '2024-03-06', '2024-03-06', 1, 'Approved', -1, 'Family')")
+        Execute("insert into SpecialEntries (EmployeeId, FromDate, ToDate, SpecialType, Duration, BeginTime, EndTime, IsApproved, Remarks) values (" & intSecond & ", '2024-03-09', '2024-03-09', 'OD', '480', '09:00', '17:00', -1, 'Site visit')")
+        ds = New DataSet
+        ReportManagement.GetLeaveEntryDetailsWithFilterExperession(" EmployeeId=" & intFirst, objError, ds)
+        Assert.Equal("CL", ds.Tables(0).Rows(0)("LeaveTypeSName"))
+        ds = New DataSet
+        ReportManagement.GetOutDoorEntryDetailsWithFilterExperession("EmployeeId=" & intSecond, objError, ds)
+        Assert.Equal("Site visit", ds.Tables(0).Rows(0)("SpecialEntriesRemarks"))
+        Assert.Equal("", objError.Message)
+
+        ' Recalculated, the leave and outdoor entries show on their days.
+        AttendanceTests.Calculate(intFirst)
+        AttendanceTests.Calculate(intSecond)
+        Assert.Equal("CL", Query("select StatusCode from AttendanceLogs where EmployeeId=" & intFirst & " and AttendanceDate=#2024-03-06#").Rows(0)(0))
+        Assert.Equal("P(OD)", Query("select StatusCode from AttendanceLogs where EmployeeId=" & intSecond & " and AttendanceDate=#2024-03-09#").Rows(0)(0))
+
+        ' Vehicle logs and custom OT settings.
+        Execute("insert into Vehicles (VehicleNumber, VehicleType) values ('KA01', 'Truck')")
+        Execute("insert into VehicleLogs (VehicleId, ConcernPerson, PurposeOfEntry, VehicleInTime, VehicleOutTime) values (1, " & intFirst & ", 'Delivery', '2024-03-05 10:00:00', '2024-03-05 11:00:00')")
+        ReportManagement.LoadReportDataForVehicleLogs("VehicleNumber='KA01'", objError, ds)
+        Assert.Equal("Asha 101", ds.Tables(0).Rows(0)("EmployeeName"))
+        ReportManagement.UpdateCustomOTSettings("WD", "NOT", "HOT", "WOT", "1.5", "2", "2", objError)
+        ReportManagement.UpdateCustomOTSettings("WD", "NOT", "HOT", "WOT", "1.25", "2", "2", objError)
+        ReportManagement.GetCustomOTSettings(objError, ds)
+        Assert.Equal(1, ds.Tables(0).Rows.Count)
+        Assert.Equal("1.25", ds.Tables(0).Rows(0)("NormalOTMultiplyBy"))
+        Assert.Equal("", objError.Message)
+    End Sub
+
+    <Fact>
+    Public Sub ImportsFromAnotherDatabase()
+        Dim strOther As String = NewDatabase()
+        Execute("insert into Companies (CompanyFName, CompanySName) values ('Acme Limited', 'Acme')")
+        Execute("insert into Companies (CompanyFName, CompanySName) values ('Globex Limited', 'Globex')")
+        Execute("insert into Departments (DepartmentFName, DepartmentSName) values ('Stores', 'ST')")
+        Execute("insert into Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, DeviceType) values ('Gate', 'G1', 'SN1', 'in', 'Attendance')")
+        Execute("insert into Employees (EmployeeName, EmployeeCode, EmployeeCodeInDevice, CompanyId, Status) values ('Ravi', 'E7', '7', 1, 'Working')")
+        Execute("insert into EmployeesBio (EmployeeId, BioType, BioVersion, BioId, Bio) values (1, 'Fingerprint', '10', 0, 'TPL')")
+        Dim objError As New ErrorObj
+        DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 1, .DeviceEmpCode = "7", .LogDateInString = "2024-03-05 09:00:00", .DownloadDate = "2024-03-05 09:00:00"}, objError)
+        DatabaseConnection.UnloadDB(True)
+
+        NewDatabase()
+        Execute("insert into Companies (CompanyFName, CompanySName) values ('Acme Limited', 'Acme')")
+        Execute("insert into Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, DeviceType) values ('Gate', 'G1', 'SN1', 'in', 'Attendance')")
+        Execute("insert into Employees (EmployeeName, EmployeeCode, EmployeeCodeInDevice, CompanyId, Status) values ('Ravi', 'E7', '7', 1, 'Working')")
+        Dim strConnection As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strOther
+
+        Dim dv As DataView = Nothing, dvBio As DataView = Nothing
+        OtherDBManagement.ImportCompaniesFromOtherDB(strConnection, dv, objError)
+        Assert.Equal(2, dv.Count)
+        Dim blnExists As Boolean
+        OtherDBManagement.CheckCompanyExists(CStr(dv(0)("CompanyFName")), blnExists)
+        Assert.True(blnExists)
+        OtherDBManagement.CheckCompanyExists(CStr(dv(1)("CompanyFName")), blnExists)
+        Assert.False(blnExists)
+        OtherDBManagement.ImportDepartmentsFromOtherDB(strConnection, dv, objError)
+        OtherDBManagement.CheckDepartmentExists(CStr(dv(0)("DepartmentFName")), blnExists)
+        Assert.False(blnExists)
+        OtherDBManagement.ImportEmployeesFromOtherDB(strConnection, dv, dvBio, objError)
+        Assert.Equal("Ravi", dv(0)("EmployeeName"))
+        Assert.Equal("TPL", dvBio(0)("Bio"))
+        OtherDBManagement.GetDeviceLogsOtherDB(strConnection, dv, "DeviceLogs_3_2024", objError)
+        Assert.Equal("7", dv(0)("UserId"))
+        Assert.Equal("", objError.Message)
+
+        ' A device of the other database whose names are taken here is stored under new names.
+        OtherDBManagement.ImportDevicesFromOtherDB(strConnection, dv, objError)
+        OtherDBManagement.CheckDeviceExists(CStr(dv(0)("DeviceFName")), blnExists)
+        Assert.True(blnExists)
+        Dim objDevice As New Device With {.DeviceFName = CStr(dv(0)("DeviceFName")), .DeviceSName = CStr(dv(0)("DeviceSName")), .SerialNumber = CStr(dv(0)("SerialNumber")), .DeviceDirection = "in", .ConnectionType = "USB", .CommKey = "0", .DeviceType = "Attendance"}
+        Dim intDeviceId As Integer
+        OtherDBManagement.AddDeviceOtherDB(intDeviceId, objDevice, objError)
+        Assert.Equal("", objError.Message)
+        Assert.Equal("GateTest11", Query("select DeviceFName from Devices where DeviceId=" & intDeviceId).Rows(0)(0))
+
+        OtherDBManagement.SaveEmployeeBioOtherDB(1, "1234", "", 0, New ArrayList From {"TPL"}, "", New ArrayList From {"10"}, "", objError)
+        Assert.Equal("1234", Query("select EmployeeDevicePassword from Employees where EmployeeId=1").Rows(0)(0))
+        Assert.Equal("TPL", Query("select Bio from EmployeesBio where EmployeeId=1").Rows(0)(0))
+    End Sub
+End Class
