@@ -9,7 +9,12 @@ CREATE TABLE MasterSettings (
     LastBackUpDate DATETIME,
     AttendanceYearStartMonth TEXT(50) DEFAULT '1',
     AttendanceYearStartDate TEXT(50) DEFAULT '1',
-    ExtraHourShiftExpires TEXT(50) DEFAULT '30'
+    ExtraHourShiftExpires TEXT(50) DEFAULT '30',
+    IsFixedShift INTEGER DEFAULT 1,
+    ShiftBeginTime TEXT(10) DEFAULT '09:00',
+    ShiftEndTime TEXT(10) DEFAULT '18:00',
+    PunchBeginDuration INTEGER DEFAULT 240,
+    MinDiffBetweenTwoPunch INTEGER DEFAULT 5
 );
 
 INSERT INTO MasterSettings (MasterSettingsId) VALUES (1);
@@ -87,7 +92,7 @@ CREATE TABLE Employees (
     EmployeeName TEXT(255),
     EmployeeCode TEXT(50),
     StringCode TEXT(50),
-    NumericCode INTEGER,
+    NumericCode INTEGER DEFAULT 0,
     Gender TEXT(50),
     DepartmentId INTEGER,
     CategoryId INTEGER,
@@ -248,7 +253,28 @@ CREATE TABLE Devices (
     DeviceId COUNTER PRIMARY KEY,
     AttPhotoStamp TEXT(255),
     DeviceActivationCode TEXT(50),
-    FaceDeviceType TEXT(255)
+    FaceDeviceType TEXT(255),
+    DeviceFName TEXT(255),
+    DeviceSName TEXT(50),
+    SerialNumber TEXT(255),
+    DeviceDirection TEXT(50),
+    DeviceType TEXT(50),
+    LastLogDownloadDate TEXT(50),
+    ConnectionType TEXT(50),
+    IpAddress TEXT(50),
+    BaudRate TEXT(50),
+    ComPort TEXT(50),
+    CommKey TEXT(50),
+    TransactionStamp TEXT(50),
+    OpStamp TEXT(50),
+    LastPing TEXT(50),
+    DownLoadType INTEGER,
+    TimeZone TEXT(50),
+    DeviceLocation TEXT(50),
+    TimeOut TEXT(50),
+    C5 TEXT(255),
+    C6 TEXT(255),
+    C7 TEXT(255)
 );
 
 CREATE TABLE DeviceLogs (
@@ -260,12 +286,64 @@ CREATE TABLE DeviceLogs (
     Latitude TEXT(255),
     BodyTemperature DOUBLE DEFAULT 0,
     IsMaskOn INTEGER DEFAULT 0,
-    LocationAddress MEMO
+    LocationAddress MEMO,
+    DownloadDate DATETIME,
+    DeviceId INTEGER,
+    UserId TEXT(50),
+    LogDate DATETIME,
+    Direction TEXT(100),
+    AttDirection TEXT(255),
+    C1 TEXT(255),
+    C2 TEXT(255),
+    C3 TEXT(255),
+    C4 TEXT(255),
+    C5 TEXT(255),
+    C6 TEXT(255),
+    C7 TEXT(255),
+    WorkCode TEXT(100),
+    UpdateFlag INTEGER,
+    CreatedDate DATETIME,
+    LastModifiedDate DATETIME
 );
 
 CREATE TABLE AttendanceLogs (
     AttendanceLogId COUNTER PRIMARY KEY,
-    EarlyComingBy INTEGER
+    EarlyComingBy INTEGER DEFAULT 0,
+    AttendanceDate DATETIME,
+    EmployeeId INTEGER,
+    InTime DATETIME,
+    InDeviceId TEXT(50),
+    OutTime DATETIME,
+    OutDeviceId TEXT(50),
+    Duration INTEGER DEFAULT 0,
+    LateBy INTEGER DEFAULT 0,
+    EarlyBy INTEGER DEFAULT 0,
+    IsOnLeave INTEGER DEFAULT 0,
+    LeaveTypeId INTEGER DEFAULT 0,
+    LeaveType TEXT(50),
+    LeaveDuration DOUBLE DEFAULT 0,
+    LeaveRemarks MEMO,
+    PunchRecords MEMO,
+    ShiftId INTEGER,
+    Status TEXT(255),
+    StatusCode TEXT(50),
+    P1Status TEXT(50),
+    P2Status TEXT(50),
+    P3Status TEXT(50),
+    IsonSpecialOff INTEGER DEFAULT 0,
+    SpecialOffType TEXT(50),
+    SpecialOffRemark MEMO,
+    SpecialOffDuration INTEGER DEFAULT 0,
+    OverTime INTEGER DEFAULT 0,
+    OverTimeE INTEGER DEFAULT -1,
+    Holiday INTEGER DEFAULT 0,
+    WeeklyOff INTEGER DEFAULT 0,
+    Absent DOUBLE DEFAULT 0,
+    Present DOUBLE DEFAULT 0,
+    MissedOutPunch INTEGER DEFAULT 0,
+    Remarks MEMO,
+    LossOfHours INTEGER DEFAULT 0,
+    CONSTRAINT AttendanceLogs_EmployeeDate UNIQUE (EmployeeId, AttendanceDate)
 );
 
 CREATE TABLE Shifts (
@@ -275,8 +353,8 @@ CREATE TABLE Shifts (
     ShiftSName TEXT(50),
     BeginTime TEXT(50),
     EndTime TEXT(50),
-    Break1 YESNO,
-    Break2 YESNO,
+    Break1 YESNO DEFAULT 0,
+    Break2 YESNO DEFAULT 0,
     Break1BeginTime TEXT(50),
     Break1EndTime TEXT(50),
     Break2BeginTime TEXT(50),
@@ -287,9 +365,9 @@ CREATE TABLE Shifts (
     Break2Duration INTEGER DEFAULT 0,
     PunchBeginDuration INTEGER DEFAULT 0,
     PunchEndDuration INTEGER DEFAULT 0,
-    IsGraceTimeApplicable YESNO,
-    GraceTime TEXT(255),
-    IsPartialDayApplicable YESNO,
+    IsGraceTimeApplicable YESNO DEFAULT 0,
+    GraceTime INTEGER DEFAULT 0,
+    IsPartialDayApplicable YESNO DEFAULT 0,
     PartialDay TEXT(255),
     PartialDayBeginTime TEXT(255),
     PartialDayEndTime TEXT(255),
@@ -347,10 +425,10 @@ CREATE TABLE Categories (
     CategoryFName TEXT(255),
     CategorySName TEXT(50),
     OTFormula TEXT(255),
-    MinOT TEXT(255),
-    MaxOT TEXT(255),
-    GraceTime TEXT(255),
-    EarlyGoingGraceTime TEXT(255),
+    MinOT INTEGER DEFAULT 0,
+    MaxOT INTEGER DEFAULT 0,
+    GraceTime INTEGER DEFAULT 0,
+    EarlyGoingGraceTime INTEGER DEFAULT 0,
     ConsiderFirstLastPunch YESNO,
     ConsiderEarlyPunch YESNO,
     ConsiderLatePunch YESNO,
@@ -358,13 +436,13 @@ CREATE TABLE Categories (
     SaturdayWeeklyOff YESNO,
     WhichSaturday TEXT(255),
     CalculateHalfDay YESNO,
-    HalfDayMins TEXT(255),
+    HalfDayMins INTEGER DEFAULT 0,
     CalculateAbsentDay YESNO,
-    AbsentDayMins TEXT(255),
+    AbsentDayMins INTEGER DEFAULT 0,
     PCalculateHalfDay YESNO,
-    PHalfDayMins TEXT(255),
+    PHalfDayMins INTEGER DEFAULT 0,
     PCalculateAbsentDay YESNO,
-    PAbsentDayMins TEXT(255),
+    PAbsentDayMins INTEGER DEFAULT 0,
     DeductBreakHours YESNO,
     TransferHPintoCompOff YESNO,
     TransferWOPintoCompOff YESNO,
@@ -373,14 +451,14 @@ CREATE TABLE Categories (
     WeeklyOff2 TEXT(255),
     MarkWOandHAsAbsent YESNO,
     MarkAsAbsentForLate YESNO,
-    ContiousLateDay INTEGER,
+    ContiousLateDay INTEGER DEFAULT 0,
     AbsentDayType TEXT(255),
     MarkWOandHAsPreDayAbsent YESNO,
     MarkWOandHAsBothDayAbsent INTEGER,
     MarkHalfDayForLate YESNO,
     MarkHalfDayForEarlyGoing YESNO,
-    HalfDayLateByMins TEXT(25),
-    HalfDayEarlyGoingMins TEXT(25),
+    HalfDayLateByMins INTEGER DEFAULT 0,
+    HalfDayEarlyGoingMins INTEGER DEFAULT 0,
     RecordStatus INTEGER DEFAULT 1
 );
 
@@ -542,9 +620,87 @@ CREATE TABLE EmployeePayDetails (
 
 -- Area: attendance (issue 12)
 
+
+CREATE TABLE SpecialEntries (
+    SpecialEntryId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    FromDate DATETIME,
+    ToDate DATETIME,
+    SpecialType TEXT(50),
+    SpecialEntryStatus TEXT(50),
+    Duration TEXT(50),
+    BeginTime TEXT(10),
+    EndTime TEXT(10),
+    BeginTime2 TEXT(10),
+    EndTime2 TEXT(10),
+    Remarks MEMO,
+    IsApproved INTEGER DEFAULT 0,
+    ApprovedBy TEXT(50)
+);
+
+CREATE TABLE AttendanceLogUpdateDetails (
+    AttendanceLogUpdateDetailId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    AttendanceDate DATETIME,
+    AttendanceRemarks MEMO,
+    AttendanceOverTime TEXT(50),
+    OTPreserved TEXT(50)
+);
+
+CREATE TABLE EmpShiftFromRosters (
+    EmpShiftFromRosterId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    ShiftId INTEGER,
+    ShiftDate DATETIME,
+    ShiftRosterId INTEGER
+);
+
 -- End of area: attendance (issue 12)
 
 -- Area: reports and other database (issue 13)
+
+CREATE TABLE EmployeesBio (
+    EmployeeBioId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    BioType TEXT(50),
+    BioVersion TEXT(50),
+    BioId INTEGER,
+    Bio MEMO
+);
+
+CREATE TABLE ReportCustom (
+    ReportCustomId COUNTER PRIMARY KEY,
+    ReportName TEXT(255),
+    ReportFieldDisplayName TEXT(255),
+    ReportFieldValueName TEXT(255),
+    FieldOrder INTEGER
+);
+
+CREATE TABLE Vehicles (
+    VehicleId COUNTER PRIMARY KEY,
+    VehicleNumber TEXT(255),
+    VehicleBrand TEXT(255),
+    VehicleModel TEXT(255),
+    VehicleEdition TEXT(255),
+    VehicleOwnerName TEXT(255),
+    VehicleOwnerPhoneNumber TEXT(255),
+    VehicleType TEXT(255),
+    RecordStatus INTEGER DEFAULT 1
+);
+
+CREATE TABLE VehicleLogs (
+    VehicleLogId COUNTER PRIMARY KEY,
+    VehicleId INTEGER,
+    ConcernPerson INTEGER,
+    PurposeOfEntry TEXT(255),
+    VehicleInTime DATETIME,
+    VehicleOutTime DATETIME,
+    GateNumber TEXT(255),
+    MaterialCarriedInside MEMO,
+    Status TEXT(255),
+    BadgeValidity TEXT(255),
+    BadgeRemarks MEMO
+);
 
 -- End of area: reports and other database (issue 13)
 

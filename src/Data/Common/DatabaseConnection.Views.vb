@@ -59,14 +59,14 @@ Namespace Data.Common
         ' End of views: devices and punches (issue 9)
 
         ' Views: attendance (issue 12)
-        Public Shared vw_LogRecords As String = "" ' PLACEHOLDER
-        Public Shared vw_AttendanceUpdatedLogs As String = "" ' PLACEHOLDER
-        Public Shared vw_AttendanceLogs As String = "" ' PLACEHOLDER
-        Public Shared vw_SpecialEntries As String = "" ' PLACEHOLDER
+        Public Shared vw_LogRecords As String = "SELECT DeviceLogs.*, Devices.DeviceFName, Devices.DeviceSName, Devices.DeviceType, Devices.SerialNumber FROM DeviceLogs INNER JOIN Devices ON DeviceLogs.DeviceId = Devices.DeviceId"
+        Public Shared vw_AttendanceUpdatedLogs As String = "SELECT AttendanceLogUpdateDetails.*, Employees.EmployeeCode, Employees.EmployeeName, Employees.EmployeeCodeInDevice, Employees.StringCode, Employees.NumericCode, Employees.CompanyId, Employees.DepartmentId, Employees.CategoryId, Employees.Designation, Employees.EmployementType, Employees.Location, Employees.Grade, Employees.Team, Employees.RecordStatus, Employees.Status FROM AttendanceLogUpdateDetails INNER JOIN Employees ON AttendanceLogUpdateDetails.EmployeeId = Employees.EmployeeId"
+        Public Shared vw_AttendanceLogs As String = "SELECT AttendanceLogs.*, Employees.EmployeeCode, Employees.EmployeeName, Employees.EmployeeCodeInDevice, Employees.StringCode, Employees.NumericCode, Employees.CompanyId, Employees.DepartmentId, Employees.CategoryId, Employees.Designation, Employees.EmployementType, Employees.Location, Employees.Grade, Employees.Team, Employees.RecordStatus, Employees.DOB, Employees.Gender, Employees.ContactNo, Employees.PermanentAddress, Employees.Status AS EmployeeStatus, Companies.CompanyFName, Companies.CompanySName, Companies.CompanyAddress, Companies.CompanyIsVisible, Companies.Logo, Departments.DepartmentFName, Departments.DepartmentSName, Categories.CategoryFName, Categories.CategorySName, Shifts.ShiftFName, Shifts.ShiftSName, Shifts.BeginTime, Shifts.EndTime, Shifts.Break1BeginTime, Shifts.Break1EndTime, Shifts.Break2BeginTime, Shifts.Break2EndTime, Shifts.ShiftDuration, Shifts.Break1Duration, Shifts.Break2Duration, Shifts.IsPartialDayApplicable, Shifts.PartialDay, Shifts.PartialDayBeginTime, Shifts.PartialDayEndTime FROM ((((AttendanceLogs INNER JOIN Employees ON AttendanceLogs.EmployeeId = Employees.EmployeeId) INNER JOIN Companies ON Employees.CompanyId = Companies.CompanyId) LEFT JOIN Departments ON Employees.DepartmentId = Departments.DepartmentId) LEFT JOIN Categories ON Employees.CategoryId = Categories.CategoryId) LEFT JOIN Shifts ON AttendanceLogs.ShiftId = Shifts.ShiftId"
+        Public Shared vw_SpecialEntries As String = "SELECT SpecialEntries.*, Employees.EmployeeCode, Employees.EmployeeName, Employees.EmployeeCodeInDevice, Employees.StringCode, Employees.NumericCode, Employees.CompanyId, Employees.DepartmentId, Employees.CategoryId, Employees.Designation, Employees.EmployementType, Employees.Location, Employees.Grade, Employees.Team, Employees.RecordStatus, Employees.Status AS EmployeeStatus FROM SpecialEntries INNER JOIN Employees ON SpecialEntries.EmployeeId = Employees.EmployeeId"
         ' End of views: attendance (issue 12)
 
         ' Views: reports (issue 13)
-        Public Shared vw_VehicleLogs As String = "" ' PLACEHOLDER
+        Public Shared vw_VehicleLogs As String = "select * from (SELECT VehicleLogs.*, Vehicles.VehicleNumber, Vehicles.VehicleBrand, Vehicles.VehicleModel, Vehicles.VehicleEdition, Vehicles.VehicleOwnerName, Vehicles.VehicleOwnerPhoneNumber, Vehicles.VehicleType, Employees.EmployeeCode, Employees.EmployeeName, Employees.CompanyId, Employees.DepartmentId FROM (VehicleLogs INNER JOIN Vehicles ON VehicleLogs.VehicleId = Vehicles.VehicleId) LEFT JOIN Employees ON VehicleLogs.ConcernPerson = Employees.EmployeeId) a"
         ' End of views: reports (issue 13)
 
         ' Views: access control (issue 15)
