@@ -215,16 +215,14 @@ Namespace Manage
             If objController.BuildingLocationId = 0 Then
                 Return "Please Select Building Location."
             End If
-            ' Every controller must carry an address that IsValidIPAddress accepts, whether it is
-            ' TCP/IP or serial.
-            If Not CommonFunctions.IsValidIPAddress(objController.IPAddress) Then
-                Return "Please enter valid  IPAddress."
-            End If
-            ' The port must be present and numeric only for TCP/IP controllers. Serial controllers
-            ' need a serial port number and a baud rate instead.
+            ' The address and port must be present and valid only for TCP/IP controllers. Serial
+            ' controllers need a serial port number and a baud rate instead.
             If objController.IsTCTIP = True Then
                 If objController.IPAddress = "" Then
                     Return "Please enter IPAddress."
+                End If
+                If Not CommonFunctions.IsValidIPAddress(objController.IPAddress) Then
+                    Return "Please enter valid  IPAddress."
                 End If
 
                 If objController.IPPortNo = "" Then
@@ -727,9 +725,9 @@ Namespace Manage
                 setupDB()
 
                 objCommand = New OleDb.OleDbCommand
-                ' Only logs whose own record and controller are both active are listed, newest
-                ' first within each controller.
-                objCommand.CommandText = "SELECT" & TopClause(NoofRecords) & " * FROM ( " & vw_ControllerLogs & " )  a " & " where  ControllerLogsRecordStatus=1 and ControllersRecordStatus=1 order by ControllerName,LogDate  desc "
+                ' Only logs matching the filter whose own record and controller are both active
+                ' are listed, newest first within each controller.
+                objCommand.CommandText = "SELECT" & TopClause(NoofRecords) & " * FROM ( " & vw_ControllerLogs & " )  a " & " where " & FilterExpression & " and ControllerLogsRecordStatus=1 and ControllersRecordStatus=1 order by ControllerName,LogDate  desc "
 
                 objDataset = New DataSet
                 MyFill(objCommand, objDataset)

@@ -169,12 +169,12 @@ Public Class GeofenceManagement
 
     Public Shared Sub GetGeofenceDetailsById(ByRef ObjGeofence As Master.Geofence, ByRef objError As Common.ErrorObj)
         Dim ObjOleDbConnection As OleDb.OleDbConnection = Nothing
+        Dim ObjOleDbCommand As New OleDb.OleDbCommand
         Try
             ' This method uses its own connection and a data reader instead of the shared helpers,
             ' so it closes and disposes them itself in Finally.
             setupDB1(ObjOleDbConnection)
             ObjOleDbConnection.Open()
-            Dim ObjOleDbCommand As New OleDb.OleDbCommand
             ObjOleDbCommand.CommandText = "select * from Geofences where GeofenceId= " & ObjGeofence.GeofenceId & "  "
             ObjOleDbCommand.Connection = ObjOleDbConnection
             Dim ObjOledbDataReader As OleDb.OleDbDataReader = ObjOleDbCommand.ExecuteReader

@@ -36,8 +36,8 @@ Namespace Data.Common
         ' End of views: reports (issue 13)
 
         ' Views: access control (issue 15)
-        Public Shared vw_ControllerLogs As String = "" ' PLACEHOLDER
-        Public Shared vw_AccessCardDevices As String = "" ' PLACEHOLDER
+        Public Shared vw_ControllerLogs As String = "SELECT ControllerLogs.ControllerLogId, ControllerLogs.ControllerId, Controllers.ControllerName, ControllerLogs.DownloadDate, ControllerLogs.LogDate, ControllerLogs.VerifyType, ControllerLogs.InOutState, ControllerLogs.UserId, ControllerLogs.EventType, ControllerLogs.RecordStatus AS ControllerLogsRecordStatus, Controllers.RecordStatus AS ControllersRecordStatus FROM ControllerLogs INNER JOIN Controllers ON ControllerLogs.ControllerId = Controllers.ControllerId"
+        Public Shared vw_AccessCardDevices As String = "SELECT AccessCardDevices.AccessCardDeviceId, AccessCardDevices.AccessCardId, AccessCards.AccessCardNumber, AccessCards.AccessCardName, AccessCards.Description, AccessCardDevices.DeviceId, Devices.DeviceFName, Devices.DeviceSName, Devices.SerialNumber, AccessCardDevices.FromDate, AccessCardDevices.Todate, AccessCardDevices.BeginTime, AccessCardDevices.EndTime, AccessCardDevices.TimeZoneIndex FROM (AccessCardDevices INNER JOIN AccessCards ON AccessCardDevices.AccessCardId = AccessCards.AccessCardId) INNER JOIN Devices ON AccessCardDevices.DeviceId = Devices.DeviceId"
         ' End of views: access control (issue 15)
 
         ' Views: payroll (issue 16)
