@@ -373,6 +373,7 @@ Public Class AccessControlTests
         ' Reading one geofence releases its own connection, so the update after it can write.
         Dim objRead As New Geofence With {.GeofenceId = objPlant.GeofenceId}
         GeofenceManagement.GetGeofenceDetailsById(objRead, objError)
+        Assert.Equal("", objError.Message)
         Assert.Equal("12.97,77.59;12.98,77.60", objRead.Locations)
         objRead.Description = "Main factory"
         GeofenceManagement.UpdateGeofence(objRead, objError)
