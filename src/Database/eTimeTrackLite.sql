@@ -554,39 +554,6 @@ CREATE TABLE EmployeePayDetails (
 
 -- Area: access control (issue 15)
 
-CREATE TABLE Employees (
-    EmployeeId COUNTER PRIMARY KEY,
-    EmployeeName TEXT(255),
-    EmployeeCode TEXT(50),
-    StringCode TEXT(50),
-    NumericCode INTEGER,
-    EmployeeRFIDNumber TEXT(255),
-    EmployeeCodeInDevice TEXT(50),
-    DOJ DATETIME,
-    DOR DATETIME,
-    Designation TEXT(255),
-    CompanyId INTEGER,
-    DepartmentId INTEGER,
-    CategoryId INTEGER,
-    GeofenceId INTEGER DEFAULT 0,
-    RecordStatus INTEGER DEFAULT 1
-);
-
-CREATE TABLE Departments (
-    DepartmentId COUNTER PRIMARY KEY,
-    DepartmentSName TEXT(50)
-);
-
-CREATE TABLE Categories (
-    CategoryId COUNTER PRIMARY KEY,
-    CategorySName TEXT(50)
-);
-
-CREATE TABLE Companies (
-    CompanyId COUNTER PRIMARY KEY,
-    CompanySName TEXT(50)
-);
-
 CREATE TABLE Devices (
     DeviceId COUNTER PRIMARY KEY,
     DeviceFName TEXT(255),
@@ -782,13 +749,6 @@ CREATE TABLE LinkageSettings (
     OutTime TEXT(255),
     Reserved TEXT(255),
     RecordStatus INTEGER
-);
-
-CREATE TABLE Geofences (
-    GeofenceId COUNTER PRIMARY KEY,
-    GeofenceName TEXT(50),
-    Description TEXT(255),
-    Locations MEMO
 );
 
 -- End of area: access control (issue 15)
