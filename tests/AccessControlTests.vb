@@ -164,6 +164,21 @@ Public Class AccessControlTests
     End Sub
 
     <Fact>
+    Public Sub LogOfAUserMakesTheEmployeeAndOneDeviceForTheDoor()
+        NewDatabase()
+        Dim objGate As Controller = AddController("Gate", "127.0.0.1")
+        ' The punch itself goes on through DeviceManagement.AddDeviceLogs.
+        For Each strTime As String In {"2024-05-01 08:15:42", "2024-05-01 17:30:00"}
+            Dim objLog As New ControllerLogRecords With {.ControllerId = objGate.ControllerId, .LogDateTime = strTime, .DownloadDateTime = strTime, .UserId = "7", .DoorNo = 2, .VerifyType = "Card", .InOutState = "in", .EventType = "Normal Punch Open"}
+            ControllerManagement.AddLogRecord(objLog, New ErrorObj)
+        Next
+        Assert.Equal("7", Query("SELECT EmployeeName FROM Employees WHERE EmployeeCodeInDevice='7'").Rows(0)(0))
+        Dim dtDevices As DataTable = Query("SELECT DeviceFName, DeviceType, ConnectionType FROM Devices")
+        Assert.Equal(1, dtDevices.Rows.Count)
+        Assert.Equal("Gate-2|Attendance|Tcp/IP", String.Join("|", dtDevices.Rows(0).ItemArray))
+    End Sub
+
+    <Fact>
     Public Sub AddsUpdatesAndDeletesTimeZonesAndAccessCards()
         NewDatabase()
         Dim objError As New ErrorObj
@@ -370,7 +385,6 @@ Public Class AccessControlTests
         GeofenceManagement.GetGeofenceNamesList(arrNames, objError)
         Assert.Equal("Depot,Plant", String.Join(",", arrNames.Cast(Of RecordList)().Select(Function(r) r.Name)))
 
-        ' Reading one geofence releases its own connection, so the update after it can write.
         Dim objRead As New Geofence With {.GeofenceId = objPlant.GeofenceId}
         GeofenceManagement.GetGeofenceDetailsById(objRead, objError)
         Assert.Equal("", objError.Message)
