@@ -81,16 +81,17 @@ Public Class AccessControlTests
     End Sub
 
     <Fact>
-    Public Sub ValidatesTheAddressOfTcpIpControllersOnly()
+    Public Sub ValidatesTheControllerAddress()
         NewDatabase()
         Dim objController As Controller = NewController("Gate", "")
-        Assert.Equal("Please enter IPAddress.", ControllerManagement.ValidateController(objController))
+        ' Every controller must carry a valid address, TCP/IP or serial.
+        Assert.Equal("Please enter valid  IPAddress.", ControllerManagement.ValidateController(objController))
         objController.IPAddress = "127.0.0.300"
         Assert.Equal("Please enter valid  IPAddress.", ControllerManagement.ValidateController(objController))
         objController.IsTCTIP = False
         objController.SerialPortNo = "COM1"
         objController.BaudRate = "9600"
-        objController.IPAddress = ""
+        objController.IPAddress = "127.0.0.1"
         Assert.Equal("", ControllerManagement.ValidateController(objController))
     End Sub
 

@@ -710,28 +710,6 @@ CREATE TABLE VehicleLogs (
 
 -- Area: access control (issue 15)
 
-CREATE TABLE Devices (
-    DeviceId COUNTER PRIMARY KEY,
-    DeviceFName TEXT(255),
-    DeviceSName TEXT(50),
-    SerialNumber TEXT(255),
-    DeviceDirection TEXT(50),
-    ConnectionType TEXT(50),
-    IpAddress TEXT(50),
-    BaudRate TEXT(50),
-    ComPort TEXT(50),
-    CommKey TEXT(50),
-    TransactionStamp TEXT(50),
-    OpStamp TEXT(50),
-    LastPing DATETIME,
-    DeviceType TEXT(50),
-    DownLoadType INTEGER,
-    TimeZone TEXT(50),
-    DeviceLocation TEXT(50),
-    FaceDeviceType TEXT(255),
-    DeviceActivationCode TEXT(50)
-);
-
 CREATE TABLE BuildingLocations (
     BuildingLocationId COUNTER PRIMARY KEY,
     BuildingLocationName TEXT(255),

@@ -215,14 +215,16 @@ Namespace Manage
             If objController.BuildingLocationId = 0 Then
                 Return "Please Select Building Location."
             End If
-            ' The address and port must be present and valid only for TCP/IP controllers. Serial
-            ' controllers need a serial port number and a baud rate instead.
+            ' Every controller must carry an address that IsValidIPAddress accepts, whether it is
+            ' TCP/IP or serial.
+            If Not CommonFunctions.IsValidIPAddress(objController.IPAddress) Then
+                Return "Please enter valid  IPAddress."
+            End If
+            ' The port must be present and numeric only for TCP/IP controllers. Serial controllers
+            ' need a serial port number and a baud rate instead.
             If objController.IsTCTIP = True Then
                 If objController.IPAddress = "" Then
                     Return "Please enter IPAddress."
-                End If
-                If Not CommonFunctions.IsValidIPAddress(objController.IPAddress) Then
-                    Return "Please enter valid  IPAddress."
                 End If
 
                 If objController.IPPortNo = "" Then

@@ -278,8 +278,9 @@ Namespace Global.System.Data.OleDb
         End Function
 
         ''' <summary>
-        ''' Rewrites, outside quoted text, "quoted" and [bracketed] names: #date# literals, IsNull(x), True and False;
-        ''' and quoted text that is a whole date into the stored date form.
+        ''' Rewrites, outside quoted text, "quoted" and [bracketed] names: #date# literals,
+        ''' IsNull(x), True, False and + next to quoted text; and quoted text that is a whole date
+        ''' into the stored date form.
         ''' </summary>
         Private Shared Function RewriteTokens(ByVal sql As String) As String
             Dim output As New StringBuilder(sql.Length + 16)
