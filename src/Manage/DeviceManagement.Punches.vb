@@ -193,10 +193,11 @@ Namespace Manage
 
         ''' <summary>
         ''' Writes a punch photo to the MySQL parallel database through ODBC. InsertCommand holds
-        ''' the mapped columns with their values bound, the photo among them as the one Byte()
-        ''' value, bound under "@" and its column name. When DuplicacyCheckQuery finds the punch
-        ''' ("Select 1 from T where ..."), only the photo column of that row is updated; otherwise
-        ''' the whole row is inserted. Failures go to objError.Message.
+        ''' the mapped columns with their values bound, the photo among them. When
+        ''' DuplicacyCheckQuery ("Select 1 from T where ...") finds the punch, that row is deleted
+        ''' first, so the punch is inserted once, now with its photo, as
+        ''' AddAttendanceLogsToParallelMySqlDatabase deletes before it inserts. Failures go to
+        ''' objError.Message.
         ''' </summary>
         Public Shared Sub UpdateAttPhotoToParallelMySqlDatabase(ByVal InsertCommand As OdbcCommand, ByVal DuplicacyCheckQuery As String, ByVal strConnectionString As String, ByRef objError As ErrorObj)
             Dim OdbcConnection As OdbcConnection = New OdbcConnection
@@ -212,23 +213,13 @@ Namespace Manage
                 OdbcReader = OdbcCommand.ExecuteReader
                 Dim IsRecordExist As Boolean = OdbcReader.Read
                 OdbcReader.Close()
-
-                Dim PhotoParameter As OdbcParameter = Nothing
-                For Each Parameter As OdbcParameter In InsertCommand.Parameters
-                    If TypeOf Parameter.Value Is Byte() Then PhotoParameter = Parameter
-                Next
-                If IsRecordExist And PhotoParameter IsNot Nothing Then
-                    OdbcCommand = New OdbcCommand
-                    OdbcCommand.CommandText = PhotoUpdateQuery(DuplicacyCheckQuery, PhotoParameter.ParameterName)
-                    OdbcCommand.Parameters.AddWithValue(PhotoParameter.ParameterName, PhotoParameter.Value)
-                ElseIf Not IsRecordExist Then
-                    OdbcCommand = InsertCommand
-                Else
-                    Exit Try
+                If IsRecordExist Then
+                    OdbcCommand = New OdbcCommand(PhotoDeleteQuery(DuplicacyCheckQuery), OdbcConnection)
+                    OdbcCommand.ExecuteNonQuery()
                 End If
-                OdbcCommand.Connection = OdbcConnection
-                OdbcCommand.CommandType = CommandType.Text
-                OdbcCommand.ExecuteNonQuery()
+                InsertCommand.Connection = OdbcConnection
+                InsertCommand.CommandType = CommandType.Text
+                InsertCommand.ExecuteNonQuery()
             Catch ex As Exception
                 objError.Message = ex.Message
             Finally
@@ -258,23 +249,13 @@ Namespace Manage
                 OleDbReader = OleDbCommand.ExecuteReader
                 Dim IsRecordExist As Boolean = OleDbReader.Read
                 OleDbReader.Close()
-
-                Dim PhotoParameter As OleDbParameter = Nothing
-                For Each Parameter As OleDbParameter In InsertCommand.Parameters
-                    If TypeOf Parameter.Value Is Byte() Then PhotoParameter = Parameter
-                Next
-                If IsRecordExist And PhotoParameter IsNot Nothing Then
-                    OleDbCommand = New OleDbCommand
-                    OleDbCommand.CommandText = PhotoUpdateQuery(DuplicacyCheckQuery, PhotoParameter.ParameterName)
-                    OleDbCommand.Parameters.AddWithValue(PhotoParameter.ParameterName, PhotoParameter.Value)
-                ElseIf Not IsRecordExist Then
-                    OleDbCommand = InsertCommand
-                Else
-                    Exit Try
+                If IsRecordExist Then
+                    OleDbCommand = New OleDbCommand(PhotoDeleteQuery(DuplicacyCheckQuery), OleDbConnection)
+                    OleDbCommand.ExecuteNonQuery()
                 End If
-                OleDbCommand.Connection = OleDbConnection
-                OleDbCommand.CommandType = CommandType.Text
-                OleDbCommand.ExecuteNonQuery()
+                InsertCommand.Connection = OleDbConnection
+                InsertCommand.CommandType = CommandType.Text
+                InsertCommand.ExecuteNonQuery()
             Catch ex As Exception
                 objError.Message = ex.Message
             Finally
@@ -287,11 +268,10 @@ Namespace Manage
         End Sub
 
         ''' <summary>
-        ''' Turns "Select 1 from T where ..." into "Update T set Photo=? where ...", the column
-        ''' being the parameter name without its "@".
+        ''' Turns "Select 1 from T where ..." into "Delete from T where ...".
         ''' </summary>
-        Private Shared Function PhotoUpdateQuery(ByVal DuplicacyCheckQuery As String, ByVal PhotoParameterName As String) As String
-            Return "Update " & DuplicacyCheckQuery.Substring("Select 1 from ".Length).Replace(" where ", " set " & PhotoParameterName.TrimStart("@"c) & "=? where ")
+        Private Shared Function PhotoDeleteQuery(ByVal DuplicacyCheckQuery As String) As String
+            Return "Delete from " & DuplicacyCheckQuery.Substring("Select 1 from ".Length)
         End Function
     End Class
 End Namespace

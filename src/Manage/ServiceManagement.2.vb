@@ -126,64 +126,82 @@ Namespace Manage
 
                     If .EmployeeCodeInDevice <> "" And .EmployeeCodeInDevice <> " " Then
                         objOldfordatabase.Parameters.AddWithValue("@" & .EmployeeCodeInDevice & "", objDeviceLogs.DeviceEmpCode)
+                        CmdOdbc.Parameters.AddWithValue("@" & .EmployeeCodeInDevice & "", objDeviceLogs.DeviceEmpCode)
                     End If
                     If .EmployeeCode <> "" And .EmployeeCode <> " " Then
                         If objDeviceLogs.EmployeeCode <> "" Then
                             objOldfordatabase.Parameters.AddWithValue("@" & .EmployeeCode & "", objDeviceLogs.EmployeeCode)
+                            CmdOdbc.Parameters.AddWithValue("@" & .EmployeeCode & "", objDeviceLogs.EmployeeCode)
                         End If
                     End If
 
                     If .LogDateTime <> "" And .LogDateTime <> " " Then
                         objOldfordatabase.Parameters.AddWithValue("@" & .LogDateTime & "", CDate(objDeviceLogs.LogDateInString).ToString(.LogDateTimeFormat))
+                        CmdOdbc.Parameters.AddWithValue("@" & .LogDateTime & "", CDate(objDeviceLogs.LogDateInString).ToString(.LogDateTimeFormat))
                     End If
                     If .LogDate <> "" And .LogDate <> " " Then
                         objOldfordatabase.Parameters.AddWithValue("@" & .LogDate & "", CDate(objDeviceLogs.LogDateInString).ToString(.LogDateFormat))
+                        CmdOdbc.Parameters.AddWithValue("@" & .LogDate & "", CDate(objDeviceLogs.LogDateInString).ToString(.LogDateFormat))
                     End If
                     If .LogTime <> "" And .LogTime <> " " Then
                         objOldfordatabase.Parameters.AddWithValue("@" & .LogTime & "", CDate(objDeviceLogs.LogDateInString).ToString(.LogTimeFormat))
+                        CmdOdbc.Parameters.AddWithValue("@" & .LogTime & "", CDate(objDeviceLogs.LogDateInString).ToString(.LogTimeFormat))
                     End If
                     If .DownloadDate <> "" And .DownloadDate <> " " Then
                         objOldfordatabase.Parameters.AddWithValue("@" & .DownloadDate & "", CDate(objDeviceLogs.DownloadDate).ToString(.DownloadDateFormat))
+                        CmdOdbc.Parameters.AddWithValue("@" & .DownloadDate & "", CDate(objDeviceLogs.DownloadDate).ToString(.DownloadDateFormat))
                     End If
                     If .LogDateTime2 <> "" And .LogDateTime2 <> " " Then
                         objOldfordatabase.Parameters.AddWithValue("@" & .LogDateTime2 & "", CDate(objDeviceLogs.LogDateInString).ToString(.LogDateTime2Format))
+                        CmdOdbc.Parameters.AddWithValue("@" & .LogDateTime2 & "", CDate(objDeviceLogs.LogDateInString).ToString(.LogDateTime2Format))
                     End If
                     If .LogDate2 <> "" And .LogDate2 <> " " Then
                         objOldfordatabase.Parameters.AddWithValue("@" & .LogDate2 & "", CDate(objDeviceLogs.LogDateInString).ToString(.LogDate2Format))
+                        CmdOdbc.Parameters.AddWithValue("@" & .LogDate2 & "", CDate(objDeviceLogs.LogDateInString).ToString(.LogDate2Format))
                     End If
                     If .LogTime2 <> "" And .LogTime2 <> " " Then
                         objOldfordatabase.Parameters.AddWithValue("@" & .LogTime2 & "", CDate(objDeviceLogs.LogDateInString).ToString(.LogTime2Format))
+                        CmdOdbc.Parameters.AddWithValue("@" & .LogTime2 & "", CDate(objDeviceLogs.LogDateInString).ToString(.LogTime2Format))
                     End If
                     If .Direction <> "" And .Direction <> " " Then
                         Dim Direction As String = ""
                         objOldfordatabase.Parameters.AddWithValue("@" & .Direction & "", IIf(objDeviceLogs.DeviceDirection = "in", .InValue, .OutValue))
+                        CmdOdbc.Parameters.AddWithValue("@" & .Direction & "", IIf(objDeviceLogs.DeviceDirection = "in", .InValue, .OutValue))
                     End If
                     If .WorkCode <> "" And .WorkCode <> " " Then
                         objOldfordatabase.Parameters.AddWithValue("@" & .WorkCode & "", objDeviceLogs.WorkCode)
+                        CmdOdbc.Parameters.AddWithValue("@" & .WorkCode & "", objDeviceLogs.WorkCode)
                     End If
                     If .SerialNumb <> "" And .SerialNumb <> " " Then
                         objOldfordatabase.Parameters.AddWithValue("@" & .SerialNumb & "", objDeviceLogs.DeviceSerialNumber)
+                        CmdOdbc.Parameters.AddWithValue("@" & .SerialNumb & "", objDeviceLogs.DeviceSerialNumber)
                     End If
                     If .DeviceShortName <> "" And .DeviceShortName <> " " Then
                         objOldfordatabase.Parameters.AddWithValue("@" & .DeviceShortName & "", objDeviceLogs.DeviceSName)
+                        CmdOdbc.Parameters.AddWithValue("@" & .DeviceShortName & "", objDeviceLogs.DeviceSName)
                     End If
                     If .DeviceId <> "" And .DeviceId <> " " Then
                         objOldfordatabase.Parameters.AddWithValue("@" & .DeviceId & "", objDeviceLogs.DeviceId)
+                        CmdOdbc.Parameters.AddWithValue("@" & .DeviceId & "", objDeviceLogs.DeviceId)
                     End If
                     If .VerifyMode <> "" And .VerifyMode <> " " Then
                         objOldfordatabase.Parameters.AddWithValue("@" & .VerifyMode & "", objDeviceLogs.VerifyModeName)
+                        CmdOdbc.Parameters.AddWithValue("@" & .VerifyMode & "", objDeviceLogs.VerifyModeName)
                     End If
                     If .AttPhoto <> "" And .AttPhoto <> " " Then
                         objOldfordatabase.Parameters.AddWithValue("@" & .AttPhoto & "", ImageByte)
+                        CmdOdbc.Parameters.AddWithValue("@" & .AttPhoto & "", ImageByte)
                     End If
                     If .IsReservedField1 <> Nothing Then
                         If .ReservedField1 <> "" And .ReservedField1 <> " " Then
                             objOldfordatabase.Parameters.AddWithValue("@" & .ReservedField1 & "", .ReservedField1Value)
+                            CmdOdbc.Parameters.AddWithValue("@" & .ReservedField1 & "", .ReservedField1Value)
                         End If
                     End If
                     If .IsReservedField2 <> Nothing Then
                         If .ReservedField2 <> "" And .ReservedField2 <> " " Then
                             objOldfordatabase.Parameters.AddWithValue("@" & .ReservedField2 & "", .ReservedField2Value)
+                            CmdOdbc.Parameters.AddWithValue("@" & .ReservedField2 & "", .ReservedField2Value)
                         End If
                     End If
 
@@ -211,10 +229,6 @@ Namespace Manage
                     End If
 
                     If .DatabaseType = "My Sql" Then
-                        ' The ODBC command takes the same values, in the same order, as the OLE DB one.
-                        For Each objParameter As OleDbParameter In objOldfordatabase.Parameters
-                            CmdOdbc.Parameters.AddWithValue(objParameter.ParameterName, objParameter.Value)
-                        Next
                         DeviceManagement.UpdateAttPhotoToParallelMySqlDatabase(CmdOdbc, strCheckQuery, ConnStr, objErr)
                     Else
                         DeviceManagement.UpdateAttPhotoToParallelDatabase(objOldfordatabase, strCheckQuery, ConnStr, objErr)
