@@ -107,6 +107,7 @@ Public Class DeviceTests
         Assert.Equal(2, Query("select * from PunchTimeDetails").Rows.Count)
 
         DeviceManagement.AddDeviceLogsForWeb(NewPunch(intInDevice, "102", "2023-04-01 08:00:00"), objError)
+        Assert.Equal("", objError.Message)
         Assert.Equal("in", Query("select Direction from DeviceLogs_4_2023 where UserId='102'").Rows(0)(0))
 
         Dim objPhoto As DeviceLogs = NewPunch(intInDevice, "101", "2023-03-15 09:05:00")

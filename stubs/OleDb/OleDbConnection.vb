@@ -96,15 +96,14 @@ Namespace Global.System.Data.OleDb
             If IsText Then
                 If Not Directory.Exists(source) Then Throw New InvalidOperationException("'" & source & "' is not a valid path.")
             Else
-                ' SQLite makes the file when it is missing (the folder must exist).
-                Dim connection As New SqliteConnection("Data Source=" & source & ";Version=3")
+                ' SQLite makes the file when it is missing (the folder must exist). WAL lets readers
+                ' and one writer on the same file work side by side, as Jet's page locks do; every
+                ' connection must ask for it, else Mono.Data.Sqlite switches the file back.
+                Dim connection As New SqliteConnection("Data Source=" & source & ";Version=3;Journal Mode=Wal")
                 connection.Open()
                 Using pragma As SqliteCommand = connection.CreateCommand()
-                    ' Wait up to 30 s for a lock held by another connection; WAL lets readers and
-                    ' one writer on the same file work side by side, as Jet's page locks do.
+                    ' Wait up to 30 s for a lock held by another connection.
                     pragma.CommandText = "PRAGMA busy_timeout=30000"
-                    pragma.ExecuteNonQuery()
-                    pragma.CommandText = "PRAGMA journal_mode=WAL"
                     pragma.ExecuteNonQuery()
                 End Using
                 Sqlite = connection
