@@ -153,7 +153,9 @@ Public Class DeviceTests
         Dim lstBio As New ArrayList
         DeviceManagement.GetEmployeeBioDetailsByEmployeeId(lstBio, intEmployeeId, objError)
         Assert.Equal("", objError.Message)
-        Assert.Equal(0, lstBio.Count)
+        ' Only the fingerprints go; the palm template stays.
+        Assert.Equal(1, lstBio.Count)
+        Assert.Equal("Palm", DirectCast(lstBio(0), EmployeeBio).BioType)
     End Sub
 
     Private Shared Function NewFormat() As FormatSettings
@@ -172,6 +174,18 @@ Public Class DeviceTests
         objFormat.FTPReportType = "Custom"
         objFormat.HostName = "127.0.0.1"
         objFormat.Port = "21"
+        ' The FTP form hands on every one of its text boxes (an empty one as "").
+        objFormat.EnableFTPSettings = "True"
+        objFormat.SettingsType = "FTP"
+        objFormat.UserName = "ftpuser"
+        objFormat.UserPassword = ""
+        objFormat.Directory = "/logs"
+        objFormat.EnableProxy = "False"
+        objFormat.ProxyAddress = ""
+        objFormat.ProxyUserName = ""
+        objFormat.ProxyPassword = ""
+        objFormat.DailyRunTime = "23:00"
+        objFormat.LastRunTime = ""
         Return objFormat
     End Function
 
