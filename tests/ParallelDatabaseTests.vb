@@ -72,10 +72,12 @@ Public Class ParallelDatabaseTests
 
         Dim objPhoto As DeviceLogs = DeviceTests.NewPunch(intDeviceId, "101", "2023-03-15 09:05:00")
         objPhoto.FileName = "101.jpg"
+        objError = New ErrorObj
         DeviceManagement.UpdateAttendancePhoto(objPhoto, New Byte() {7, 8, 9}, MySqlSettings(), objError)
         Assert.Equal("", objError.Message)
-        dt = MariaDbQuery("select Photo from Punches")
+        dt = MariaDbQuery("select Photo, Serial from Punches")
         Assert.Equal(1, dt.Rows.Count)
+        Assert.Equal("SN100", dt.Rows(0)("Serial"))
         Assert.Equal(New Byte() {7, 8, 9}, DirectCast(dt.Rows(0)("Photo"), Byte()))
     End Sub
 

@@ -193,11 +193,10 @@ Namespace Manage
 
         ''' <summary>
         ''' Writes a punch photo to the MySQL parallel database through ODBC. InsertCommand holds
-        ''' the mapped columns with their values bound, the photo among them. When
-        ''' DuplicacyCheckQuery ("Select 1 from T where ...") finds the punch, that row is deleted
-        ''' first, so the punch is inserted once, now with its photo, as
-        ''' AddAttendanceLogsToParallelMySqlDatabase deletes before it inserts. Failures go to
-        ''' objError.Message.
+        ''' the mapped columns with their values bound under "@" and the column name, the photo
+        ''' among them as the one Byte() value. When DuplicacyCheckQuery ("Select 1 from T where
+        ''' ...") finds the punch, only the photo column of that row is updated; otherwise the whole
+        ''' row is inserted. Failures go to objError.Message.
         ''' </summary>
         Public Shared Sub UpdateAttPhotoToParallelMySqlDatabase(ByVal InsertCommand As OdbcCommand, ByVal DuplicacyCheckQuery As String, ByVal strConnectionString As String, ByRef objError As ErrorObj)
             Dim OdbcConnection As OdbcConnection = New OdbcConnection
@@ -214,12 +213,22 @@ Namespace Manage
                 Dim IsRecordExist As Boolean = OdbcReader.Read
                 OdbcReader.Close()
                 If IsRecordExist Then
-                    OdbcCommand = New OdbcCommand(PhotoDeleteQuery(DuplicacyCheckQuery), OdbcConnection)
-                    OdbcCommand.ExecuteNonQuery()
+                    Dim PhotoColumn As String = ""
+                    For Each Column As String In InsertColumns(InsertCommand.CommandText)
+                        Try
+                            If TypeOf InsertCommand.Parameters("@" & Column).Value Is Byte() Then PhotoColumn = Column
+                        Catch ex As Exception
+                        End Try
+                    Next
+                    If PhotoColumn = "" Then Exit Try
+                    OdbcCommand = New OdbcCommand(PhotoUpdateQuery(DuplicacyCheckQuery, PhotoColumn), OdbcConnection)
+                    OdbcCommand.Parameters.AddWithValue("@" & PhotoColumn, InsertCommand.Parameters("@" & PhotoColumn).Value)
+                Else
+                    OdbcCommand = InsertCommand
+                    OdbcCommand.Connection = OdbcConnection
                 End If
-                InsertCommand.Connection = OdbcConnection
-                InsertCommand.CommandType = CommandType.Text
-                InsertCommand.ExecuteNonQuery()
+                OdbcCommand.CommandType = CommandType.Text
+                OdbcCommand.ExecuteNonQuery()
             Catch ex As Exception
                 objError.Message = ex.Message
             Finally
@@ -250,12 +259,22 @@ Namespace Manage
                 Dim IsRecordExist As Boolean = OleDbReader.Read
                 OleDbReader.Close()
                 If IsRecordExist Then
-                    OleDbCommand = New OleDbCommand(PhotoDeleteQuery(DuplicacyCheckQuery), OleDbConnection)
-                    OleDbCommand.ExecuteNonQuery()
+                    Dim PhotoColumn As String = ""
+                    For Each Column As String In InsertColumns(InsertCommand.CommandText)
+                        Try
+                            If TypeOf InsertCommand.Parameters("@" & Column).Value Is Byte() Then PhotoColumn = Column
+                        Catch ex As Exception
+                        End Try
+                    Next
+                    If PhotoColumn = "" Then Exit Try
+                    OleDbCommand = New OleDbCommand(PhotoUpdateQuery(DuplicacyCheckQuery, PhotoColumn), OleDbConnection)
+                    OleDbCommand.Parameters.AddWithValue("@" & PhotoColumn, InsertCommand.Parameters("@" & PhotoColumn).Value)
+                Else
+                    OleDbCommand = InsertCommand
+                    OleDbCommand.Connection = OleDbConnection
                 End If
-                InsertCommand.Connection = OleDbConnection
-                InsertCommand.CommandType = CommandType.Text
-                InsertCommand.ExecuteNonQuery()
+                OleDbCommand.CommandType = CommandType.Text
+                OleDbCommand.ExecuteNonQuery()
             Catch ex As Exception
                 objError.Message = ex.Message
             Finally
@@ -268,10 +287,18 @@ Namespace Manage
         End Sub
 
         ''' <summary>
-        ''' Turns "Select 1 from T where ..." into "Delete from T where ...".
+        ''' The column names of "Insert Into T(A,B) Values(?,?) ": A and B.
         ''' </summary>
-        Private Shared Function PhotoDeleteQuery(ByVal DuplicacyCheckQuery As String) As String
-            Return "Delete from " & DuplicacyCheckQuery.Substring("Select 1 from ".Length)
+        Private Shared Function InsertColumns(ByVal InsertQuery As String) As String()
+            Dim intStart As Integer = InsertQuery.IndexOf("(") + 1
+            Return InsertQuery.Substring(intStart, InsertQuery.IndexOf(")") - intStart).Split(","c)
+        End Function
+
+        ''' <summary>
+        ''' Turns "Select 1 from T where ..." into "Update T set Photo=? where ...".
+        ''' </summary>
+        Private Shared Function PhotoUpdateQuery(ByVal DuplicacyCheckQuery As String, ByVal PhotoColumn As String) As String
+            Return "Update " & DuplicacyCheckQuery.Substring("Select 1 from ".Length).Replace(" where ", " set " & PhotoColumn & "=? where ")
         End Function
     End Class
 End Namespace
