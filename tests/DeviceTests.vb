@@ -45,11 +45,13 @@ Public Class DeviceTests
         objDevice.DeviceId = intDeviceId
         DeviceManagement.UpdateDeviceById(objDevice, objError)
         Assert.Equal("", objError.Message)
-        Dim dt As DataTable = Query("select DeviceFName, SerialNumber, DeviceDirection, FaceDeviceType from Devices where DeviceId=" & intDeviceId)
-        Assert.Equal("Rear Gate", dt.Rows(0)("DeviceFName"))
-        Assert.Equal("SN101", dt.Rows(0)("SerialNumber"))
-        Assert.Equal("out", dt.Rows(0)("DeviceDirection"))
-        Assert.Equal("Normal", dt.Rows(0)("FaceDeviceType"))
+        Dim dvDevices As DataView = Nothing
+        DeviceManagement.GetDeviceDetails(dvDevices, objError, "DeviceSName")
+        Assert.Equal(1, dvDevices.Count)
+        Assert.Equal("Rear Gate", dvDevices(0)("DeviceFName"))
+        Assert.Equal("SN101", dvDevices(0)("SerialNumber1"))
+        Assert.Equal("out", dvDevices(0)("DeviceDirection"))
+        Assert.Equal("Normal", dvDevices(0)("FaceDeviceType"))
 
         Dim lstDevices As New ArrayList
         DeviceManagement.GetDeviceNamesList(lstDevices, objError)

@@ -321,6 +321,10 @@ Namespace Global.System.Data.OleDb
                         output.Append(word)
                     End If
                     i = j
+                ElseIf c = "+"c AndAlso (output.ToString().TrimEnd().EndsWith("'") OrElse sql.Substring(i + 1).TrimStart().StartsWith("'")) Then
+                    ' 'del_' + Name: Jet joins text with +.
+                    output.Append("||")
+                    i += 1
                 ElseIf c = "("c Then
                     depth += 1
                     If isNullOpen Then
