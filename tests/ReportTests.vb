@@ -25,11 +25,13 @@ Public Class ReportTests
         Assert.Equal(0, ds.Tables(0).Rows.Count)
         Assert.Equal("", objError.Message)
 
-        ' Manual entries read the monthly punch tables; a punch is found again by user and time.
+        ' Manual entries are the punches of the manual-entry device (1); a punch is found again by
+        ' user and time.
+        DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 1, .DeviceEmpCode = "101", .LogDateInString = "2024-03-09 10:00:00", .DownloadDate = "2024-03-09 10:00:00"}, objError)
         ds = New DataSet
         ReportManagement.GetManualEntryDetailsWithFilterExperession("UserId='101'", objError, ds, "2024-03-04", "2024-03-10")
-        Assert.Equal(6, ds.Tables(0).Rows.Count)
-        Assert.NotNull(ReportManagement.GetDuplicateLogDetail("2024-03-05 09:40:00", ds.Tables(0), "101"))
+        Assert.Equal(1, ds.Tables(0).Rows.Count)
+        Assert.NotNull(ReportManagement.GetDuplicateLogDetail("2024-03-09 10:00:00", ds.Tables(0), "101"))
 
         ' Leave and outdoor lists.
         Execute("insert into LeaveTypes (LeaveTypeFName, LeaveTypeSName) values ('Casual Leave', 'CL')")
@@ -72,7 +74,7 @@ Public Class ReportTests
         Execute("insert into Employees (EmployeeName, EmployeeCode, EmployeeCodeInDevice, CompanyId, Status) values ('Ravi', 'E7', '7', 1, 'Working')")
         Execute("insert into EmployeesBio (EmployeeId, BioType, BioVersion, BioId, Bio) values (1, 'Fingerprint', '10', 0, 'TPL')")
         Dim objError As New ErrorObj
-        DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 1, .DeviceEmpCode = "7", .LogDateInString = "2024-03-05 09:00:00", .DownloadDate = "2024-03-05 09:00:00"}, objError)
+        DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 3, .DeviceEmpCode = "7", .LogDateInString = "2024-03-05 09:00:00", .DownloadDate = "2024-03-05 09:00:00"}, objError)
         DatabaseConnection.UnloadDB(True)
 
         NewDatabase()
@@ -101,6 +103,7 @@ Public Class ReportTests
 
         ' A device of the other database whose names are taken here is stored under new names.
         OtherDBManagement.ImportDevicesFromOtherDB(strConnection, dv, objError)
+        dv.RowFilter = "SerialNumber='SN1'"
         OtherDBManagement.CheckDeviceExists(CStr(dv(0)("DeviceFName")), blnExists)
         Assert.True(blnExists)
         Dim objDevice As New Device With {.DeviceFName = CStr(dv(0)("DeviceFName")), .DeviceSName = CStr(dv(0)("DeviceSName")), .SerialNumber = CStr(dv(0)("SerialNumber")), .DeviceDirection = "in", .ConnectionType = "USB", .CommKey = "0", .DeviceType = "Attendance"}
