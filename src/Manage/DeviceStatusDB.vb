@@ -17,7 +17,7 @@ Namespace Manage
         ''' <summary>
         ''' Each group of statements is in its own Try. A failure, such as the table already
         ''' existing, does not stop the Settings table from being attempted, and calling this again
-        ''' has no effect beyond swallowed errors. The "319" case creates nothing.
+        ''' has no effect beyond swallowed errors.
         ''' </summary>
         Public Shared Sub AddTablesToDB()
             Call setupDB()
@@ -65,6 +65,16 @@ Namespace Manage
                     End Try
 
                 Case "319"
+                    Try
+                        cmd.CommandText = "CREATE TABLE DMDeviceStatus ( DMDeviceStatusId AUTOINCREMENT Not Null Primary key, DeviceId Number, Status Text(50), FromDate Datetime, ToDate Datetime)"
+                        MyExecuteNonQuery(cmd)
+                    Catch exp As Exception
+                    End Try
+                    Try
+                        cmd.CommandText = "CREATE TABLE Settings ( DataFieldName Text(255), DataFieldValue Memo)"
+                        MyExecuteNonQuery(cmd)
+                    Catch exp As Exception
+                    End Try
 
             End Select
         End Sub
