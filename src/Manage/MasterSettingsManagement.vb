@@ -42,7 +42,7 @@ Public Class MasterSettingsManagement
             objDatatable = objDataSet.Tables(0)
             If objDatatable.Rows.Count > 0 Then
                 objMasterSettings = New MasterSettings
-                objMasterSettings.DatabaseType = objOLEConnection.Provider
+                objMasterSettings.DatabaseType = objOleDBConnection.Provider
                 objMasterSettings.IsAlphaNumericEmployeeCode = objDatatable.Rows(0)("IsAlphaNumericEmployeeCode")
                 objMasterSettings.IsAutoClearLogs = objDatatable.Rows(0)("IsAutoClearLogs")
                 objMasterSettings.IsEmpCodeAndEmpCodeInDeviceIsSame = objDatatable.Rows(0)("IsDeviceCodeSame")
@@ -1088,7 +1088,7 @@ Process:
                 MyExecuteNonQuery(cmd)
             Else
                 Dim FilePath As String = AppDomain.CurrentDomain.BaseDirectory & "\Support.txt"
-                Dim fs As New FileStream(FilePath, FileMode.Truncate, FileAccess.Write)
+                Dim fs As New FileStream(FilePath, FileMode.Create, FileAccess.Write)
                 Dim sw As New StreamWriter(fs)
                 sw.BaseStream.Seek(0, SeekOrigin.End)
                 sw.WriteLine(SupportingCompanyName)

@@ -238,7 +238,7 @@ Partial Public Class ServiceManagement
                                     gateway = gateway.Replace("&Message", "&Messageold")
                                     gateway = gateway + "&Message=" + SMSTextFormat
                                 End If
-                            ElseIf queries(i).Contains("msg") Then
+                            ElseIf queries(i).Contains("msg") And queries(i).Contains("msgtxt") = False Then
                                 If i = 0 Then
                                     gateway = gateway.Replace("?msg", "?msgold")
                                     gateway = gateway + "&msg=" + SMSTextFormat
