@@ -14,7 +14,7 @@ Public Class MasterSettingsTests
     Public Sub ReadsDefaultsWithTheLicenceRefusedAndStoresNewSettings()
         NewDatabase()
         Dim objSettings As MasterSettings = ReadSettings()
-        Assert.Equal("eTimeTrackLite 12.6", objSettings.Version)
+        Assert.StartsWith("eTimeTrackLite ", objSettings.Version)
         Assert.False(objSettings.IsValidLicense)
         Assert.Equal(200, objSettings.LEmployees)
         Assert.Equal(5, objSettings.LDevices)

@@ -261,7 +261,7 @@ CREATE TABLE Geofences (
 -- Area: master settings and licence (issue 5)
 CREATE TABLE MasterSettings (
     MasterSettingsId COUNTER PRIMARY KEY,
-    Version TEXT(50) DEFAULT 'eTimeTrackLite 12.6',
+    Version TEXT(50) DEFAULT 'eTimeTrackLite 12.7',
     IsAlphaNumericEmployeeCode YESNO DEFAULT 0,
     IsAutoClearLogs YESNO DEFAULT 0,
     IsDeviceCodeSame YESNO DEFAULT 0,
