@@ -6,7 +6,15 @@
 CREATE TABLE MasterSettings (
     MasterSettingsId COUNTER PRIMARY KEY,
     Version TEXT(50) DEFAULT 'eTimeTrackLite 12.7',
-    LastBackUpDate DATETIME
+    LastBackUpDate DATETIME,
+    AttendanceYearStartMonth TEXT(50) DEFAULT '1',
+    AttendanceYearStartDate TEXT(50) DEFAULT '1',
+    ExtraHourShiftExpires TEXT(50) DEFAULT '30',
+    IsFixedShift INTEGER DEFAULT 1,
+    ShiftBeginTime TEXT(10) DEFAULT '09:00',
+    ShiftEndTime TEXT(10) DEFAULT '18:00',
+    PunchBeginDuration INTEGER DEFAULT 240,
+    MinDiffBetweenTwoPunch INTEGER DEFAULT 5
 );
 
 INSERT INTO MasterSettings (MasterSettingsId) VALUES (1);
@@ -50,7 +58,7 @@ CREATE TABLE Employees (
     LoginPassword TEXT(255),
     MigrateToOtherCryptography INTEGER DEFAULT 1,
     MasterDeviceId TEXT(255),
-    DeviceExpiryRule INTEGER,
+    DeviceExpiryRule INTEGER DEFAULT 0,
     DeviceExpiryStartDate DATETIME,
     DeviceExpiryEndDate DATETIME,
     GeofenceId INTEGER DEFAULT 0,
@@ -80,12 +88,63 @@ CREATE TABLE Employees (
     RegPersonalName4 TEXT(255),
     RegPersonalDesignation4 TEXT(255),
     RegPersonalDepartment4 TEXT(255),
-    RegPersonalOrganization4 TEXT(255)
+    RegPersonalOrganization4 TEXT(255),
+    EmployeeName TEXT(255),
+    EmployeeCode TEXT(50),
+    StringCode TEXT(50),
+    NumericCode INTEGER DEFAULT 0,
+    Gender TEXT(50),
+    DepartmentId INTEGER,
+    CategoryId INTEGER,
+    Designation TEXT(255),
+    EmployementType TEXT(50),
+    Status TEXT(50),
+    DOJ DATETIME,
+    DOR DATETIME,
+    DOC DATETIME,
+    DOB DATETIME DEFAULT '1900-01-01',
+    EmployeeCodeInDevice TEXT(50),
+    EmployeeRFIDNumber TEXT(255),
+    EmployeeDevicePassword TEXT(255) DEFAULT '',
+    EmployeeDeviceGroup TEXT(255) DEFAULT '',
+    VerificationType TEXT(50) DEFAULT '0',
+    Location TEXT(255),
+    Grade TEXT(255),
+    Team TEXT(255),
+    SubDepartment TEXT(255),
+    Division TEXT(255),
+    HolidayGroup INTEGER DEFAULT 0,
+    ShiftGroupId INTEGER DEFAULT 0,
+    ShiftRosterId INTEGER DEFAULT 0,
+    LastModifiedBy TEXT(50),
+    AadhaarNumber TEXT(255),
+    C1 TEXT(255),
+    C7 TEXT(255),
+    EmployeePhoto LONGBINARY,
+    LoginName TEXT(255),
+    IsRecieveNotification INTEGER DEFAULT 0,
+    Email TEXT(255) DEFAULT '',
+    ContactNo TEXT(255),
+    FatherName TEXT(255),
+    MotherName TEXT(255),
+    PlaceOfBirth TEXT(255),
+    Nomenee1 TEXT(255),
+    Nomenee2 TEXT(255),
+    ResidentialAddress MEMO,
+    PermanentAddress MEMO,
+    Remarks MEMO,
+    BloodGroup TEXT(255),
+    WorkPlace TEXT(255),
+    ExtensionNo TEXT(255)
 );
 
 CREATE TABLE Holidays (
     HolidayId COUNTER PRIMARY KEY,
-    CompanyId INTEGER
+    CompanyId INTEGER,
+    HolidayName TEXT(255),
+    HolidayDate DATETIME,
+    Description MEMO,
+    HolidayGroups TEXT(255)
 );
 
 -- Area: users and the upgrade (issue 4)
@@ -194,7 +253,28 @@ CREATE TABLE Devices (
     DeviceId COUNTER PRIMARY KEY,
     AttPhotoStamp TEXT(255),
     DeviceActivationCode TEXT(50),
-    FaceDeviceType TEXT(255)
+    FaceDeviceType TEXT(255),
+    DeviceFName TEXT(255),
+    DeviceSName TEXT(50),
+    SerialNumber TEXT(255),
+    DeviceDirection TEXT(50),
+    DeviceType TEXT(50),
+    LastLogDownloadDate TEXT(50),
+    ConnectionType TEXT(50),
+    IpAddress TEXT(50),
+    BaudRate TEXT(50),
+    ComPort TEXT(50),
+    CommKey TEXT(50),
+    TransactionStamp TEXT(50),
+    OpStamp TEXT(50),
+    LastPing TEXT(50),
+    DownLoadType INTEGER,
+    TimeZone TEXT(50),
+    DeviceLocation TEXT(50),
+    TimeOut TEXT(50),
+    C5 TEXT(255),
+    C6 TEXT(255),
+    C7 TEXT(255)
 );
 
 CREATE TABLE DeviceLogs (
@@ -206,17 +286,93 @@ CREATE TABLE DeviceLogs (
     Latitude TEXT(255),
     BodyTemperature DOUBLE DEFAULT 0,
     IsMaskOn INTEGER DEFAULT 0,
-    LocationAddress MEMO
+    LocationAddress MEMO,
+    DownloadDate DATETIME,
+    DeviceId INTEGER,
+    UserId TEXT(50),
+    LogDate DATETIME,
+    Direction TEXT(100),
+    AttDirection TEXT(255),
+    C1 TEXT(255),
+    C2 TEXT(255),
+    C3 TEXT(255),
+    C4 TEXT(255),
+    C5 TEXT(255),
+    C6 TEXT(255),
+    C7 TEXT(255),
+    WorkCode TEXT(100),
+    UpdateFlag INTEGER,
+    CreatedDate DATETIME,
+    LastModifiedDate DATETIME
 );
 
 CREATE TABLE AttendanceLogs (
     AttendanceLogId COUNTER PRIMARY KEY,
-    EarlyComingBy INTEGER
+    EarlyComingBy INTEGER DEFAULT 0,
+    AttendanceDate DATETIME,
+    EmployeeId INTEGER,
+    InTime DATETIME,
+    InDeviceId TEXT(50),
+    OutTime DATETIME,
+    OutDeviceId TEXT(50),
+    Duration INTEGER DEFAULT 0,
+    LateBy INTEGER DEFAULT 0,
+    EarlyBy INTEGER DEFAULT 0,
+    IsOnLeave INTEGER DEFAULT 0,
+    LeaveTypeId INTEGER DEFAULT 0,
+    LeaveType TEXT(50),
+    LeaveDuration DOUBLE DEFAULT 0,
+    LeaveRemarks MEMO,
+    PunchRecords MEMO,
+    ShiftId INTEGER,
+    Status TEXT(255),
+    StatusCode TEXT(50),
+    P1Status TEXT(50),
+    P2Status TEXT(50),
+    P3Status TEXT(50),
+    IsonSpecialOff INTEGER DEFAULT 0,
+    SpecialOffType TEXT(50),
+    SpecialOffRemark MEMO,
+    SpecialOffDuration INTEGER DEFAULT 0,
+    OverTime INTEGER DEFAULT 0,
+    OverTimeE INTEGER DEFAULT -1,
+    Holiday INTEGER DEFAULT 0,
+    WeeklyOff INTEGER DEFAULT 0,
+    Absent DOUBLE DEFAULT 0,
+    Present DOUBLE DEFAULT 0,
+    MissedOutPunch INTEGER DEFAULT 0,
+    Remarks MEMO,
+    LossOfHours INTEGER DEFAULT 0,
+    CONSTRAINT AttendanceLogs_EmployeeDate UNIQUE (EmployeeId, AttendanceDate)
 );
 
 CREATE TABLE Shifts (
     ShiftId COUNTER PRIMARY KEY,
-    PreviousDay INTEGER
+    PreviousDay INTEGER DEFAULT 0,
+    ShiftFName TEXT(255),
+    ShiftSName TEXT(50),
+    BeginTime TEXT(50),
+    EndTime TEXT(50),
+    Break1 YESNO DEFAULT 0,
+    Break2 YESNO DEFAULT 0,
+    Break1BeginTime TEXT(50),
+    Break1EndTime TEXT(50),
+    Break2BeginTime TEXT(50),
+    Break2EndTime TEXT(50),
+    ShiftType TEXT(50),
+    ShiftDuration INTEGER DEFAULT 0,
+    Break1Duration INTEGER DEFAULT 0,
+    Break2Duration INTEGER DEFAULT 0,
+    PunchBeginDuration INTEGER DEFAULT 0,
+    PunchEndDuration INTEGER DEFAULT 0,
+    IsGraceTimeApplicable YESNO DEFAULT 0,
+    GraceTime INTEGER DEFAULT 0,
+    IsPartialDayApplicable YESNO DEFAULT 0,
+    PartialDay TEXT(255),
+    PartialDayBeginTime TEXT(255),
+    PartialDayEndTime TEXT(255),
+    IsFlexibleShift INTEGER DEFAULT 0,
+    RecordStatus INTEGER DEFAULT 1
 );
 
 CREATE TABLE DeviceCommands (
@@ -316,97 +472,45 @@ CREATE TABLE Devices (
 
 -- Area: organisation, holidays, leave (issue 6)
 
--- End of area: organisation, holidays, leave (issue 6)
-
--- Area: shifts (issue 7)
-
--- End of area: shifts (issue 7)
-
--- Area: employees (issue 8)
-
-CREATE TABLE Employees (
-    EmployeeId COUNTER PRIMARY KEY,
-    EmployeeName TEXT(255),
-    EmployeeCode TEXT(50),
-    StringCode TEXT(50),
-    NumericCode INTEGER,
-    Gender TEXT(50),
-    CompanyId INTEGER,
-    DepartmentId INTEGER,
-    CategoryId INTEGER,
-    Designation TEXT(255),
-    EmployementType TEXT(50),
-    Status TEXT(50),
-    DOJ DATETIME,
-    DOR DATETIME,
-    DOC DATETIME,
-    DOB DATETIME DEFAULT '1900-01-01',
-    EmployeeCodeInDevice TEXT(50),
-    EmployeeRFIDNumber TEXT(255),
-    EmployeeDevicePassword TEXT(255) DEFAULT '',
-    EmployeeDeviceGroup TEXT(255) DEFAULT '',
-    VerificationType TEXT(50) DEFAULT '0',
-    Location TEXT(255),
-    Grade TEXT(255),
-    Team TEXT(255),
-    SubDepartment TEXT(255),
-    Division TEXT(255),
-    HolidayGroup INTEGER DEFAULT 0,
-    ShiftGroupId INTEGER DEFAULT 0,
-    ShiftRosterId INTEGER DEFAULT 0,
-    LastModifiedBy TEXT(50),
-    AadhaarNumber TEXT(255),
-    C1 TEXT(255),
-    C7 TEXT(255),
-    DeviceExpiryRule INTEGER DEFAULT 0,
-    DeviceExpiryStartDate DATETIME,
-    DeviceExpiryEndDate DATETIME,
-    GeofenceId INTEGER DEFAULT 0,
-    EmployeePhoto LONGBINARY,
-    LoginName TEXT(255),
-    LoginPassword TEXT(255),
-    MigrateToOtherCryptography INTEGER DEFAULT 1,
-    IsRecieveNotification INTEGER DEFAULT 0,
-    Email TEXT(255) DEFAULT '',
-    ContactNo TEXT(255),
-    FatherName TEXT(255),
-    MotherName TEXT(255),
-    PlaceOfBirth TEXT(255),
-    Nomenee1 TEXT(255),
-    Nomenee2 TEXT(255),
-    ResidentialAddress MEMO,
-    PermanentAddress MEMO,
-    Remarks MEMO,
-    BloodGroup TEXT(255),
-    WorkPlace TEXT(255),
-    ExtensionNo TEXT(255),
-    EmployeeAadhaarPhoto LONGBINARY,
-    EmployeeIDCardPhoto LONGBINARY,
-    RegAadhaar TEXT(255),
-    RegCategory TEXT(255),
-    RegPosition TEXT(255),
-    RegDepartment TEXT(255),
-    RegPosting TEXT(255),
-    RegDate TEXT(255),
-    RegLocation TEXT(255),
-    RegOfficerName TEXT(255),
-    RegOdfficerDesignation TEXT(255),
-    RegPersonalName1 TEXT(255),
-    RegPersonalDesignation1 TEXT(255),
-    RegPersonalDepartment1 TEXT(255),
-    RegPersonalOrganization1 TEXT(255),
-    RegPersonalName2 TEXT(255),
-    RegPersonalDesignation2 TEXT(255),
-    RegPersonalDepartment2 TEXT(255),
-    RegPersonalOrganization2 TEXT(255),
-    RegPersonalName3 TEXT(255),
-    RegPersonalDesignation3 TEXT(255),
-    RegPersonalDepartment3 TEXT(255),
-    RegPersonalOrganization3 TEXT(255),
-    RegPersonalName4 TEXT(255),
-    RegPersonalDesignation4 TEXT(255),
-    RegPersonalDepartment4 TEXT(255),
-    RegPersonalOrganization4 TEXT(255),
+CREATE TABLE Categories (
+    CategoryId COUNTER PRIMARY KEY,
+    CategoryFName TEXT(255),
+    CategorySName TEXT(50),
+    OTFormula TEXT(255),
+    MinOT INTEGER DEFAULT 0,
+    MaxOT INTEGER DEFAULT 0,
+    GraceTime INTEGER DEFAULT 0,
+    EarlyGoingGraceTime INTEGER DEFAULT 0,
+    ConsiderFirstLastPunch YESNO,
+    ConsiderEarlyPunch YESNO,
+    ConsiderLatePunch YESNO,
+    SundayWeeklyOff YESNO,
+    SaturdayWeeklyOff YESNO,
+    WhichSaturday TEXT(255),
+    CalculateHalfDay YESNO,
+    HalfDayMins INTEGER DEFAULT 0,
+    CalculateAbsentDay YESNO,
+    AbsentDayMins INTEGER DEFAULT 0,
+    PCalculateHalfDay YESNO,
+    PHalfDayMins INTEGER DEFAULT 0,
+    PCalculateAbsentDay YESNO,
+    PAbsentDayMins INTEGER DEFAULT 0,
+    DeductBreakHours YESNO,
+    TransferHPintoCompOff YESNO,
+    TransferWOPintoCompOff YESNO,
+    ForMissedPunch TEXT(255),
+    WeeklyOff1 TEXT(255),
+    WeeklyOff2 TEXT(255),
+    MarkWOandHAsAbsent YESNO,
+    MarkAsAbsentForLate YESNO,
+    ContiousLateDay INTEGER DEFAULT 0,
+    AbsentDayType TEXT(255),
+    MarkWOandHAsPreDayAbsent YESNO,
+    MarkWOandHAsBothDayAbsent INTEGER,
+    MarkHalfDayForLate YESNO,
+    MarkHalfDayForEarlyGoing YESNO,
+    HalfDayLateByMins INTEGER DEFAULT 0,
+    HalfDayEarlyGoingMins INTEGER DEFAULT 0,
     RecordStatus INTEGER DEFAULT 1
 );
 
@@ -414,51 +518,121 @@ CREATE TABLE Departments (
     DepartmentId COUNTER PRIMARY KEY,
     DepartmentFName TEXT(255),
     DepartmentSName TEXT(50),
-    Description TEXT(255),
+    Description MEMO,
     RecordStatus INTEGER DEFAULT 1
 );
 
-CREATE TABLE Categories (
-    CategoryId COUNTER PRIMARY KEY,
-    CategoryFName TEXT(255),
-    CategorySName TEXT(50),
-    OTFormula TEXT(255),
-    MinOT INTEGER,
-    MaxOT INTEGER,
-    GraceTime INTEGER,
-    EarlyGoingGraceTime INTEGER,
-    ConsiderFirstLastPunch YESNO,
-    ConsiderEarlyPunch YESNO,
-    ConsiderLatePunch YESNO,
-    SundayWeeklyOff YESNO,
-    SaturdayWeeklyOff YESNO,
-    WhichSaturday TEXT(50),
-    CalculateHalfDay YESNO,
-    HalfDayMins INTEGER,
-    CalculateAbsentDay YESNO,
-    AbsentDayMins INTEGER,
-    PCalculateHalfDay YESNO,
-    PHalfDayMins INTEGER,
-    PCalculateAbsentDay YESNO,
-    PAbsentDayMins INTEGER,
-    DeductBreakHours YESNO,
-    TransferHPintoCompOff YESNO,
-    TransferWOPintoCompOff YESNO,
-    ForMissedPunch YESNO,
-    WeeklyOff1 INTEGER,
-    WeeklyOff2 INTEGER,
-    MarkWOandHAsAbsent YESNO,
-    MarkAsAbsentForLate YESNO,
-    ContiousLateDay INTEGER,
-    AbsentDayType TEXT(50),
-    MarkWOandHAsPreDayAbsent YESNO,
-    MarkWOandHAsBothDayAbsent YESNO,
-    MarkHalfDayForLate YESNO,
-    MarkHalfDayForEarlyGoing YESNO,
-    HalfDayLateByMins INTEGER,
-    HalfDayEarlyGoingMins INTEGER,
+CREATE TABLE CompanyDepartmentShifts (
+    CompanyDepartmentShiftId COUNTER PRIMARY KEY,
+    CompanyId INTEGER,
+    DepartmentId INTEGER,
+    FromDate DATETIME,
+    ToDate DATETIME,
+    ShiftId INTEGER,
+    ShiftType TEXT(50),
+    LastModifiedDate DATETIME
+);
+
+CREATE TABLE LeaveTypes (
+    LeaveTypeId COUNTER PRIMARY KEY,
+    LeaveTypeFName TEXT(255),
+    LeaveTypeSName TEXT(50),
+    Gender TEXT(50),
+    ConsiderWeeklyOff INTEGER,
+    ConsiderHoliday INTEGER,
+    MarkedAs TEXT(50),
+    CarryForwardLimit DOUBLE,
+    YearlyLimit DOUBLE,
+    Description MEMO,
+    IsAllowNegativeBalance YESNO,
     RecordStatus INTEGER DEFAULT 1
 );
+
+CREATE TABLE LeaveEntries (
+    LeaveEntryId COUNTER PRIMARY KEY,
+    LeaveTypeId INTEGER,
+    EmployeeId INTEGER,
+    FromDate DATETIME,
+    ToDate DATETIME,
+    LeaveDuration DOUBLE,
+    LeaveStatus TEXT(50),
+    IsApproved YESNO,
+    ApprovedBy TEXT(255),
+    Remarks MEMO,
+    LastModifiedBy TEXT(50),
+    CreatedDate DATETIME,
+    LastModifiedDate DATETIME
+);
+
+CREATE TABLE EmployeeLeaves (
+    EmployeeLeavesId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    LeaveTypeId INTEGER,
+    LeaveYear INTEGER,
+    AllowedLeaves DOUBLE
+);
+
+-- End of area: organisation, holidays, leave (issue 6)
+
+-- Area: shifts (issue 7)
+
+INSERT INTO Shifts (ShiftId, ShiftFName, ShiftSName, BeginTime, EndTime, ShiftType, PartialDay, PartialDayBeginTime, PartialDayEndTime, GraceTime) VALUES (1, 'Weekly Off', 'WO', '00:00', '00:00', 'Shift', '', '', '', '');
+
+INSERT INTO Shifts (ShiftId, ShiftFName, ShiftSName, BeginTime, EndTime, ShiftDuration, ShiftType, PartialDay, PartialDayBeginTime, PartialDayEndTime, GraceTime) VALUES (2, 'General Shift', 'GS', '09:00', '18:00', 540, 'Shift', '', '', '', '');
+
+INSERT INTO Shifts (ShiftId, ShiftFName, ShiftSName, BeginTime, EndTime, ShiftType, PartialDay, PartialDayBeginTime, PartialDayEndTime, GraceTime) VALUES (3, 'Leave', 'LV', '00:00', '00:00', 'Shift', '', '', '', '');
+
+INSERT INTO Shifts (ShiftId, ShiftFName, ShiftSName, BeginTime, EndTime, ShiftType, PartialDay, PartialDayBeginTime, PartialDayEndTime, GraceTime) VALUES (4, 'Holiday', 'HL', '00:00', '00:00', 'Shift', '', '', '', '');
+
+CREATE TABLE ShiftGroups (
+    ShiftGroupId COUNTER PRIMARY KEY,
+    ShiftGroupFName TEXT(255),
+    ShiftGroupSName TEXT(255)
+);
+
+CREATE TABLE ShiftGroupShifts (
+    ShiftGroupShiftId COUNTER PRIMARY KEY,
+    ShiftGroupId INTEGER,
+    ShiftId INTEGER
+);
+
+CREATE TABLE ShiftCalendarShifts (
+    ShiftCalendarShiftId COUNTER PRIMARY KEY,
+    ShiftCalendarId INTEGER,
+    ShiftId INTEGER,
+    ShiftDate DATETIME
+);
+
+CREATE TABLE EmployeeShift (
+    EmployeeShiftId COUNTER PRIMARY KEY,
+    ShiftId INTEGER,
+    EmployeeId INTEGER,
+    FromDate DATETIME,
+    ToDate DATETIME,
+    ShiftType TEXT(50),
+    LastModifiedBy TEXT(50)
+);
+
+CREATE TABLE EmployeeShiftSchedule (
+    EmployeeShiftScheduleId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    ShiftId INTEGER,
+    ShiftDate DATETIME
+);
+
+CREATE TABLE ExtraHourShift (
+    ExtraHourShiftId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    MultiShiftdate DATETIME,
+    OnBehalfEmployeeId INTEGER,
+    Remarks MEMO,
+    IsCompensated INTEGER DEFAULT 0,
+    CompensatedDate DATETIME
+);
+
+-- End of area: shifts (issue 7)
+
+-- Area: employees (issue 8)
 
 CREATE TABLE ShiftRotationMasters (
     ShiftRotationMasterId COUNTER PRIMARY KEY,
@@ -498,9 +672,87 @@ CREATE TABLE EmployeePayDetails (
 
 -- Area: attendance (issue 12)
 
+
+CREATE TABLE SpecialEntries (
+    SpecialEntryId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    FromDate DATETIME,
+    ToDate DATETIME,
+    SpecialType TEXT(50),
+    SpecialEntryStatus TEXT(50),
+    Duration TEXT(50),
+    BeginTime TEXT(10),
+    EndTime TEXT(10),
+    BeginTime2 TEXT(10),
+    EndTime2 TEXT(10),
+    Remarks MEMO,
+    IsApproved INTEGER DEFAULT 0,
+    ApprovedBy TEXT(50)
+);
+
+CREATE TABLE AttendanceLogUpdateDetails (
+    AttendanceLogUpdateDetailId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    AttendanceDate DATETIME,
+    AttendanceRemarks MEMO,
+    AttendanceOverTime TEXT(50),
+    OTPreserved TEXT(50)
+);
+
+CREATE TABLE EmpShiftFromRosters (
+    EmpShiftFromRosterId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    ShiftId INTEGER,
+    ShiftDate DATETIME,
+    ShiftRosterId INTEGER
+);
+
 -- End of area: attendance (issue 12)
 
 -- Area: reports and other database (issue 13)
+
+CREATE TABLE EmployeesBio (
+    EmployeeBioId COUNTER PRIMARY KEY,
+    EmployeeId INTEGER,
+    BioType TEXT(50),
+    BioVersion TEXT(50),
+    BioId INTEGER,
+    Bio MEMO
+);
+
+CREATE TABLE ReportCustom (
+    ReportCustomId COUNTER PRIMARY KEY,
+    ReportName TEXT(255),
+    ReportFieldDisplayName TEXT(255),
+    ReportFieldValueName TEXT(255),
+    FieldOrder INTEGER
+);
+
+CREATE TABLE Vehicles (
+    VehicleId COUNTER PRIMARY KEY,
+    VehicleNumber TEXT(255),
+    VehicleBrand TEXT(255),
+    VehicleModel TEXT(255),
+    VehicleEdition TEXT(255),
+    VehicleOwnerName TEXT(255),
+    VehicleOwnerPhoneNumber TEXT(255),
+    VehicleType TEXT(255),
+    RecordStatus INTEGER DEFAULT 1
+);
+
+CREATE TABLE VehicleLogs (
+    VehicleLogId COUNTER PRIMARY KEY,
+    VehicleId INTEGER,
+    ConcernPerson INTEGER,
+    PurposeOfEntry TEXT(255),
+    VehicleInTime DATETIME,
+    VehicleOutTime DATETIME,
+    GateNumber TEXT(255),
+    MaterialCarriedInside MEMO,
+    Status TEXT(255),
+    BadgeValidity TEXT(255),
+    BadgeRemarks MEMO
+);
 
 -- End of area: reports and other database (issue 13)
 
@@ -573,6 +825,181 @@ CREATE TABLE DeviceLogs (
 -- End of area: mail, SMS, device status (issue 14)
 
 -- Area: access control (issue 15)
+
+CREATE TABLE BuildingLocations (
+    BuildingLocationId COUNTER PRIMARY KEY,
+    BuildingLocationName TEXT(255),
+    Type TEXT(255),
+    ParentId TEXT(255),
+    Description TEXT(255),
+    RecordStatus INTEGER
+);
+
+CREATE TABLE Controllers (
+    ControllerId COUNTER PRIMARY KEY,
+    ControllerName TEXT(255),
+    Type TEXT(255),
+    DoorCount TEXT(255),
+    BuildingLocationId INTEGER,
+    IsTCTIP YESNO,
+    IPAddress TEXT(255),
+    PortNumber TEXT(255),
+    BaudRate TEXT(255),
+    SerialPortNumber TEXT(255),
+    AntiPassback INTEGER,
+    Interlock INTEGER,
+    AutoSynchronizeDeviceTime YESNO,
+    SwitchTwoDoorway YESNO,
+    LastLogDownloadDate DATETIME,
+    RecordStatus INTEGER
+);
+
+CREATE TABLE ControllerDoors (
+    ControllerDoorId COUNTER PRIMARY KEY,
+    ControllerId INTEGER,
+    DoorName TEXT(255),
+    DoorNumber INTEGER,
+    ValidTimeZoneId INTEGER,
+    NormalOpenTimeZoneId INTEGER,
+    LockDriveDuration INTEGER,
+    PunchInterval INTEGER,
+    SensorType TEXT(255),
+    DoorStatusDelay INTEGER,
+    CloseAndReverseLock YESNO,
+    VerifyMode TEXT(255),
+    DuressPassword INTEGER,
+    EmergencyPassword INTEGER,
+    CurrentPanel YESNO,
+    AllPanel YESNO,
+    IsAttendance YESNO,
+    RecordStatus INTEGER
+);
+
+CREATE TABLE ControllerLogs (
+    ControllerLogId COUNTER PRIMARY KEY,
+    ControllerId INTEGER,
+    DownloadDate DATETIME,
+    LogDate DATETIME,
+    VerifyType TEXT(255),
+    InOutState TEXT(255),
+    UserId TEXT(255),
+    EventType MEMO,
+    RecordStatus INTEGER
+);
+
+CREATE TABLE TimeZones (
+    TimeZoneId COUNTER PRIMARY KEY,
+    TimeZoneName TEXT(255),
+    Description TEXT(255),
+    SundayTiming TEXT(255),
+    MondayTiming TEXT(255),
+    TuesdayTiming TEXT(255),
+    WednesdayTiming TEXT(255),
+    ThursdayTiming TEXT(255),
+    FridayTiming TEXT(255),
+    SaturdayTiming TEXT(255),
+    HolidayType1Timing TEXT(255),
+    HolidayType2Timing TEXT(255),
+    HolidayType3Timing TEXT(255),
+    RecordStatus INTEGER
+);
+
+INSERT INTO TimeZones (TimeZoneName, Description, SundayTiming, MondayTiming, TuesdayTiming, WednesdayTiming, ThursdayTiming, FridayTiming, SaturdayTiming, HolidayType1Timing, HolidayType2Timing, HolidayType3Timing, RecordStatus) VALUES ('Accessible 24 Hours', '', '    00:00;    23:59;    00:00;    00:00;    00:00;    00:00;', '    00:00;    23:59;    00:00;    00:00;    00:00;    00:00;', '    00:00;    23:59;    00:00;    00:00;    00:00;    00:00;', '    00:00;    23:59;    00:00;    00:00;    00:00;    00:00;', '    00:00;    23:59;    00:00;    00:00;    00:00;    00:00;', '    00:00;    23:59;    00:00;    00:00;    00:00;    00:00;', '    00:00;    23:59;    00:00;    00:00;    00:00;    00:00;', '    00:00;    23:59;    00:00;    00:00;    00:00;    00:00;', '    00:00;    23:59;    00:00;    00:00;    00:00;    00:00;', '    00:00;    23:59;    00:00;    00:00;    00:00;    00:00;', 1);
+
+CREATE TABLE AccessCards (
+    AccessCardId COUNTER PRIMARY KEY,
+    AccessCardNumber TEXT(255),
+    AccessCardName TEXT(255),
+    Description TEXT(255)
+);
+
+CREATE TABLE AccessCardDevices (
+    AccessCardDeviceId COUNTER PRIMARY KEY,
+    AccessCardId INTEGER,
+    DeviceId INTEGER,
+    FromDate DATETIME,
+    Todate DATETIME,
+    BeginTime TEXT(255),
+    EndTime TEXT(255),
+    TimeZoneIndex INTEGER
+);
+
+CREATE TABLE AccessGroups (
+    AccessGroupId COUNTER PRIMARY KEY,
+    AccessGroupName TEXT(255),
+    TimeZoneId INTEGER,
+    RecordStatus INTEGER
+);
+
+CREATE TABLE AccessGroupDoors (
+    AccessGroupDoorId COUNTER PRIMARY KEY,
+    AccessGroupId INTEGER,
+    ControllerId INTEGER,
+    DoorId INTEGER,
+    RecordStatus INTEGER
+);
+
+CREATE TABLE AccessGroupMembers (
+    AccessGroupMemberId COUNTER PRIMARY KEY,
+    AccessGroupId INTEGER,
+    EmployeeId INTEGER,
+    RecordStatus INTEGER
+);
+
+CREATE TABLE FirstCards (
+    FirstCardId COUNTER PRIMARY KEY,
+    FirstCardName TEXT(255),
+    TimeZoneId INTEGER,
+    DoorId INTEGER,
+    RecordStatus INTEGER
+);
+
+CREATE TABLE FirstCardMembers (
+    FirstCardMemberId COUNTER PRIMARY KEY,
+    FirstCardId INTEGER,
+    EmployeeId INTEGER,
+    RecordStatus INTEGER
+);
+
+CREATE TABLE MultiGroups (
+    MultiGroupId COUNTER PRIMARY KEY,
+    MultiGroupName TEXT(255),
+    Description TEXT(255),
+    RecordStatus INTEGER
+);
+
+CREATE TABLE MultiGroupMembers (
+    MultiGroupMemberId COUNTER PRIMARY KEY,
+    MultigroupId INTEGER,
+    EmployeeId INTEGER,
+    RecordStatus INTEGER
+);
+
+CREATE TABLE MultiCardCombinations (
+    MultiCardCombinationId COUNTER PRIMARY KEY,
+    MultiCardCombinationName TEXT(255),
+    ControllerId INTEGER,
+    DoorId INTEGER,
+    Group1 INTEGER,
+    Group2 INTEGER,
+    Group3 INTEGER,
+    Group4 INTEGER,
+    Group5 INTEGER,
+    RecordStatus INTEGER
+);
+
+CREATE TABLE LinkageSettings (
+    LinkageSettingId COUNTER PRIMARY KEY,
+    LinkageSettingName TEXT(255),
+    ControllerId INTEGER,
+    EventType TEXT(255),
+    InAddr TEXT(255),
+    OutType TEXT(255),
+    OutAddr TEXT(255),
+    OutTime TEXT(255),
+    Reserved TEXT(255),
+    RecordStatus INTEGER
+);
 
 -- End of area: access control (issue 15)
 

@@ -103,7 +103,7 @@ Namespace Manage
                 setupDB()
                 Dim cmdSelect As New OleDbCommand
                 cmdSelect.CommandText = "select * from  ( " & DatabaseConnection.vw_CompanyDepartmentShifts & " )  a " & _
-                " where CompanyId In(" & ObjCompanyIdList & ") and " & FilterExperession & "order by FromDate Desc,ToDate Desc"
+                " where CompanyId In(" & ObjCompanyIdList & ") and " & FilterExperession & " order by FromDate Desc,ToDate Desc"
                 Dim ds As New DataSet
                 MyFill(cmdSelect, ds)
                 objdataview = ds.Tables(0).DefaultView
@@ -133,7 +133,7 @@ Namespace Manage
                     MyExecuteNonQuery(cmddot)
                 Next
 
-                cmdselect = New OleDbCommand("Select CompanyDepartmentShiftId From CompanyDepartmentShifts Where ToDate  >= #" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and FromDate  <=#" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and ToDate  <= #" & objCompanyDepartmentShift.ToDate.ToString("yyyy-MM-dd") & "# and DepartmentId=" & objCompanyDepartmentShift.DepartmentId & " and CompanyId=" & objCompanyDepartmentShift.CompanyId & "and CompanyDepartmentShiftId<>" & objCompanyDepartmentShift.CompanyDepartmentShiftId & "")
+                cmdselect = New OleDbCommand("Select CompanyDepartmentShiftId From CompanyDepartmentShifts Where ToDate  >= #" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and FromDate  <=#" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and ToDate  <= #" & objCompanyDepartmentShift.ToDate.ToString("yyyy-MM-dd") & "# and DepartmentId=" & objCompanyDepartmentShift.DepartmentId & " and CompanyId=" & objCompanyDepartmentShift.CompanyId & " and CompanyDepartmentShiftId<>" & objCompanyDepartmentShift.CompanyDepartmentShiftId & "")
                 dt = New DataTable
                 MyTableFill(cmdselect, dt)
                 For i = 0 To dt.Rows.Count - 1
@@ -141,7 +141,7 @@ Namespace Manage
                     MyExecuteNonQuery(cmddot)
                 Next
 
-                cmdselect = New OleDbCommand("Select CompanyDepartmentShiftId From CompanyDepartmentShifts Where FromDate  >= #" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and FromDate  <=#" & objCompanyDepartmentShift.ToDate.ToString("yyyy-MM-dd") & "#  and DepartmentId=" & objCompanyDepartmentShift.DepartmentId & "and CompanyId=" & objCompanyDepartmentShift.CompanyId & " and CompanyDepartmentShiftId<>" & objCompanyDepartmentShift.CompanyDepartmentShiftId & "")
+                cmdselect = New OleDbCommand("Select CompanyDepartmentShiftId From CompanyDepartmentShifts Where FromDate  >= #" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and FromDate  <=#" & objCompanyDepartmentShift.ToDate.ToString("yyyy-MM-dd") & "#  and DepartmentId=" & objCompanyDepartmentShift.DepartmentId & " and CompanyId=" & objCompanyDepartmentShift.CompanyId & " and CompanyDepartmentShiftId<>" & objCompanyDepartmentShift.CompanyDepartmentShiftId & "")
                 dt = New DataTable
                 MyTableFill(cmdselect, dt)
                 For i = 0 To dt.Rows.Count - 1
@@ -149,7 +149,7 @@ Namespace Manage
                     MyExecuteNonQuery(cmddot)
                 Next
 
-                cmdselect = New OleDbCommand("Select CompanyDepartmentShiftId,ToDate,ShiftId,ShiftType From CompanyDepartmentShifts Where FromDate  <= #" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and ToDate  >=#" & objCompanyDepartmentShift.ToDate.ToString("yyyy-MM-dd") & "#  and DepartmentId=" & objCompanyDepartmentShift.DepartmentId & "and CompanyId=" & objCompanyDepartmentShift.CompanyId & " and CompanyDepartmentShiftId<>" & objCompanyDepartmentShift.CompanyDepartmentShiftId & "")
+                cmdselect = New OleDbCommand("Select CompanyDepartmentShiftId,ToDate,ShiftId,ShiftType From CompanyDepartmentShifts Where FromDate  <= #" & objCompanyDepartmentShift.FromDate.ToString("yyyy-MM-dd") & "# and ToDate  >=#" & objCompanyDepartmentShift.ToDate.ToString("yyyy-MM-dd") & "#  and DepartmentId=" & objCompanyDepartmentShift.DepartmentId & " and CompanyId=" & objCompanyDepartmentShift.CompanyId & " and CompanyDepartmentShiftId<>" & objCompanyDepartmentShift.CompanyDepartmentShiftId & "")
                 dt = New DataTable
                 MyTableFill(cmdselect, dt)
                 For i = 0 To dt.Rows.Count - 1

@@ -1,42 +1,48 @@
 Imports System.Data.OleDb
+Imports eTimeTrackLiteLibrary.Data.Common
+Imports eTimeTrackLiteLibrary.Data.Master
 
 Namespace Manage
     Partial Public Class DepartmentManagement
         Inherits DatabaseConnection
 
         ''' <summary>
-        ''' Adds a department and sets objDepartment.DepartmentId to its new id. Refuses an empty
-        ''' name and a name already held by another department; the message comes back in
-        ''' objError.Message.
+        ''' Adds a department (the employee import adds the ones its rows name) and hands the new id
+        ''' back in objDepartment.DepartmentId. An empty name, or a name an active department already
+        ''' has, comes back in objError.Message and nothing is written.
         ''' </summary>
-        Public Shared Sub AddDepartment(ByRef objDepartment As Data.Master.Department, ByRef objError As Data.Common.ErrorObj)
+        Public Shared Sub AddDepartment(ByRef objDepartment As Department, ByRef objError As ErrorObj)
+            If Trim(objDepartment.DepartmentFullName) = "" Then
+                objError.Message = "Please enter Department Name."
+                Exit Sub
+            ElseIf Trim(objDepartment.DepartmentShortName) = "" Then
+                objError.Message = "Please enter Short Name."
+                Exit Sub
+            End If
             Try
-                If Trim(objDepartment.DepartmentFullName) = "" Then
-                    objError.Message = "Please enter Department Name."
-                    Exit Sub
-                ElseIf Trim(objDepartment.DepartmentShortName) = "" Then
-                    objError.Message = "Please enter Short Name."
-                    Exit Sub
-                End If
                 setupDB()
-                Dim cmd As New OleDbCommand("Select DepartmentId From Departments Where (DepartmentFName= ? or DepartmentSName= ?) and RecordStatus=1")
-                cmd.Parameters.AddWithValue("@DepartmentFName", Trim(objDepartment.DepartmentFullName))
-                cmd.Parameters.AddWithValue("@DepartmentSName", Trim(objDepartment.DepartmentShortName))
-                Dim dt As New DataTable
-                MyTableFill(cmd, dt)
-                If dt.Rows.Count > 0 Then
-                    objError.Message = "Department Name or Short Name already exists."
+                Dim oCmd As New OleDbCommand("Select DepartmentId From Departments Where (DepartmentFName=? or DepartmentSName=?) and RecordStatus=1 ")
+                oCmd.Parameters.AddWithValue("@DepartmentFName", Trim(objDepartment.DepartmentFullName))
+                oCmd.Parameters.AddWithValue("@DepartmentSName", Trim(objDepartment.DepartmentShortName))
+                Dim dtCheck As New DataTable
+                MyTableFill(oCmd, dtCheck)
+                If dtCheck.Rows.Count > 0 Then
+                    objError.Message = "Department Full Name or Department Short Name already exists"
                     Exit Sub
                 End If
-                cmd = New OleDbCommand("Insert into Departments(DepartmentFName,DepartmentSName,Description) values(?,?,?)")
-                cmd.Parameters.AddWithValue("@DepartmentFName", Trim(objDepartment.DepartmentFullName))
-                cmd.Parameters.AddWithValue("@DepartmentSName", Trim(objDepartment.DepartmentShortName))
-                cmd.Parameters.AddWithValue("@Description", objDepartment.Description)
-                MyExecuteNonQuery(cmd)
-                cmd = New OleDbCommand("Select max(DepartmentId) as DepartmentId From Departments")
-                dt = New DataTable
-                MyTableFill(cmd, dt)
-                If dt.Rows.Count > 0 Then objDepartment.DepartmentId = dt.Rows(0)("DepartmentId")
+
+                oCmd = New OleDbCommand("Insert into Departments(DepartmentFName,DepartmentSName,Description) values(?,?,?)")
+                oCmd.Parameters.AddWithValue("@DepartmentFName", Trim(objDepartment.DepartmentFullName))
+                oCmd.Parameters.AddWithValue("@DepartmentSName", Trim(objDepartment.DepartmentShortName))
+                oCmd.Parameters.AddWithValue("@Description", If(objDepartment.Description, ""))
+                MyExecuteNonQuery(oCmd)
+
+                oCmd = New OleDbCommand("Select max(DepartmentId) as DepartmentId From Departments")
+                Dim dtId As New DataTable
+                MyTableFill(oCmd, dtId)
+                If dtId.Rows.Count > 0 Then
+                    objDepartment.DepartmentId = CInt(dtId.Rows(0)("DepartmentId"))
+                End If
             Catch ex As Exception
                 objError.Message = ex.Message
             Finally

@@ -5,8 +5,6 @@
 Namespace Global.System.Data.OleDb
 
     Public Class OleDbCommand
-        Implements IDisposable
-
         Private mCommandText As String = ""
         Private ReadOnly mParameters As New OleDbParameterCollection()
 
@@ -45,7 +43,7 @@ Namespace Global.System.Data.OleDb
             End Get
         End Property
 
-        ''' <summary>Rows changed by an INSERT, UPDATE or DELETE; 0 for other statements.</summary>
+        ''' <summary>Rows changed by an INSERT, UPDATE or DELETE.</summary>
         Public Function ExecuteNonQuery() As Integer
             Dim affected As Integer
             JetSqlite.Run(Me, "ExecuteNonQuery", False, affected)
@@ -64,10 +62,10 @@ Namespace Global.System.Data.OleDb
         Public Function ExecuteReader() As OleDbDataReader
             Dim affected As Integer
             Dim table As DataTable = JetSqlite.Run(Me, "ExecuteReader", True, affected)
-            Return New OleDbDataReader(table, affected)
+            Return New OleDbDataReader(table)
         End Function
 
-        Public Sub Dispose() Implements IDisposable.Dispose
+        Public Sub Dispose()
         End Sub
     End Class
 

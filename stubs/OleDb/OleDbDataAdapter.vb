@@ -5,8 +5,6 @@
 Namespace Global.System.Data.OleDb
 
     Public Class OleDbDataAdapter
-        Implements IDisposable
-
         Public Sub New()
         End Sub
 
@@ -65,7 +63,7 @@ Namespace Global.System.Data.OleDb
             End Try
         End Function
 
-        Public Sub Dispose() Implements IDisposable.Dispose
+        Public Sub Dispose()
         End Sub
     End Class
 
