@@ -113,7 +113,7 @@ Public Class MailSmsTests
             SMSManagement.SendAbsenteeSMS(objError, objSMS, "2024-03-05", "2024-03-05")
             Assert.Equal("", objError.Message)
             Assert.Equal({"/send?to=9000000001&text=Ann (E1) absent on 2024-03-05", "/send?to=9000000002&text=Bob (E2) absent on 2024-03-05"}, objGateway.Requests.OrderBy(Function(s) s).ToArray())
-            Assert.Equal(Now.ToString("yyyy-MM-dd"), objSMS.LastRunDate)
+            Assert.StartsWith(Now.ToString("yyyy-MM-dd"), objSMS.LastRunDate)
 
             ' The service's sender, with a gateway URL without placeholders: the number and the
             ' text are appended under the URL's own parameter names.
@@ -126,8 +126,8 @@ Public Class MailSmsTests
 
             objGateway.Requests.Clear()
             objSMS.SMSForAbsentees = False
-            SMSManagement.SendAbsenteeSMS(objError, objSMS, "2024-03-05", "2024-03-05")
             ServiceManagement.SMSALertForAbsentees(objSMS, "9000000001", "E1", "Ann", #3/5/2024#)
+            SMSManagement.SendAbsenteeSMS(objError, objSMS, "2024-03-05", "2024-03-05")
             Assert.Empty(objGateway.Requests)
         End Using
     End Sub

@@ -96,12 +96,13 @@ Public Class MasterSettingsTests
     Public Sub RefusesBadSettingsAndNumericCodesOverAlphanumericEmployees()
         NewDatabase()
         Dim objSettings As MasterSettings = ReadSettings()
+        Dim intMinDiff As Integer = objSettings.MinDiffBetweenTwoPunch
         objSettings.AttendanceYearStartMonth = "13"
-        objSettings.MinDiffBetweenTwoPunch = 9
+        objSettings.MinDiffBetweenTwoPunch = intMinDiff + 1
         Dim objError As New ErrorObj
         MasterSettingsManagement.UpdateMasterDetails(objSettings, objError)
         Assert.Equal("Please Enter Valid Attendance Year Start Time.", objError.Message)
-        Assert.Equal(0, ReadSettings().MinDiffBetweenTwoPunch)
+        Assert.Equal(intMinDiff, ReadSettings().MinDiffBetweenTwoPunch)
 
         objSettings = ReadSettings()
         objSettings.IsFixedShift = True
@@ -111,10 +112,10 @@ Public Class MasterSettingsTests
 
         Execute("INSERT INTO Employees (EmployeeCode, RecordStatus) VALUES ('A17', 1)")
         objSettings = ReadSettings()
-        objSettings.MinDiffBetweenTwoPunch = 9
+        objSettings.MinDiffBetweenTwoPunch = intMinDiff + 1
         MasterSettingsManagement.UpdateMasterDetails(objSettings, objError)
         Assert.StartsWith("Some Employees in database is already Alpha Numeric", objError.Message)
-        Assert.Equal(0, ReadSettings().MinDiffBetweenTwoPunch)
+        Assert.Equal(intMinDiff, ReadSettings().MinDiffBetweenTwoPunch)
     End Sub
 
     <Fact>
