@@ -14,7 +14,35 @@ CREATE TABLE MasterSettings (
     ShiftBeginTime TEXT(10) DEFAULT '09:00',
     ShiftEndTime TEXT(10) DEFAULT '18:00',
     PunchBeginDuration INTEGER DEFAULT 240,
-    MinDiffBetweenTwoPunch INTEGER DEFAULT 5
+    MinDiffBetweenTwoPunch INTEGER DEFAULT 5,
+    IsAlphaNumericEmployeeCode YESNO DEFAULT 0,
+    IsAutoClearLogs YESNO DEFAULT 0,
+    IsDeviceCodeSame YESNO DEFAULT 0,
+    MemoAbsentSubject MEMO DEFAULT 'ABSENTEEISM NOTICE/MEMO.',
+    MemoLateEarlySubject MEMO DEFAULT 'LATE-COMING/EARLY-GOING NOTICE/MEMO.',
+    MemoMissedPunchSubject MEMO DEFAULT 'MISSED OUT PUNCH NOTICE/MEMO.',
+    MemoHalfDayForLateEarlySubject MEMO DEFAULT 'HALF DAY FOR LATE-COMING/EARLY-GOING NOTICE/MEMO.',
+    MemoAbsentText MEMO DEFAULT 'It has been observed from the Attendance Record that you were Absent from the duty unauthorisedly i.e. without permission on below said attendance date. Please give an explanation to the Authorised person immediately.',
+    MemoLateEarlyText MEMO DEFAULT 'It has been observed from the Attendance Record that you were  Coming Late or Going Early from the duty unauthorisedly i.e. without permission on below said attendance date. Please give an explanation to the Authorised person immediately.',
+    MemoMissedPunchText MEMO DEFAULT 'It  has been observed from the Attendance Record that you are not punching properly which is resulting into Missed Out Punch records in our attendance reports. Kindly explain the reason and co-operate with us to know exact out punch.',
+    MemoHalfDayForLateEarlyText MEMO DEFAULT 'It has been observed from the Attendance Record that you were late coming/early going unauthorisedly i.e. without permission on below said attendance date. Hence, we have marked you as Half day.',
+    MemoSignature MEMO DEFAULT 'Administrator',
+    IsOTVisibleInESS YESNO DEFAULT 0,
+    IsAutoBackUp YESNO DEFAULT 0,
+    BackUpdays INTEGER DEFAULT 0,
+    AutoBackuppath TEXT(255) DEFAULT '',
+    IsAutoShift YESNO DEFAULT 0,
+    EmployeePhotoPath TEXT(255) DEFAULT '',
+    VisitorPhotoPath TEXT(255) DEFAULT '',
+    VisitorFingerPrintPath TEXT(255) DEFAULT '',
+    VehiclePhotoPath TEXT(255) DEFAULT '',
+    LiecenceKey MEMO,
+    C1 TEXT(255),
+    C2 TEXT(255),
+    C3 TEXT(255),
+    C4 TEXT(255),
+    C5 TEXT(255),
+    C15 TEXT(255) DEFAULT ''
 );
 
 INSERT INTO MasterSettings (MasterSettingsId) VALUES (1);
@@ -423,58 +451,6 @@ CREATE TABLE Geofences (
 -- End of area: users and the upgrade (issue 4)
 
 -- Area: master settings and licence (issue 5)
-CREATE TABLE MasterSettings (
-    MasterSettingsId COUNTER PRIMARY KEY,
-    Version TEXT(50) DEFAULT 'eTimeTrackLite 12.7',
-    IsAlphaNumericEmployeeCode YESNO DEFAULT 0,
-    IsAutoClearLogs YESNO DEFAULT 0,
-    IsDeviceCodeSame YESNO DEFAULT 0,
-    IsFixedShift YESNO DEFAULT 0,
-    ShiftBeginTime TEXT(50) DEFAULT '09:00',
-    ShiftEndTime TEXT(50) DEFAULT '18:00',
-    ExtraHourShiftExpires INTEGER DEFAULT 0,
-    AttendanceYearStartDate INTEGER DEFAULT 1,
-    AttendanceYearStartMonth INTEGER DEFAULT 1,
-    PunchBeginDuration INTEGER DEFAULT 0,
-    MemoAbsentSubject MEMO DEFAULT 'ABSENTEEISM NOTICE/MEMO.',
-    MemoLateEarlySubject MEMO DEFAULT 'LATE-COMING/EARLY-GOING NOTICE/MEMO.',
-    MemoMissedPunchSubject MEMO DEFAULT 'MISSED OUT PUNCH NOTICE/MEMO.',
-    MemoHalfDayForLateEarlySubject MEMO DEFAULT 'HALF DAY FOR LATE-COMING/EARLY-GOING NOTICE/MEMO.',
-    MemoAbsentText MEMO DEFAULT 'It has been observed from the Attendance Record that you were Absent from the duty unauthorisedly i.e. without permission on below said attendance date. Please give an explanation to the Authorised person immediately.',
-    MemoLateEarlyText MEMO DEFAULT 'It has been observed from the Attendance Record that you were  Coming Late or Going Early from the duty unauthorisedly i.e. without permission on below said attendance date. Please give an explanation to the Authorised person immediately.',
-    MemoMissedPunchText MEMO DEFAULT 'It  has been observed from the Attendance Record that you are not punching properly which is resulting into Missed Out Punch records in our attendance reports. Kindly explain the reason and co-operate with us to know exact out punch.',
-    MemoHalfDayForLateEarlyText MEMO DEFAULT 'It has been observed from the Attendance Record that you were late coming/early going unauthorisedly i.e. without permission on below said attendance date. Hence, we have marked you as Half day.',
-    MemoSignature MEMO DEFAULT 'Administrator',
-    IsOTVisibleInESS YESNO DEFAULT 0,
-    MinDiffBetweenTwoPunch INTEGER DEFAULT 0,
-    IsAutoBackUp YESNO DEFAULT 0,
-    BackUpdays INTEGER DEFAULT 0,
-    AutoBackuppath TEXT(255) DEFAULT '',
-    IsAutoShift YESNO DEFAULT 0,
-    EmployeePhotoPath TEXT(255) DEFAULT '',
-    VisitorPhotoPath TEXT(255) DEFAULT '',
-    VisitorFingerPrintPath TEXT(255) DEFAULT '',
-    VehiclePhotoPath TEXT(255) DEFAULT '',
-    LastBackUpDate DATETIME,
-    LiecenceKey MEMO,
-    C1 TEXT(255),
-    C2 TEXT(255),
-    C3 TEXT(255),
-    C4 TEXT(255),
-    C5 TEXT(255),
-    C15 TEXT(255) DEFAULT ''
-);
-
-CREATE TABLE Employees (
-    EmployeeId COUNTER PRIMARY KEY,
-    EmployeeCode TEXT(50),
-    CompanyId INTEGER,
-    RecordStatus INTEGER DEFAULT 1
-);
-
-CREATE TABLE Devices (
-    DeviceId COUNTER PRIMARY KEY
-);
 
 -- End of area: master settings and licence (issue 5)
 
@@ -997,38 +973,6 @@ CREATE TABLE SMSSettings (
     C5 TEXT(255),
     C6 TEXT(255),
     C7 TEXT(255)
-);
-
-CREATE TABLE Employees (
-    EmployeeId COUNTER PRIMARY KEY,
-    EmployeeCode TEXT(50),
-    EmployeeName TEXT(255),
-    EmployeeCodeInDevice TEXT(50),
-    ContactNo TEXT(50),
-    Status TEXT(50),
-    RecordStatus INTEGER DEFAULT 1
-);
-
-CREATE TABLE AttendanceLogs (
-    AttendanceLogId COUNTER PRIMARY KEY,
-    AttendanceDate DATETIME,
-    EmployeeId INTEGER,
-    Absent DOUBLE
-);
-
-CREATE TABLE Devices (
-    DeviceId COUNTER PRIMARY KEY,
-    DeviceSName TEXT(255),
-    SerialNumber TEXT(255),
-    DeviceDirection TEXT(50),
-    LastLogDownloadDate DATETIME
-);
-
-CREATE TABLE DeviceLogs (
-    DeviceLogId COUNTER PRIMARY KEY,
-    DeviceId INTEGER,
-    UserId TEXT(50),
-    LogDate DATETIME
 );
 
 -- End of area: mail, SMS, device status (issue 14)
