@@ -12,6 +12,10 @@ Module Program
         Dim blnNew As Boolean = Not File.Exists(strFile)
         SettingsManagement.SaveDBSettings("MS Access", strFile, "False", "", objError)
         If blnNew Then CreateDatabase()
+        UserManagement.AutoUpdateProductVersion(objError)
+        Dim objSettings As New eTimeTrackLiteLibrary.Data.Admin.MasterSettings
+        MasterSettingsManagement.GetMasterSettingsDetails(objSettings, objError)
+        Console.WriteLine("Database version: " & objSettings.Version & ", licence valid: " & objSettings.IsValidLicense)
 
         Dim objCompany As New Company With {.CompanyFName = "Example Works " & Now.ToString("HHmmss"), .CompanySName = "EW" & Now.ToString("HHmmss"),
             .Address = "1 Main Street", .IsVisible = True, .CompanyeMail = "office@example.com", .CompanyWebsite = "www.example.com"}
@@ -24,6 +28,36 @@ Module Program
         CompanyManagement.GetCompanyDetails(dvCompanies, True, objUser.CompanyIdList, objError)
         For Each drvCompany As DataRowView In dvCompanies
             Console.WriteLine("Company " & drvCompany("CompanyId") & ": " & drvCompany("CompanyFName") & " (" & drvCompany("CompanySName") & ")")
+        Next
+
+        ' An employee in a new department and category, two punches on the manual-entry device and
+        ' the attendance they give.
+        Dim strStamp As String = Now.ToString("HHmmss")
+        Dim objDepartment As New Department With {.DepartmentFullName = "Stores " & strStamp, .DepartmentShortName = "ST" & strStamp}
+        DepartmentManagement.AddDepartment(objDepartment, objError)
+        Dim objCategory As New Category With {.CategoryFName = "General " & strStamp, .CategorySName = "GN" & strStamp, .MinOT = "30", .MaxOT = "240",
+            .GraceTime = "10", .EarlyGoingGraceTime = "5", .HalfDayMins = "240", .AbsentDayMins = "120", .ConsiderFirstLastPunch = "1",
+            .MarkAsAbsentForLate = "0", .ContiousLateDay = "3", .WeeklyOff1 = "0", .WeeklyOff2 = "6", .OvertimeFormula = "Total Duration - Shift Hours",
+            .ConsiderEarlyPunch = "True", .ConsiderLatePunch = "True", .SundayWeeklyOff = "True", .SaturdayWeeklyOff = "False", .WhichSaturday = "All",
+            .CalculateHalfDay = "True", .CalculateAbsentDay = "True", .PCalculateHalfDay = "False", .PCalculateAbsentDay = "False", .DeductBreakHours = "False",
+            .TransferHPintoCompOff = "False", .TransferWOPintoCompOff = "False", .ForMissedPunch = "False", .MarkWOandHAsAbsent = "0", .MarkWOandHAsPreDayAbsent = "0"}
+        CategoryManagement.AddCategory(objCategory, objError)
+        Console.WriteLine("AddCategory: id " & objCategory.CategoryId & If(objError.Message = "", "", " (" & objError.Message & ")"))
+        Dim objEmployee As New Employee With {.EmployeeCode = "E" & strStamp, .EmployeeName = "Asha", .DeviceCode = strStamp, .Gender = "Female",
+            .CompanyId = objCompany.CompanyId, .DepartmentId = objDepartment.DepartmentId, .CategoryId = objCategory.CategoryId,
+            .Designation = "Clerk", .EmployementType = "Permanent", .Status = "Working", .DOJ = #1/1/2020#, .LastModifiedBy = "admin"}
+        EmployeeManagement.AddEmployee(objEmployee, objError)
+        Console.WriteLine("AddEmployee: id " & objEmployee.EmployeeId & If(objError.Message = "", "", " (" & objError.Message & ")"))
+        For Each strPunch As String In {"2024-03-04 08:55:00", "2024-03-04 18:05:00"}
+            objError = New ErrorObj
+            DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 1, .DeviceEmpCode = strStamp, .LogDateInString = strPunch, .DownloadDate = strPunch}, objError)
+            Console.WriteLine("Punch " & strPunch & If(objError.Message = "", "", " (" & objError.Message & ")"))
+        Next
+        ServiceManagement.CalculateAttendanceProcess(#3/4/2024#, #3/4/2024#, "EmployeeId=" & objEmployee.EmployeeId, "", "")
+        Dim dsAttendance As DataSet = Nothing
+        ReportManagement.LoadReportData("AttendanceDate = #2024-03-04# and EmployeeId=" & objEmployee.EmployeeId, objError, dsAttendance)
+        For Each drDay As DataRow In dsAttendance.Tables(0).Rows
+            Console.WriteLine("Attendance " & CDate(drDay("AttendanceDate")).ToString("yyyy-MM-dd") & ": " & drDay("StatusCode") & ", " & drDay("Duration") & " minutes")
         Next
     End Sub
 
