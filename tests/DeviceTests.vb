@@ -45,11 +45,13 @@ Public Class DeviceTests
         objDevice.DeviceId = intDeviceId
         DeviceManagement.UpdateDeviceById(objDevice, objError)
         Assert.Equal("", objError.Message)
-        Dim dt As DataTable = Query("select DeviceFName, SerialNumber, DeviceDirection, FaceDeviceType from Devices where DeviceId=" & intDeviceId)
-        Assert.Equal("Rear Gate", dt.Rows(0)("DeviceFName"))
-        Assert.Equal("SN101", dt.Rows(0)("SerialNumber"))
-        Assert.Equal("out", dt.Rows(0)("DeviceDirection"))
-        Assert.Equal("Normal", dt.Rows(0)("FaceDeviceType"))
+        Dim dvDevices As DataView = Nothing
+        DeviceManagement.GetDeviceDetails(dvDevices, objError, "DeviceSName")
+        Assert.Equal(1, dvDevices.Count)
+        Assert.Equal("Rear Gate", dvDevices(0)("DeviceFName"))
+        Assert.Equal("SN101", dvDevices(0)("SerialNumber1"))
+        Assert.Equal("out", dvDevices(0)("DeviceDirection"))
+        Assert.Equal("Normal", dvDevices(0)("FaceDeviceType"))
 
         Dim lstDevices As New ArrayList
         DeviceManagement.GetDeviceNamesList(lstDevices, objError)
@@ -107,6 +109,7 @@ Public Class DeviceTests
         Assert.Equal(2, Query("select * from PunchTimeDetails").Rows.Count)
 
         DeviceManagement.AddDeviceLogsForWeb(NewPunch(intInDevice, "102", "2023-04-01 08:00:00"), objError)
+        Assert.Equal("", objError.Message)
         Assert.Equal("in", Query("select Direction from DeviceLogs_4_2023 where UserId='102'").Rows(0)(0))
 
         Dim objPhoto As DeviceLogs = NewPunch(intInDevice, "101", "2023-03-15 09:05:00")
@@ -152,7 +155,9 @@ Public Class DeviceTests
         Dim lstBio As New ArrayList
         DeviceManagement.GetEmployeeBioDetailsByEmployeeId(lstBio, intEmployeeId, objError)
         Assert.Equal("", objError.Message)
-        Assert.Equal(0, lstBio.Count)
+        ' Only the fingerprints go; the palm template stays.
+        Assert.Equal(1, lstBio.Count)
+        Assert.Equal("Palm", DirectCast(lstBio(0), EmployeeBio).BioType)
     End Sub
 
     Private Shared Function NewFormat() As FormatSettings
@@ -171,6 +176,18 @@ Public Class DeviceTests
         objFormat.FTPReportType = "Custom"
         objFormat.HostName = "127.0.0.1"
         objFormat.Port = "21"
+        ' The FTP form hands on every one of its text boxes (an empty one as "").
+        objFormat.EnableFTPSettings = "True"
+        objFormat.SettingsType = "FTP"
+        objFormat.UserName = "ftpuser"
+        objFormat.UserPassword = ""
+        objFormat.Directory = "/logs"
+        objFormat.EnableProxy = "False"
+        objFormat.ProxyAddress = ""
+        objFormat.ProxyUserName = ""
+        objFormat.ProxyPassword = ""
+        objFormat.DailyRunTime = "23:00"
+        objFormat.LastRunTime = ""
         Return objFormat
     End Function
 

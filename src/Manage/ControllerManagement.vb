@@ -727,9 +727,9 @@ Namespace Manage
                 setupDB()
 
                 objCommand = New OleDb.OleDbCommand
-                ' Only logs whose own record and controller are both active are listed, newest
-                ' first within each controller.
-                objCommand.CommandText = "SELECT" & TopClause(NoofRecords) & " * FROM ( " & vw_ControllerLogs & " )  a " & " where  ControllerLogsRecordStatus=1 and ControllersRecordStatus=1 order by ControllerName,LogDate  desc "
+                ' Only logs matching the filter whose own record and controller are both active
+                ' are listed, newest first within each controller.
+                objCommand.CommandText = "SELECT" & TopClause(NoofRecords) & " * FROM ( " & vw_ControllerLogs & " )  a " & " where " & FilterExpression & " and ControllerLogsRecordStatus=1 and ControllersRecordStatus=1 order by ControllerName,LogDate  desc "
 
                 objDataset = New DataSet
                 MyFill(objCommand, objDataset)

@@ -141,7 +141,7 @@ Namespace Manage
                     Dim sConnection As String = ""
                     Dim sProvider As String = ""
                     Dim sDatabasePassword As String
-                    sDatabasePassword = Encryption64.Decrypt(.DatabasePassword, "torrania1234")
+                    sDatabasePassword = Encryption64.Decrypt(.DatabasePassword, "YOUR_ENCRYPTION_KEY")
 
                     If .DatabaseType = "Oracle" Then
                         'create connection String

@@ -193,10 +193,10 @@ Namespace Manage
 
         ''' <summary>
         ''' Writes a punch photo to the MySQL parallel database through ODBC. InsertCommand holds
-        ''' the mapped columns with their values bound, the photo among them as the one Byte()
-        ''' value, bound under "@" and its column name. When DuplicacyCheckQuery finds the punch
-        ''' ("Select 1 from T where ..."), only the photo column of that row is updated; otherwise
-        ''' the whole row is inserted. Failures go to objError.Message.
+        ''' the mapped columns with their values bound under "@" and the column name, the photo
+        ''' among them as the one Byte() value. When DuplicacyCheckQuery ("Select 1 from T where
+        ''' ...") finds the punch, only the photo column of that row is updated; otherwise the whole
+        ''' row is inserted. Failures go to objError.Message.
         ''' </summary>
         Public Shared Sub UpdateAttPhotoToParallelMySqlDatabase(ByVal InsertCommand As OdbcCommand, ByVal DuplicacyCheckQuery As String, ByVal strConnectionString As String, ByRef objError As ErrorObj)
             Dim OdbcConnection As OdbcConnection = New OdbcConnection
@@ -212,21 +212,21 @@ Namespace Manage
                 OdbcReader = OdbcCommand.ExecuteReader
                 Dim IsRecordExist As Boolean = OdbcReader.Read
                 OdbcReader.Close()
-
-                Dim PhotoParameter As OdbcParameter = Nothing
-                For Each Parameter As OdbcParameter In InsertCommand.Parameters
-                    If TypeOf Parameter.Value Is Byte() Then PhotoParameter = Parameter
-                Next
-                If IsRecordExist And PhotoParameter IsNot Nothing Then
-                    OdbcCommand = New OdbcCommand
-                    OdbcCommand.CommandText = PhotoUpdateQuery(DuplicacyCheckQuery, PhotoParameter.ParameterName)
-                    OdbcCommand.Parameters.AddWithValue(PhotoParameter.ParameterName, PhotoParameter.Value)
-                ElseIf Not IsRecordExist Then
-                    OdbcCommand = InsertCommand
+                If IsRecordExist Then
+                    Dim PhotoColumn As String = ""
+                    For Each Column As String In InsertColumns(InsertCommand.CommandText)
+                        Try
+                            If TypeOf InsertCommand.Parameters("@" & Column).Value Is Byte() Then PhotoColumn = Column
+                        Catch ex As Exception
+                        End Try
+                    Next
+                    If PhotoColumn = "" Then Exit Try
+                    OdbcCommand = New OdbcCommand(PhotoUpdateQuery(DuplicacyCheckQuery, PhotoColumn), OdbcConnection)
+                    OdbcCommand.Parameters.AddWithValue("@" & PhotoColumn, InsertCommand.Parameters("@" & PhotoColumn).Value)
                 Else
-                    Exit Try
+                    OdbcCommand = InsertCommand
+                    OdbcCommand.Connection = OdbcConnection
                 End If
-                OdbcCommand.Connection = OdbcConnection
                 OdbcCommand.CommandType = CommandType.Text
                 OdbcCommand.ExecuteNonQuery()
             Catch ex As Exception
@@ -258,21 +258,21 @@ Namespace Manage
                 OleDbReader = OleDbCommand.ExecuteReader
                 Dim IsRecordExist As Boolean = OleDbReader.Read
                 OleDbReader.Close()
-
-                Dim PhotoParameter As OleDbParameter = Nothing
-                For Each Parameter As OleDbParameter In InsertCommand.Parameters
-                    If TypeOf Parameter.Value Is Byte() Then PhotoParameter = Parameter
-                Next
-                If IsRecordExist And PhotoParameter IsNot Nothing Then
-                    OleDbCommand = New OleDbCommand
-                    OleDbCommand.CommandText = PhotoUpdateQuery(DuplicacyCheckQuery, PhotoParameter.ParameterName)
-                    OleDbCommand.Parameters.AddWithValue(PhotoParameter.ParameterName, PhotoParameter.Value)
-                ElseIf Not IsRecordExist Then
-                    OleDbCommand = InsertCommand
+                If IsRecordExist Then
+                    Dim PhotoColumn As String = ""
+                    For Each Column As String In InsertColumns(InsertCommand.CommandText)
+                        Try
+                            If TypeOf InsertCommand.Parameters("@" & Column).Value Is Byte() Then PhotoColumn = Column
+                        Catch ex As Exception
+                        End Try
+                    Next
+                    If PhotoColumn = "" Then Exit Try
+                    OleDbCommand = New OleDbCommand(PhotoUpdateQuery(DuplicacyCheckQuery, PhotoColumn), OleDbConnection)
+                    OleDbCommand.Parameters.AddWithValue("@" & PhotoColumn, InsertCommand.Parameters("@" & PhotoColumn).Value)
                 Else
-                    Exit Try
+                    OleDbCommand = InsertCommand
+                    OleDbCommand.Connection = OleDbConnection
                 End If
-                OleDbCommand.Connection = OleDbConnection
                 OleDbCommand.CommandType = CommandType.Text
                 OleDbCommand.ExecuteNonQuery()
             Catch ex As Exception
@@ -287,11 +287,18 @@ Namespace Manage
         End Sub
 
         ''' <summary>
-        ''' Turns "Select 1 from T where ..." into "Update T set Photo=? where ...", the column
-        ''' being the parameter name without its "@".
+        ''' The column names of "Insert Into T(A,B) Values(?,?) ": A and B.
         ''' </summary>
-        Private Shared Function PhotoUpdateQuery(ByVal DuplicacyCheckQuery As String, ByVal PhotoParameterName As String) As String
-            Return "Update " & DuplicacyCheckQuery.Substring("Select 1 from ".Length).Replace(" where ", " set " & PhotoParameterName.TrimStart("@"c) & "=? where ")
+        Private Shared Function InsertColumns(ByVal InsertQuery As String) As String()
+            Dim intStart As Integer = InsertQuery.IndexOf("(") + 1
+            Return InsertQuery.Substring(intStart, InsertQuery.IndexOf(")") - intStart).Split(","c)
+        End Function
+
+        ''' <summary>
+        ''' Turns "Select 1 from T where ..." into "Update T set Photo=? where ...".
+        ''' </summary>
+        Private Shared Function PhotoUpdateQuery(ByVal DuplicacyCheckQuery As String, ByVal PhotoColumn As String) As String
+            Return "Update " & DuplicacyCheckQuery.Substring("Select 1 from ".Length).Replace(" where ", " set " & PhotoColumn & "=? where ")
         End Function
     End Class
 End Namespace

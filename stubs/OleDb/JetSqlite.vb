@@ -5,8 +5,8 @@
 ' Only the Jet SQL forms that the library's statements use are rewritten for SQLite:
 '   #date# literals, and quoted text that is a whole date ('2024-01-31', '1/31/2024 10:00:00 AM'),
 '     become 'yyyy-MM-dd HH:mm:ss', the one form dates are stored in, so they compare as dates;
-'   SELECT [DISTINCT] TOP n ...  ->  SELECT [DISTINCT] ... LIMIT n;
-'   IsNull(x)  ->  ((x) IS NULL);  bare True / False  ->  -1 / 0;
+'   SELECT [DISTINCT] TOP n ...  ->  SELECT [DISTINCT] ... LIMIT n (also inside "( SELECT TOP ... )");
+'   IsNull(x)  ->  ((x) IS NULL);  bare True / False  ->  -1 / 0;  'text' + x  ->  'text' || x;
 '   CREATE TABLE / ALTER TABLE ... ADD: an AUTOINCREMENT or COUNTER column becomes
 '     INTEGER PRIMARY KEY AUTOINCREMENT (another primary key of that table becomes UNIQUE);
 '     text columns compare without case, as in Jet (COLLATE NOCASE); MEMO becomes LONGTEXT;
@@ -239,17 +239,48 @@ Namespace Global.System.Data.OleDb
                 Return list
             End If
 
-            m = Regex.Match(text, "^SELECT\s+(DISTINCT\s+)?TOP\s+(\d+)\s+(.*)$", OptionsI)
-            If m.Success Then
-                text = "SELECT " & m.Groups(1).Value & m.Groups(3).Value & " LIMIT " & m.Groups(2).Value
-            End If
-            list.Add(text)
+            list.Add(RewriteTop(text))
             Return list
         End Function
 
+        Private Shared ReadOnly TopClause As New Regex("\bSELECT\s+(DISTINCT\s+)?TOP\s+(\d+)\s+", OptionsI)
+
         ''' <summary>
-        ''' Rewrites, outside quoted text, "quoted" and [bracketed] names: #date# literals, IsNull(x), True and False;
-        ''' and quoted text that is a whole date into the stored date form.
+        ''' SELECT [DISTINCT] TOP n ... becomes SELECT [DISTINCT] ... LIMIT n, the LIMIT going at the
+        ''' end of that SELECT: the end of the statement, or the ")" closing a "( SELECT TOP ...".
+        ''' </summary>
+        Private Shared Function RewriteTop(ByVal text As String) As String
+            Dim m As Match = TopClause.Match(text)
+            While m.Success
+                Dim depth As Integer = 0
+                Dim quoted As Boolean = False
+                Dim finish As Integer = text.Length
+                For i As Integer = m.Index + m.Length To text.Length - 1
+                    Dim c As Char = text(i)
+                    If c = "'"c Then
+                        quoted = Not quoted
+                    ElseIf Not quoted AndAlso c = "("c Then
+                        depth += 1
+                    ElseIf Not quoted AndAlso c = ")"c Then
+                        depth -= 1
+                        If depth < 0 Then
+                            finish = i
+                            Exit For
+                        End If
+                    End If
+                Next
+                Dim body As String = text.Substring(m.Index + m.Length, finish - m.Index - m.Length).TrimEnd()
+                Dim head As String = "SELECT " & m.Groups(1).Value
+                text = text.Substring(0, m.Index) & head & body & " LIMIT " & m.Groups(2).Value & " " & text.Substring(finish)
+                m = TopClause.Match(text, m.Index + head.Length)
+            End While
+            Return text.TrimEnd()
+        End Function
+
+        ''' <summary>
+        ''' Rewrites, outside quoted text, "quoted" and [bracketed] names: #date# literals,
+        ''' IsNull(x), True, False and + next to quoted text; and quoted text that is a whole date
+        ''' into the stored date form.
         ''' </summary>
         Private Shared Function RewriteTokens(ByVal sql As String) As String
             Dim output As New StringBuilder(sql.Length + 16)
@@ -321,6 +352,10 @@ Namespace Global.System.Data.OleDb
                         output.Append(word)
                     End If
                     i = j
+                ElseIf c = "+"c AndAlso (output.ToString().TrimEnd().EndsWith("'") OrElse sql.Substring(i + 1).TrimStart().StartsWith("'")) Then
+                    ' 'del_' + Name: Jet joins text with +.
+                    output.Append("||")
+                    i += 1
                 ElseIf c = "("c Then
                     depth += 1
                     If isNullOpen Then
@@ -550,7 +585,9 @@ Namespace Global.System.Data.OleDb
                 ElseIf type Is GetType(Boolean) Then
                     If TypeOf value Is String Then
                         Dim text As String = CStr(value).Trim().ToLowerInvariant()
-                        Return text = "true" OrElse text = "yes" OrElse text = "on" OrElse (IsNumeric(text) AndAlso Val(text) <> 0)
+                        Dim number As Double
+                        If Double.TryParse(text, NumberStyles.Float, Invariant, number) Then Return number <> 0
+                        Return text = "true" OrElse text = "yes" OrElse text = "on"
                     End If
                     Return Convert.ToDouble(value, Invariant) <> 0
                 ElseIf type Is GetType(String) Then

@@ -6,16 +6,12 @@ Namespace Global.System.Data.OleDb
 
     ''' <summary>Walks the rows that ExecuteReader read, typed as Jet types them.</summary>
     Public Class OleDbDataReader
-        Implements IDisposable
-
         Private ReadOnly mTable As DataTable
-        Private ReadOnly mRecordsAffected As Integer
         Private mPosition As Integer = -1
         Private mClosed As Boolean
 
-        Friend Sub New(ByVal table As DataTable, ByVal recordsAffected As Integer)
+        Friend Sub New(ByVal table As DataTable)
             mTable = table
-            mRecordsAffected = recordsAffected
         End Sub
 
         Public Function Read() As Boolean
@@ -48,24 +44,8 @@ Namespace Global.System.Data.OleDb
             End Get
         End Property
 
-        Public Function GetValue(ByVal ordinal As Integer) As Object
-            Return Row(ordinal)
-        End Function
-
-        Public Function GetString(ByVal ordinal As Integer) As String
-            Return DirectCast(Row(ordinal), String)
-        End Function
-
-        Public Function IsDBNull(ByVal ordinal As Integer) As Boolean
-            Return Row.IsNull(ordinal)
-        End Function
-
         Public Sub Close()
             mClosed = True
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Close()
         End Sub
     End Class
 
