@@ -75,19 +75,27 @@ Public Class DeviceCommandTests
     End Sub
 
     <Fact>
-    Public Sub ServiceQueuesAPendingTitleOnceButTemplatesEveryTime()
+    Public Sub QueuesAStoredUserOnceAPendingTitleButTemplatesEveryTime()
         NewDatabase()
         AddDevice("Front", "SN200")
+        AddDevice("Rear", "SN201")
+        Execute("insert into Employees (EmployeeName, EmployeeCode, EmployeeCodeInDevice, RecordStatus, C7, EmployeeDevicePassword, EmployeeRFIDNumber, EmployeeDeviceGroup, VerificationType, DeviceExpiryRule, DeviceExpiryStartDate, DeviceExpiryEndDate) " &
+                "values ('Asha', '101', '101', 1, '14', '1234', '55501', '1', '15', 1, #2023-01-01#, #2023-12-31#)")
+        Dim dvDevices As DataView = Devices("0")
+        Assert.True(ServiceManagement.ExecuteDeviceCommands_AddUser("101", dvDevices, "", ""))
+        Assert.True(ServiceManagement.ExecuteDeviceCommands_AddUser("101", dvDevices, "", ""))
         Dim objError As New ErrorObj
-        ServiceManagement.AddDeviceCommand("SN200", NewCommand("Add User 101", "C:1:DATA USER PIN=101"), "2000-01-01", "1900-01-01", objError, "", "")
-        ServiceManagement.AddDeviceCommand("SN200", NewCommand("Add User 101", "C:1:DATA USER PIN=101"), "2000-01-01", "1900-01-01", objError, "", "")
         ServiceManagement.AddDeviceCommand("SN200", NewCommand("Add User 101 Fingerprint 0", "C:1:DATA FP"), "2000-01-01", "1900-01-01", objError, "", "")
         ServiceManagement.AddDeviceCommand("SN200", NewCommand("Add User 101 Fingerprint 0", "C:1:DATA FP"), "2000-01-01", "1900-01-01", objError, "", "")
         Assert.Equal("", objError.Message)
+
         Dim lstCommands As List(Of DeviceCommand) = Pending("SN200")
         Assert.Equal(New String() {"Add User 101", "Add User 101 Fingerprint 0", "Add User 101 Fingerprint 0"}, lstCommands.Select(Function(c) c.Title).ToArray())
+        Assert.Equal("C:UniqueId:DATA USER PIN=101" & vbTab & "Name=Asha" & vbTab & "Pri=14" & vbTab & "Passwd=1234" & vbTab & "Card=55501" & vbTab & "Grp=1" & vbTab & "Verify=15" & vbTab &
+                     "Expires=1" & vbTab & "StartDatetime=2023-01-01" & vbTab & "EndDatetime=2023-12-31" & vbLf, lstCommands(0).DeviceCommand)
+        Assert.Equal("Add User", Pending("SN201").Single().Type)
         ' The caller's creation date is replaced by the time of queuing.
-        Assert.Equal(Today, CDate(lstCommands(0).CreationDate).Date)
+        Assert.Equal(Today, CDate(lstCommands(1).CreationDate).Date)
     End Sub
 
     <Fact>
