@@ -164,9 +164,17 @@ Public Class DeviceCommandTests
         ServiceManagement.GetMobileDeviceId(strDeviceId, "", "")
         Assert.Equal(CStr(intMobile), strDeviceId)
 
+        ' The code a device must carry: its serial's character sum, reversed, into "1020304050607".
         Dim strCode As String = Nothing
-        ServiceManagement.GetActualDeviceActivationCode("A", strCode)
-        Assert.Equal("1020304056657", strCode)
+        ServiceManagement.GetActualDeviceActivationCode("SN400", strCode)
+        Assert.Equal("1020304350697", strCode)
+        Execute("update Devices set DeviceActivationCode='1020304350697', MasterId=0 where DeviceId=" & intMobile)
+        Dim intDeviceId As Integer, strMasterId As String = "", strFaceType As String = "", strStoredCode As String = ""
+        Dim objError As New ErrorObj
+        DeviceManagement.GetDeviceIdBySerialNumber("SN400", intDeviceId, strMasterId, strFaceType, objError, strStoredCode)
+        Assert.Equal("", objError.Message)
+        Assert.Equal(intMobile, intDeviceId)
+        Assert.Equal(strCode, strStoredCode)
         ServiceManagement.UpdateDeviceValidActivationStaus("SN400", "Valid", "", "")
         Assert.Equal("Valid", Query("select C3 from Devices where DeviceId=" & intMobile).Rows(0)(0))
     End Sub
