@@ -1,11 +1,13 @@
 Imports System.Web
 Imports eTimeTrackLiteLibrary.Data.Master
 
-' J37 device web API. ASP.NET's part: the request whose URL the members read.
+' J37 device web API. The host's part: the request whose URL the members read, and the
+' PROCESSOR_ARCHITECTURE variable that Windows sets and the MS Access branch reads.
 Public Class WebApiTests
     Private Shared Sub NewRequest()
         NewDatabase()
         HttpContext.Current = New HttpContext(New HttpRequest("", "http://localhost/api/", ""), New HttpResponse(New StringWriter()))
+        Environment.SetEnvironmentVariable("PROCESSOR_ARCHITECTURE", "AMD64")
     End Sub
 
     <Fact>

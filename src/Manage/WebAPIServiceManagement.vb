@@ -36,7 +36,7 @@ Namespace Manage
                     Case "MS Access"
                         DBTypeCode = "319"
                         ProcessorArchitecture = Environment.GetEnvironmentVariable("PROCESSOR_ARCHITECTURE")
-                        If Environment.Is64BitProcess Then
+                        If ProcessorArchitecture.IndexOf("64") > 0 Then
                             DbProvider = "Microsoft.ACE.OLEDB.12.0"
                         Else
                             DbProvider = "Microsoft.Jet.OLEDB.4.0"
