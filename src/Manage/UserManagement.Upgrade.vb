@@ -273,302 +273,92 @@ Namespace Manage
         End Sub
 
         ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 10.6" and then writes "eTimeTrackLite 10.7".
+        ''' The steps that change no schema: writes strTo only when the stored version is exactly
+        ''' strFrom, so the next step's check matches.
         ''' </summary>
+        Private Shared Sub MoveVersionOn(ByVal strFrom As String, ByVal strTo As String)
+            setupDB()
+            Dim dt As New DataTable
+            Dim Version As String = ""
+            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
+            MyTableFill(objOLECmd, dt)
+            If dt.Rows.Count > 0 Then
+                Version = dt.Rows(0)("Version")
+            End If
+
+            If Version = strFrom Then
+                objOLECmd.CommandText = "Update  MasterSettings set Version=?"
+                objOLECmd.Parameters.AddWithValue("@Version", strTo)
+                MyExecuteNonQuery(objOLECmd)
+            End If
+            dt.Dispose()
+            dt = Nothing
+            UnloadDB(False)
+        End Sub
+
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 10.6" to "eTimeTrackLite 10.7".</summary>
         Public Shared Sub UPdateVersion106to107()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 10.6" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 10.7'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 10.6", "eTimeTrackLite 10.7")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 10.7" and then writes "eTimeTrackLite 10.8".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 10.7" to "eTimeTrackLite 10.8".</summary>
         Public Shared Sub UPdateVersion107to108()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 10.7" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 10.8'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 10.7", "eTimeTrackLite 10.8")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 10.8" and then writes "eTimeTrackLite 10.9".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 10.8" to "eTimeTrackLite 10.9".</summary>
         Public Shared Sub UPdateVersion108to109()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 10.8" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 10.9'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 10.8", "eTimeTrackLite 10.9")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 10.9" and then writes "eTimeTrackLite 10.10".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 10.9" to "eTimeTrackLite 10.10".</summary>
         Public Shared Sub UPdateVersion109to110()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 10.9" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 10.10'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 10.9", "eTimeTrackLite 10.10")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 10.10" and then writes "eTimeTrackLite 10.11".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 10.10" to "eTimeTrackLite 10.11".</summary>
         Public Shared Sub UPdateVersion110to111()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 10.10" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 10.11'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 10.10", "eTimeTrackLite 10.11")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 10.11" and then writes "eTimeTrackLite 10.12".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 10.11" to "eTimeTrackLite 10.12".</summary>
         Public Shared Sub UPdateVersion111to112()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 10.11" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 10.12'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 10.11", "eTimeTrackLite 10.12")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 10.12" and then writes "eTimeTrackLite 10.13".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 10.12" to "eTimeTrackLite 10.13".</summary>
         Public Shared Sub UPdateVersion112to113()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 10.12" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 10.13'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 10.12", "eTimeTrackLite 10.13")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 10.13" and then writes "eTimeTrackLite 10.14".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 10.13" to "eTimeTrackLite 10.14".</summary>
         Public Shared Sub UPdateVersion113to114()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 10.13" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 10.14'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 10.13", "eTimeTrackLite 10.14")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 10.14" and then writes "eTimeTrackLite 10.15".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 10.14" to "eTimeTrackLite 10.15".</summary>
         Public Shared Sub UPdateVersion114to115()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 10.14" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 10.15'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 10.14", "eTimeTrackLite 10.15")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 10.15" and then writes "eTimeTrackLite 10.16".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 10.15" to "eTimeTrackLite 10.16".</summary>
         Public Shared Sub UPdateVersion115to116()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 10.15" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 10.16'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 10.15", "eTimeTrackLite 10.16")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 10.16" and then writes "eTimeTrackLite 10.17".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 10.16" to "eTimeTrackLite 10.17".</summary>
         Public Shared Sub UPdateVersion116to117()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 10.16" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 10.17'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 10.16", "eTimeTrackLite 10.17")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 10.17" and then writes "eTimeTrackLite 10.18".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 10.17" to "eTimeTrackLite 10.18".</summary>
         Public Shared Sub UPdateVersion117to118()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 10.17" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 10.18'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 10.17", "eTimeTrackLite 10.18")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 10.18" and then writes "eTimeTrackLite 10.19".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 10.18" to "eTimeTrackLite 10.19".</summary>
         Public Shared Sub UPdateVersion118to119()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 10.18" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 10.19'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 10.18", "eTimeTrackLite 10.19")
         End Sub
 
         ''' <summary>
@@ -688,142 +478,34 @@ Namespace Manage
             UnloadDB(False)
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 11.4" and then writes "eTimeTrackLite 11.5".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 11.4" to "eTimeTrackLite 11.5".</summary>
         Public Shared Sub UPdateVersion1104to1105()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 11.4" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 11.5'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 11.4", "eTimeTrackLite 11.5")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 11.5" and then writes "eTimeTrackLite 11.6".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 11.5" to "eTimeTrackLite 11.6".</summary>
         Public Shared Sub UPdateVersion1105to1106()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 11.5" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 11.6'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 11.5", "eTimeTrackLite 11.6")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 11.6" and then writes "eTimeTrackLite 11.7".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 11.6" to "eTimeTrackLite 11.7".</summary>
         Public Shared Sub UPdateVersion1106to1107()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 11.6" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 11.7'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 11.6", "eTimeTrackLite 11.7")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 11.7" and then writes "eTimeTrackLite 11.8".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 11.7" to "eTimeTrackLite 11.8".</summary>
         Public Shared Sub UPdateVersion1107to1108()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 11.7" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 11.8'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 11.7", "eTimeTrackLite 11.8")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 11.8" and then writes "eTimeTrackLite 11.9".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 11.8" to "eTimeTrackLite 11.9".</summary>
         Public Shared Sub UPdateVersion1108to1109()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 11.8" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 11.9'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 11.8", "eTimeTrackLite 11.9")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 11.9" and then writes "eTimeTrackLite 11.10".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 11.9" to "eTimeTrackLite 11.10".</summary>
         Public Shared Sub UPdateVersion1109to1110()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 11.9" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 11.10'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 11.9", "eTimeTrackLite 11.10")
         End Sub
 
         ''' <summary>
@@ -898,50 +580,14 @@ Namespace Manage
             UnloadDB(False)
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 12.0" and then writes "eTimeTrackLite 12.1".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 12.0" to "eTimeTrackLite 12.1".</summary>
         Public Shared Sub UPdateVersion1200to1210()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 12.0" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 12.1'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 12.0", "eTimeTrackLite 12.1")
         End Sub
 
-        ''' <summary>
-        ''' Changes no schema; moves the version on so the next step's check matches.
-        ''' Acts only when the stored version is exactly "eTimeTrackLite 12.1" and then writes "eTimeTrackLite 12.2".
-        ''' </summary>
+        ''' <summary>Changes no schema; moves the version on from "eTimeTrackLite 12.1" to "eTimeTrackLite 12.2".</summary>
         Public Shared Sub UPdateVersion1210to1220()
-            setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 12.1" Then
-                objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 12.2'"
-                MyExecuteNonQuery(objOLECmd)
-            End If
-            dt.Dispose()
-            dt = Nothing
-            UnloadDB(False)
+            MoveVersionOn("eTimeTrackLite 12.1", "eTimeTrackLite 12.2")
         End Sub
 
         ''' <summary>
