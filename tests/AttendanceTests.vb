@@ -86,6 +86,11 @@ Public Class AttendanceTests
         Dim drThursday As DataRow = Days(intEmployeeId).Rows(3)
         Assert.Equal(45, CInt(drThursday("OverTime")))
         Assert.Equal("Approved by HR", CStr(drThursday("Remarks")))
+        ' The calculation finds the correction by employee and date, as GetAttendanceDetail does.
+        Dim dtUpdated As DataTable = Query("select * from ( " & DatabaseConnection.vw_AttendanceUpdatedLogs & " ) a")
+        dtUpdated.PrimaryKey = {dtUpdated.Columns("EmployeeId"), dtUpdated.Columns("AttendanceDate")}
+        Assert.Equal("45", CalculateAttendenceManagement.GetAttendanceUpdatedDetail("2024-03-07", dtUpdated, CStr(intEmployeeId))("OTPreserved"))
+        Assert.Null(CalculateAttendenceManagement.GetAttendanceUpdatedDetail("2024-03-06", dtUpdated, CStr(intEmployeeId)))
 
         Dim objConnection = CalculateAttendenceManagement.OpenCalculateEmployeeAttendanceConnection()
         Assert.NotEqual("", CalculateAttendenceManagement.CalculateEmployeeAttendance(intEmployeeId + 50, #3/4/2024#, #3/10/2024#, Nothing, "EmployeeId=" & intEmployeeId + 50, objConnection))

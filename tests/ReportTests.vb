@@ -62,6 +62,46 @@ Public Class ReportTests
         Assert.Equal(1, ds.Tables(0).Rows.Count)
         Assert.Equal("1.25", ds.Tables(0).Rows(0)("NormalOTMultiplyBy"))
         Assert.Equal("", objError.Message)
+
+        ' Log, canteen and random-check reports read DeviceLogs (an older version's punches) and
+        ' each month's table; a punch held in both shows once.
+        Execute("update Devices set DeviceDirection='in' where DeviceId=3")
+        Execute("insert into CanteenItems (CanteenItemName, CanteenItemCode, CanteenItemSName, EmployeeContribution, EmployerContribution) values ('Lunch', '2', 'LN', '10', '30')")
+        Execute("insert into WorkCodes (WorkCode, WorKCodeName) values ('2', 'Lunch')")
+        Execute("insert into DeviceLogs (DeviceId, UserId, LogDate, Direction, IsApproved) values (3, '101', '2024-03-07 20:00:00', 'out', -1)")
+        For Each strPunch As String In {"2024-03-09 13:00:00", "2024-04-02 13:00:00"}
+            DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 3, .DeviceEmpCode = "101", .LogDateInString = strPunch, .DownloadDate = strPunch, .WorkCode = "2"}, objError)
+        Next
+        ds = New DataSet
+        ReportManagement.GetEmployeeLogDetailsByDatasset(ds, "UserId='101' and LogDate >= #2024-03-07#", objError, "2024-03-01", "2024-04-30")
+        Assert.Equal(5, ds.Tables(0).Rows.Count)
+        ds = New DataSet
+        ReportManagement.GetEmployeeCanteenLogsInDatasset(ds, "CanteenItemSName='LN'", objError, "2024-03-01", "2024-04-30")
+        Assert.Equal({"30", "30"}, ds.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("EmployerContribution"))).ToArray())
+        ds = New DataSet
+        ReportManagement.GetEmployeeCanteenWorkCodeLogsInDatasset(ds, "WorkCode='2'", objError, "2024-03-01", "2024-04-30")
+        Assert.Equal({"Lunch", "Lunch"}, ds.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("WorKCodeName"))).ToArray())
+        ds = New DataSet
+        ReportManagement.LoadRandomCheckReportData(ds, #3/10/2024#, objError)
+        Assert.Equal({"in", "in", "out"}, ds.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("AttDirection"))).OrderBy(Function(x) x).ToArray())
+        Assert.Equal("", objError.Message)
+
+        ' Payslip, loan and reimbursement records as their managers store them.
+        PayslipManagement.AddPayslip(New PaySlip With {.EmployeeId = intFirst, .PaySlipDate = "2024-03-31", .Basic = "10000", .HRA = "0", .DA = "0", .Conveyance = "0", .TDS = "0", .PF = "0", .ESIC = "0", .PT = "0",
+            .OTHours = "00:00", .OTPerHour = "0", .TotalOT = "0", .AbsentDays = "0", .LWOPDays = "0", .LOPPerDay = "0", .TotalLOP = "0", .PFEmployerContribution = "0", .ESICEmployerContribution = "0"}, objError)
+        LoanManagement.AddLoan(New Loan With {.EmployeeId = intFirst, .LoanDate = "2024-03-01", .LoanType = "Housing", .LoanAmount = "5000", .InterestRate = "5", .TotalAmount = "5250", .Remarks = ""}, objError)
+        ReimbursementManagement.AddReimbursement(New Reimbursement With {.EmployeeId = intFirst, .ReimbursementDate = "2024-03-05", .ReimbursementReason = "Travel", .ReimbursementAmount = "120", .Remarks = ""}, objError)
+        Assert.Equal("", objError.Message)
+        Dim dsPayslip As New DataSet, dsLoan As New DataSet, dsReimbursement As New DataSet, dsNone As New DataSet
+        ReportManagement.GetEmployeePaySlipRecordInDatasset(dsPayslip, "EmployeeId=" & intFirst, objError)
+        ReportManagement.GetEmployeeLoanRecordInDatasset(dsLoan, "EmployeeId=" & intFirst, objError)
+        ReportManagement.GetEmployeeReimbursementRecordInDatasset(dsReimbursement, "EmployeeId=" & intFirst, objError)
+        ReportManagement.GetEmployeePaySlipRecordInDatasset(dsNone, "EmployeeId=" & intSecond, objError)
+        Assert.Equal(10000.0, CDbl(dsPayslip.Tables(0).Rows(0)("Basic")))
+        Assert.Equal("Housing", dsLoan.Tables(0).Rows(0)("LoanType"))
+        Assert.Equal("Acme", dsReimbursement.Tables(0).Rows(0)("CompanySName"))
+        Assert.Equal(0, dsNone.Tables(0).Rows.Count)
+        Assert.Equal("", objError.Message)
     End Sub
 
     <Fact>

@@ -16,6 +16,17 @@ Public Class SettingsTests
         Assert.Equal("Please enter server name", objError.Message)
         SettingsManagement.GetDBSettings(strProvider, strServer, strDataSource, strAuthentication, blnPassword, strUser, strPassword, strPort, strService, New ErrorObj)
         Assert.Equal("MS Access", strProvider)
+
+        objError = New ErrorObj
+        SettingsManagement.SaveOracleDBSettings("Oracle", "127.0.0.1", "scott", "", "1521", "XE", objError)
+        Assert.Equal("Please enter  Database Password", objError.Message)
+        objError = New ErrorObj
+        SettingsManagement.SaveOracleDBSettings("Oracle", "127.0.0.1", "scott", "tiger", "1521", "XE", objError)
+        SettingsManagement.GetDBSettings(strProvider, strServer, strDataSource, strAuthentication, blnPassword, strUser, strPassword, strPort, strService, objError)
+        Assert.Equal({"Oracle", "127.0.0.1", "scott", "tiger", "1521", "XE"}, {strProvider, strServer, strUser, strPassword, strPort, strService})
+        Assert.DoesNotContain("tiger", File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, DatabaseConnection.DBSettingsFileName)))
+        SettingsManagement.SaveDBSettings("MS Access", strFile, "False", "", objError)
+        Assert.Equal("", objError.Message)
     End Sub
 
     <Fact>

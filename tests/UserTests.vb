@@ -51,6 +51,12 @@ Public Class UserTests
         UserManagement.GetUsersList(dvUsers, False, objError)
         Assert.Equal(1, dvUsers.Count)
         Assert.Equal("clerk", dvUsers(0)("LoginName"))
+        ' The web lists: a row per company and permission, and a row per company.
+        UserManagement.GetUsersListForWeb(dvUsers, False, objError)
+        Assert.Equal(New Integer() {5, 9}, dvUsers.Cast(Of DataRowView)().Select(Function(r) CInt(r("PermissionId"))).ToArray())
+        UserManagement.GetUsersListForWeb1(dvUsers, False, objError)
+        Assert.Equal(CompanyId, CInt(dvUsers(0)("CompanyId")))
+        Assert.Equal(1, dvUsers.Count)
         Dim dvPermissions As DataView = Nothing
         UserManagement.GetUsersPermissionsForWeb(dvPermissions, objError, CStr(objUser.UserId))
         Assert.Equal(New Integer() {5, 9}, dvPermissions.Cast(Of DataRowView)().Select(Function(r) CInt(r("PermissionId"))).ToArray())

@@ -237,7 +237,7 @@ ne:
             setupDB()
             Dim MyCommand As New OleDb.OleDbCommand
 
-            MyCommand.CommandText = "select LogDate,  EmployeeId, AttDirection,  EmployeeCode,  EmployeeName, CompanySName, DepartmentSName from  ( " & vw_DeviceLogList & " )  a  where IsApproved=-1 and  AttDirection <> '' and Logdate <= #" & CheckTime.ToString("yyyy-MM-dd HH:mm") & "# order by Logdate Desc"
+            MyCommand.CommandText = "select LogDate, UserId, EmployeeId, AttDirection,  EmployeeCode,  EmployeeName, CompanySName, DepartmentSName from  ( " & vw_DeviceLogList & " )  a  where IsApproved=-1 and  AttDirection <> '' and Logdate <= #" & CheckTime.ToString("yyyy-MM-dd HH:mm") & "# order by Logdate Desc"
             MyFill(MyCommand, SourceDataSet)
             SourceDataSet.Tables(0).PrimaryKey = New DataColumn() {SourceDataSet.Tables(0).Columns("UserId"), SourceDataSet.Tables(0).Columns("LogDate")}
 
@@ -251,7 +251,7 @@ ne:
             Dim LogTableName As String = "DeviceLogs_" & MonthYear
             vw_Attendancedata = vw_DeviceLogList.Replace("DeviceLogs", LogTableName)
 
-            MyCommand.CommandText = "select LogDate,  EmployeeId, AttDirection,  EmployeeCode,  EmployeeName, CompanySName, DepartmentSName,IsApproved from  ( " & vw_Attendancedata & " )  a  where IsApproved=-1 and AttDirection <> '' and Logdate <= #" & CheckTime.ToString("yyyy-MM-dd HH:mm") & "# order by Logdate Desc"
+            MyCommand.CommandText = "select LogDate, UserId, EmployeeId, AttDirection,  EmployeeCode,  EmployeeName, CompanySName, DepartmentSName,IsApproved from  ( " & vw_Attendancedata & " )  a  where IsApproved=-1 and AttDirection <> '' and Logdate <= #" & CheckTime.ToString("yyyy-MM-dd HH:mm") & "# order by Logdate Desc"
             If SourceDataSet.Tables(0).Rows.Count <= 0 Then
 
                 Try
