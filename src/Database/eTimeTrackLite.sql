@@ -453,6 +453,16 @@ CREATE TABLE Geofences (
     Locations MEMO
 );
 
+CREATE TABLE CanteenTimings (
+    CanteenTimingId COUNTER PRIMARY KEY,
+    CanteenTimingName TEXT(255),
+    CanteenTimingCode TEXT(255),
+    ItemsAllowed MEMO,
+    BeginTime TEXT(255),
+    EndTime TEXT(255),
+    DefaultItem TEXT(255)
+);
+
 -- End of area: users and the upgrade (issue 4)
 
 -- Area: master settings and licence (issue 5)

@@ -417,7 +417,7 @@ Namespace Manage
 
                 Dim objErrorObj As New Data.Common.ErrorObj
                 objSalaryStructure.EmployeeId = 0
-                objOleDbCommand = New OleDbCommand("Select EmployeeId From Employees Where  EmployeeCode= " & " '" & Replace(objSalaryStructure.Employee, "'", "''") & "' and EffectiveDate=#" & objSalaryStructure.EffectiveDate & "# ")
+                objOleDbCommand = New OleDbCommand("Select EmployeeId From Employees Where  EmployeeCode= " & " '" & Replace(objSalaryStructure.Employee, "'", "''") & "' ")
                 objDataTable = New DataTable
                 MyTableFill(objOleDbCommand, objDataTable)
                 If objDataTable.Rows.Count > 0 Then
