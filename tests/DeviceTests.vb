@@ -66,6 +66,16 @@ Public Class DeviceTests
         Assert.Equal("", objError.Message)
         Assert.Equal(2, dvStatus.Count)
 
+        ' The device service asks by serial number: the old one is gone with the update.
+        Dim blnNew, blnOld As Boolean
+        DeviceManagement.CheckExistenceOfDevice("SN101", blnNew, objError)
+        DeviceManagement.CheckExistenceOfDevice("SN100", blnOld, objError)
+        Assert.True(blnNew)
+        Assert.False(blnOld)
+        DeviceManagement.UpdateDeviceOpStampBySerialNumber("SN101", "4711", objError)
+        Assert.Equal("", objError.Message)
+        Assert.Equal("4711", Query("select OpStamp from Devices where DeviceId=" & intDeviceId).Rows(0)(0))
+
         DeviceManagement.DeleteDeviceById(intDeviceId, objError)
         Assert.Equal("", objError.Message)
         Assert.Equal(0, Query("select * from Devices where DeviceId=" & intDeviceId).Rows.Count)
@@ -120,6 +130,76 @@ Public Class DeviceTests
         dt = Query("select FileName, EmployeeImage from DeviceLogs_3_2023 where LogDate=#2023-03-15 09:05:00#")
         Assert.Equal("101.jpg", dt.Rows(0)("FileName"))
         Assert.Equal(New Byte() {1, 2, 3}, DirectCast(dt.Rows(0)("EmployeeImage"), Byte()))
+    End Sub
+
+    <Fact>
+    Public Sub RecordsDeviceRequestsAndFindsOrCreatesTheEmployeeOfADeviceCode()
+        NewDatabase()
+        Dim objError As New ErrorObj
+        Dim intDeviceId As Integer
+        DeviceManagement.AddDevice(intDeviceId, NewDevice("Front", "SN100", "in"), objError)
+        DeviceManagement.AddDeviceOperationLogs(4, "2023-03-15 09:00:00", "SN100", objError)
+        ' A second operation of the same device at the same time is dropped.
+        DeviceManagement.AddDeviceOperationLogs(5, "2023-03-15 09:00:00", "SN100", objError)
+        DeviceManagement.AddDeviceErrorMessage("SN100", "Bad record", "OPLOG 4", "2023-03-15 09:00:00", objError)
+        ServiceManagement.UpdateDevicePhotoStampBySerialNumber("SN100", "9999", objError, "", "")
+        Assert.Equal("", objError.Message)
+        Assert.Equal(4, Query("select DeviceOperationLogCode from DeviceOperationLogs").Rows.Cast(Of DataRow).Single()(0))
+        Assert.Equal("Bad record", Query("select ErrorMessage from DeviceErrorMessages where SerialNumber='SN100'").Rows(0)(0))
+        Assert.Equal("9999", Query("select AttPhotoStamp from Devices where SerialNumber='SN100'").Rows(0)(0))
+
+        Execute("insert into Employees (EmployeeName, EmployeeCode, EmployeeCodeInDevice, CompanyId, RecordStatus, C7) values ('Asha', 'E101', '101', 2, 1, '3')")
+        Dim intEmployeeId, intPrivilege, intCompanyId As Integer
+        Dim strName As String = ""
+        DeviceManagement.getEmployeeIdbyDeviceCodeForWeb("101", 1, intEmployeeId, objError, intPrivilege, CStr(intDeviceId), "1", strName, intCompanyId)
+        Assert.Equal(1, intEmployeeId)
+        Assert.Equal(3, intPrivilege)
+        ' An unknown code becomes a default employee with the device's privilege, found again later.
+        intPrivilege = 14
+        ServiceManagement.getEmployeeIdbyDeviceCodeForWeb("", "202", 1, intEmployeeId, objError, intPrivilege, "", CStr(intDeviceId), "0")
+        intPrivilege = 0
+        ServiceManagement.getEmployeeIdbyDeviceCodeForWeb("", "202", 1, intEmployeeId, objError, intPrivilege, "", CStr(intDeviceId), "0")
+        Assert.Equal("", objError.Message)
+        Assert.Equal(2, intEmployeeId)
+        Assert.Equal(14, intPrivilege)
+
+        Dim dvDevices As DataView = Nothing
+        ServiceManagement.GetSlaveDeviceListByMaster(dvDevices, "0", objError, "", "")
+        ServiceManagement.SaveEmployeeBioPic("", 2, "UElD", objError, "", dvDevices, "202")
+        Assert.False(IsDBNull(Query("select BIOPhoto1 from Employees where EmployeeId=2").Rows(0)(0)))
+        Assert.EndsWith("Content=UElD" & vbLf, CStr(Query("select DeviceCommand from DeviceCommands where SerialNumber='SN100' and Title='Add User Pic 202'").Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub EnrolsTemplatesSentByDevicesAndTheWeb()
+        NewDatabase()
+        Dim objError As New ErrorObj
+        Dim strName As String = ""
+        ' A template for a device code no employee has creates that employee; the same template
+        ' again replaces the stored one.
+        Dim objBio As New EmployeeBio With {.EmployeeCodeInDevice = "201", .BioType = "Fingerprint", .BioVersion = "10", .BioId = "3", .Bio = "FP3", .Group = "1"}
+        DeviceManagement.AddEmployeeBio(objBio, "1234", "55501", strName, objError)
+        objBio.Bio = "FP3B"
+        DeviceManagement.AddEmployeeBio(objBio, "1234", "55501", strName, objError)
+        Assert.Equal("201", strName)
+        Dim intEmployeeId As Integer = CInt(Query("select EmployeeId from Employees").Rows.Cast(Of DataRow).Single()(0))
+
+        ' The web stores templates by their index, or one at the sensor id given; an empty card
+        ' keeps the stored one.
+        DeviceManagement.SaveEmployeeBioForWeb(intEmployeeId, "Ravi", "", "", 0, New ArrayList From {"W0", "W1"}, "", "10", objError)
+        DeviceManagement.SaveEmployeeBioForWeb(intEmployeeId, "", "", "", 0, New ArrayList From {"W5"}, "", "10", objError, 5)
+        Assert.Equal("", objError.Message)
+        Assert.Equal("55501", Query("select EmployeeRFIDNumber from Employees").Rows(0)(0))
+        Assert.Equal("W0,W1,FP3B,W5", String.Join(",", Query("select Bio from EmployeesBio order by BioId").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)))))
+
+        Dim cmdPhoto As Object = NewCommand("update Employees set BIOPhotoPic=?")
+        cmdPhoto.Parameters.AddWithValue("@BIOPhotoPic", New Byte() {1, 2, 3})
+        DatabaseConnection.MyExecuteNonQuery(cmdPhoto)
+        Dim strCode As String = ""
+        Dim bytPic As Byte() = Nothing
+        DeviceManagement.GetEmployeeBioPicByEmployeeDeviceCode("201", strCode, objError, bytPic)
+        Assert.Equal("201", strCode)
+        Assert.Equal(New Byte() {1, 2, 3}, bytPic)
     End Sub
 
     <Fact>
@@ -222,5 +302,33 @@ Public Class DeviceTests
         objRepeated.Field_4_Name = "Direction"
         Assert.False(DeviceManagement.Validation(objRepeated, objError))
         Assert.Equal("Please Select  distinct DIRECTION Data field.", objError.Message)
+        ' The FTP form's extension rules hold only for the custom report.
+        objRepeated = NewFormat()
+        objRepeated.FileExtenstion = "text"
+        Assert.False(DeviceManagement.ValidationFTP(objRepeated, objError))
+        Assert.Equal("File Extension Length must not be greater than 3", objError.Message)
+        objRepeated.FTPReportType = "Daily"
+        Assert.True(DeviceManagement.ValidationFTP(objRepeated, objError))
+
+        ServiceManagement.UpdateFTPUploadSettings(objError, "", "")
+        Assert.Equal("", objError.Message)
+        Assert.StartsWith(Now.ToString("yyyy-MM-dd"), CStr(Query("select LastRunTime from FTPRecordFormat").Rows(0)(0)))
+
+        ' Both files are read where the code looks for them, beside the application.
+        Dim strTableFile As String = AppDomain.CurrentDomain.BaseDirectory & "\TableName.txt"
+        Dim strMdbFile As String = AppDomain.CurrentDomain.BaseDirectory & "MDBDatabaseSettings.txt"
+        File.WriteAllText(strTableFile, "PunchLogs" & vbCrLf)
+        File.WriteAllText(strMdbFile, "True" & vbCrLf & "Logs.mdb" & vbCrLf)
+        Dim strTable As String = "", strMdb As String = ""
+        Try
+            DeviceManagement.GetTableName(strTable)
+            DeviceManagement.GetMDBFileLocation(strMdb)
+        Finally
+            File.Delete(strTableFile)
+            File.Delete(strMdbFile)
+        End Try
+        Assert.Equal("PunchLogs", strTable)
+        Assert.Equal("Logs.mdb", strMdb)
     End Sub
+
 End Class

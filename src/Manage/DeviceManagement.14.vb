@@ -217,7 +217,7 @@ Namespace Manage
                 setupDB1(ConnPro)
                 ConnPro.Open()
 
-                Dim CmdSel As New OleDbCommand("Select EmployeeId,CompanyId, EmployeeName From Employees Where EmployeeCodeInDevice='" & Replace(Trim(DeviceCode), "'", "''") & "'  and RecordStatus=1 ")
+                Dim CmdSel As New OleDbCommand("Select EmployeeId,CompanyId, EmployeeName, C7 From Employees Where EmployeeCodeInDevice='" & Replace(Trim(DeviceCode), "'", "''") & "'  and RecordStatus=1 ")
                 CmdSel.CommandType = CommandType.Text
                 CmdSel.Connection = ConnPro
                 CmdSel.CommandText = RefineQueryForWeb(CmdSel.CommandText, ConnPro)
@@ -230,8 +230,7 @@ Namespace Manage
                     EmployeeName = DrSel.Item("EmployeeName")
                     CompanyId = DrSel.Item("CompanyId")
                     Try
-                        ' When the reader has no C7 column, the privilege falls back to -1, and
-                        ' that value is stored on a newly created record.
+                        ' A C7 that cannot be read as a number (null) gives the privilege -1.
                         intPrivilege = DrSel.Item("C7")
                     Catch ex As Exception
                         intPrivilege = -1

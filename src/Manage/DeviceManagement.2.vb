@@ -189,10 +189,8 @@ Partial Public Class DeviceManagement
                 MyParallelOdbcCommand.Parameters.AddWithValue("@" & objParallelDatabaseDetails.EmployeeCodeInDevice & "", objDeviceLogs.DeviceEmpCode)
             End If
             If objParallelDatabaseDetails.EmployeeCode <> "" And objParallelDatabaseDetails.EmployeeCode <> " " Then
-                If objDeviceLogs.EmployeeCode <> "" Then
-                    MyParallelOleDbCommand.Parameters.AddWithValue("@" & objParallelDatabaseDetails.EmployeeCode & "", objDeviceLogs.EmployeeCode)
-                    MyParallelOdbcCommand.Parameters.AddWithValue("@" & objParallelDatabaseDetails.EmployeeCode & "", objDeviceLogs.EmployeeCode)
-                End If
+                MyParallelOleDbCommand.Parameters.AddWithValue("@" & objParallelDatabaseDetails.EmployeeCode & "", objDeviceLogs.EmployeeCode)
+                MyParallelOdbcCommand.Parameters.AddWithValue("@" & objParallelDatabaseDetails.EmployeeCode & "", objDeviceLogs.EmployeeCode)
             End If
             If objParallelDatabaseDetails.LogDateTime <> "" And objParallelDatabaseDetails.LogDateTime <> " " Then
                 MyParallelOleDbCommand.Parameters.AddWithValue("@" & objParallelDatabaseDetails.LogDateTime & "", CDate(objDeviceLogs.LogDateInString).ToString(objParallelDatabaseDetails.LogDateTimeFormat))

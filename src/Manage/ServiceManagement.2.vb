@@ -129,10 +129,8 @@ Namespace Manage
                         CmdOdbc.Parameters.AddWithValue("@" & .EmployeeCodeInDevice & "", objDeviceLogs.DeviceEmpCode)
                     End If
                     If .EmployeeCode <> "" And .EmployeeCode <> " " Then
-                        If objDeviceLogs.EmployeeCode <> "" Then
-                            objOldfordatabase.Parameters.AddWithValue("@" & .EmployeeCode & "", objDeviceLogs.EmployeeCode)
-                            CmdOdbc.Parameters.AddWithValue("@" & .EmployeeCode & "", objDeviceLogs.EmployeeCode)
-                        End If
+                        objOldfordatabase.Parameters.AddWithValue("@" & .EmployeeCode & "", objDeviceLogs.EmployeeCode)
+                        CmdOdbc.Parameters.AddWithValue("@" & .EmployeeCode & "", objDeviceLogs.EmployeeCode)
                     End If
 
                     If .LogDateTime <> "" And .LogDateTime <> " " Then

@@ -139,7 +139,7 @@ Namespace Manage
 
                 setupDB1(SqlConn, sSource, sPreviousPage)
                 SqlConn.Open()
-                sqlCmd = New OleDb.OleDbCommand("Select EmployeeId,CompanyId, EmployeeName From Employees Where EmployeeCodeInDevice=?  and RecordStatus=1 ")
+                sqlCmd = New OleDb.OleDbCommand("Select EmployeeId,CompanyId, EmployeeName, C7 From Employees Where EmployeeCodeInDevice=?  and RecordStatus=1 ")
                 sqlCmd.CommandType = CommandType.Text
                 sqlCmd.Connection = SqlConn
                 sqlCmd.CommandText = RefineQueryForWeb(sqlCmd.CommandText, SqlConn)
