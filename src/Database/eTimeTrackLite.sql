@@ -166,7 +166,7 @@ CREATE TABLE Employees (
     ExtensionNo TEXT(255),
     DeviceId INTEGER,
     BIOPhotoPic LONGBINARY,
-    BIOPhoto1 LONGBINARY,
+    BIOPhoto1 MEMO,
     EnrolledDate DATETIME
 );
 
