@@ -140,27 +140,13 @@ Namespace Manage
             End If
 
             If Version = "eTimeTrackLite 6.5" Then
-                ' Each statement has its own Try: a table or column that is already there does not stop
-                ' the others or the version stamp.
                 Select Case DBTypeCode
                     Case "123"
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE MasterSettings ADD ( LastBackUpDate DATE)"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE MasterSettings ADD ( LastBackUpDate DATE)")
                     Case "789"
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE MasterSettings ADD LastBackUpDate datetime"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE MasterSettings ADD LastBackUpDate datetime")
                     Case "319"
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE MasterSettings ADD LastBackUpDate Datetime"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE MasterSettings ADD LastBackUpDate Datetime")
                 End Select
                 objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 6.6'"
                 MyExecuteNonQuery(objOLECmd)
@@ -185,27 +171,13 @@ Namespace Manage
             End If
 
             If Version = "eTimeTrackLite 6.6" Then
-                ' Each statement has its own Try: a table or column that is already there does not stop
-                ' the others or the version stamp.
                 Select Case DBTypeCode
                     Case "123"
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Devices ADD ( AttPhotoStamp VARCHAR2(255))"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Devices ADD ( AttPhotoStamp VARCHAR2(255))")
                     Case "789"
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Devices ADD AttPhotoStamp nvarchar(255)"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Devices ADD AttPhotoStamp nvarchar(255)")
                     Case "319"
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Devices ADD AttPhotoStamp Text(255)"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Devices ADD AttPhotoStamp Text(255)")
                 End Select
                 objOLECmd.CommandText = "Update Devices set AttPhotoStamp='0'"
                 MyExecuteNonQuery(objOLECmd)
@@ -232,37 +204,15 @@ Namespace Manage
             End If
 
             If Version = "eTimeTrackLite 6.7" Then
-                ' Each statement has its own Try: a table or column that is already there does not stop
-                ' the others or the version stamp.
                 Select Case DBTypeCode
                     Case "123"
-                        Try
-                            objOLECmd.CommandText = "CREATE TABLE CustomOTReportSettings ( CustomOTReportSettingsId NUMBER(10,0) NOT NULL ENABLE, WorkDurationTransactionCode VARCHAR2(255), NormalOTTransactionCode VARCHAR2(255), HolidayOTTransactionCode VARCHAR2(255), WeeklyOffOTTransactionCode VARCHAR2(255), NormalOTMultiplyBy VARCHAR2(255), WeekOffOTMultiplyBy VARCHAR2(255), HolidayOTMultiplyBy VARCHAR2(255))"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
-                        Try
-                            objOLECmd.CommandText = "CREATE OR REPLACE TRIGGER  ""TGR_CUSTOMOTREPORTSETTINGS"" BEFORE insert on ""CUSTOMOTREPORTSETTINGS"" for each row  WHEN (new.CUSTOMOTREPORTSETTINGSID IS NULL) begin SELECT (SELECT NVL(MAX(CUSTOMOTREPORTSETTINGSID),0)+1  FROM CUSTOMOTREPORTSETTINGS) INTO :new.CUSTOMOTREPORTSETTINGSID FROM   dual; end;"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
-                        Try
-                            objOLECmd.CommandText = "ALTER TRIGGER  ""TGR_CUSTOMOTREPORTSETTINGS"" ENABLE"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "CREATE TABLE CustomOTReportSettings ( CustomOTReportSettingsId NUMBER(10,0) NOT NULL ENABLE, WorkDurationTransactionCode VARCHAR2(255), NormalOTTransactionCode VARCHAR2(255), HolidayOTTransactionCode VARCHAR2(255), WeeklyOffOTTransactionCode VARCHAR2(255), NormalOTMultiplyBy VARCHAR2(255), WeekOffOTMultiplyBy VARCHAR2(255), HolidayOTMultiplyBy VARCHAR2(255))")
+                        RunIgnoringFailure(objOLECmd, "CREATE OR REPLACE TRIGGER  ""TGR_CUSTOMOTREPORTSETTINGS"" BEFORE insert on ""CUSTOMOTREPORTSETTINGS"" for each row  WHEN (new.CUSTOMOTREPORTSETTINGSID IS NULL) begin SELECT (SELECT NVL(MAX(CUSTOMOTREPORTSETTINGSID),0)+1  FROM CUSTOMOTREPORTSETTINGS) INTO :new.CUSTOMOTREPORTSETTINGSID FROM   dual; end;")
+                        RunIgnoringFailure(objOLECmd, "ALTER TRIGGER  ""TGR_CUSTOMOTREPORTSETTINGS"" ENABLE")
                     Case "789"
-                        Try
-                            objOLECmd.CommandText = "CREATE TABLE CustomOTReportSettings ( CustomOTReportSettingsId Int identity(1,1), WorkDurationTransactionCode nvarchar(255), NormalOTTransactionCode nvarchar(255), HolidayOTTransactionCode nvarchar(255), WeeklyOffOTTransactionCode nvarchar(255), NormalOTMultiplyBy nvarchar(255), WeekOffOTMultiplyBy nvarchar(255), HolidayOTMultiplyBy nvarchar(255))"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "CREATE TABLE CustomOTReportSettings ( CustomOTReportSettingsId Int identity(1,1), WorkDurationTransactionCode nvarchar(255), NormalOTTransactionCode nvarchar(255), HolidayOTTransactionCode nvarchar(255), WeeklyOffOTTransactionCode nvarchar(255), NormalOTMultiplyBy nvarchar(255), WeekOffOTMultiplyBy nvarchar(255), HolidayOTMultiplyBy nvarchar(255))")
                     Case "319"
-                        Try
-                            objOLECmd.CommandText = "CREATE TABLE CustomOTReportSettings ( CustomOTReportSettingsId AUTOINCREMENT Not Null Primary key, WorkDurationTransactionCode Text(255), NormalOTTransactionCode Text(255), HolidayOTTransactionCode Text(255), WeeklyOffOTTransactionCode Text(255), NormalOTMultiplyBy Text(255), WeekOffOTMultiplyBy Text(255), HolidayOTMultiplyBy Text(255))"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "CREATE TABLE CustomOTReportSettings ( CustomOTReportSettingsId AUTOINCREMENT Not Null Primary key, WorkDurationTransactionCode Text(255), NormalOTTransactionCode Text(255), HolidayOTTransactionCode Text(255), WeeklyOffOTTransactionCode Text(255), NormalOTMultiplyBy Text(255), WeekOffOTMultiplyBy Text(255), HolidayOTMultiplyBy Text(255))")
                 End Select
                 objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 7.5'"
                 MyExecuteNonQuery(objOLECmd)
@@ -270,6 +220,18 @@ Namespace Manage
             dt.Dispose()
             dt = Nothing
             UnloadDB(False)
+        End Sub
+
+        ''' <summary>
+        ''' Runs one upgrade statement; a failure (a table or column that is already there) does not
+        ''' stop the statements after it or the version stamp.
+        ''' </summary>
+        Private Shared Sub RunIgnoringFailure(ByVal objOLECmd As OleDb.OleDbCommand, ByVal strStatement As String)
+            Try
+                objOLECmd.CommandText = strStatement
+                MyExecuteNonQuery(objOLECmd)
+            Catch ex As Exception
+            End Try
         End Sub
 
         ''' <summary>
@@ -376,52 +338,18 @@ Namespace Manage
             End If
 
             If Version = "eTimeTrackLite 11.2" Then
-                ' Each statement has its own Try: a table or column that is already there does not stop
-                ' the others or the version stamp.
                 Select Case DBTypeCode
                     Case "123"
-                        Try
-                            objOLECmd.CommandText = "CREATE TABLE DeviceUsers ( DeviceUserId NUMBER(10,0) NOT NULL ENABLE, DeviceId VARCHAR2(255), EmployeeId NUMBER(10,0), GroupId VARCHAR2(255))"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
-                        Try
-                            objOLECmd.CommandText = "CREATE OR REPLACE TRIGGER  ""TGR_DEVICEUSERS"" BEFORE insert on ""DEVICEUSERS"" for each row  WHEN (new.DEVICEUSERID IS NULL) begin SELECT (SELECT NVL(MAX(DEVICEUSERID),0)+1  FROM DEVICEUSERS) INTO :new.DEVICEUSERID FROM   dual; end;"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
-                        Try
-                            objOLECmd.CommandText = "ALTER TRIGGER  ""TGR_DEVICEUSERS"" ENABLE"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Employees ADD ( MasterDeviceId VARCHAR2(255))"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "CREATE TABLE DeviceUsers ( DeviceUserId NUMBER(10,0) NOT NULL ENABLE, DeviceId VARCHAR2(255), EmployeeId NUMBER(10,0), GroupId VARCHAR2(255))")
+                        RunIgnoringFailure(objOLECmd, "CREATE OR REPLACE TRIGGER  ""TGR_DEVICEUSERS"" BEFORE insert on ""DEVICEUSERS"" for each row  WHEN (new.DEVICEUSERID IS NULL) begin SELECT (SELECT NVL(MAX(DEVICEUSERID),0)+1  FROM DEVICEUSERS) INTO :new.DEVICEUSERID FROM   dual; end;")
+                        RunIgnoringFailure(objOLECmd, "ALTER TRIGGER  ""TGR_DEVICEUSERS"" ENABLE")
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Employees ADD ( MasterDeviceId VARCHAR2(255))")
                     Case "789"
-                        Try
-                            objOLECmd.CommandText = "CREATE TABLE DeviceUsers ( DeviceUserId Int identity(1,1), DeviceId nvarchar(255), EmployeeId int, GroupId nvarchar(255))"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Employees ADD MasterDeviceId nvarchar(255)"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "CREATE TABLE DeviceUsers ( DeviceUserId Int identity(1,1), DeviceId nvarchar(255), EmployeeId int, GroupId nvarchar(255))")
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Employees ADD MasterDeviceId nvarchar(255)")
                     Case "319"
-                        Try
-                            objOLECmd.CommandText = "CREATE TABLE DeviceUsers ( DeviceUserId AUTOINCREMENT Not Null Primary key, DeviceId Text(255), EmployeeId Number, GroupId Text(255))"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Employees ADD MasterDeviceId Text(255)"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "CREATE TABLE DeviceUsers ( DeviceUserId AUTOINCREMENT Not Null Primary key, DeviceId Text(255), EmployeeId Number, GroupId Text(255))")
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Employees ADD MasterDeviceId Text(255)")
                 End Select
                 objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 11.3'"
                 MyExecuteNonQuery(objOLECmd)
@@ -446,27 +374,13 @@ Namespace Manage
             End If
 
             If Version = "eTimeTrackLite 11.3" Then
-                ' Each statement has its own Try: a table or column that is already there does not stop
-                ' the others or the version stamp.
                 Select Case DBTypeCode
                     Case "123"
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Employees ADD ( DeviceExpiryRule NUMBER(10,0), DeviceExpiryStartDate DATE, DeviceExpiryEndDate DATE)"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Employees ADD ( DeviceExpiryRule NUMBER(10,0), DeviceExpiryStartDate DATE, DeviceExpiryEndDate DATE)")
                     Case "789"
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Employees ADD DeviceExpiryRule int, DeviceExpiryStartDate datetime, DeviceExpiryEndDate datetime"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Employees ADD DeviceExpiryRule int, DeviceExpiryStartDate datetime, DeviceExpiryEndDate datetime")
                     Case "319"
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Employees ADD DeviceExpiryRule Number, DeviceExpiryStartDate Datetime, DeviceExpiryEndDate Datetime"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Employees ADD DeviceExpiryRule Number, DeviceExpiryStartDate Datetime, DeviceExpiryEndDate Datetime")
                 End Select
                 objOLECmd.CommandText = "Update Employees set DeviceExpiryRule=0"
                 MyExecuteNonQuery(objOLECmd)
@@ -523,52 +437,18 @@ Namespace Manage
             End If
 
             If Version = "eTimeTrackLite 11.10" Then
-                ' Each statement has its own Try: a table or column that is already there does not stop
-                ' the others or the version stamp.
                 Select Case DBTypeCode
                     Case "123"
-                        Try
-                            objOLECmd.CommandText = "CREATE TABLE Geofences ( GeofenceId NUMBER(10,0) NOT NULL ENABLE, GeofenceName VARCHAR2(255), Description VARCHAR2(4000), Locations CLOB)"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
-                        Try
-                            objOLECmd.CommandText = "CREATE OR REPLACE TRIGGER  ""TGR_GEOFENCES"" BEFORE insert on ""GEOFENCES"" for each row  WHEN (new.GEOFENCEID IS NULL) begin SELECT (SELECT NVL(MAX(GEOFENCEID),0)+1  FROM GEOFENCES) INTO :new.GEOFENCEID FROM   dual; end;"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
-                        Try
-                            objOLECmd.CommandText = "ALTER TRIGGER  ""TGR_GEOFENCES"" ENABLE"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Employees ADD ( GeofenceId NUMBER(10,0) default 0)"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "CREATE TABLE Geofences ( GeofenceId NUMBER(10,0) NOT NULL ENABLE, GeofenceName VARCHAR2(255), Description VARCHAR2(4000), Locations CLOB)")
+                        RunIgnoringFailure(objOLECmd, "CREATE OR REPLACE TRIGGER  ""TGR_GEOFENCES"" BEFORE insert on ""GEOFENCES"" for each row  WHEN (new.GEOFENCEID IS NULL) begin SELECT (SELECT NVL(MAX(GEOFENCEID),0)+1  FROM GEOFENCES) INTO :new.GEOFENCEID FROM   dual; end;")
+                        RunIgnoringFailure(objOLECmd, "ALTER TRIGGER  ""TGR_GEOFENCES"" ENABLE")
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Employees ADD ( GeofenceId NUMBER(10,0) default 0)")
                     Case "789"
-                        Try
-                            objOLECmd.CommandText = "CREATE TABLE Geofences ( GeofenceId Int identity(1,1), GeofenceName nvarchar(255), Description nvarchar(4000), Locations ntext)"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Employees ADD GeofenceId int default 0"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "CREATE TABLE Geofences ( GeofenceId Int identity(1,1), GeofenceName nvarchar(255), Description nvarchar(4000), Locations ntext)")
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Employees ADD GeofenceId int default 0")
                     Case "319"
-                        Try
-                            objOLECmd.CommandText = "CREATE TABLE Geofences ( GeofenceId AUTOINCREMENT Not Null Primary key, GeofenceName Text(255), Description Memo, Locations Memo)"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Employees ADD GeofenceId Number default 0"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "CREATE TABLE Geofences ( GeofenceId AUTOINCREMENT Not Null Primary key, GeofenceName Text(255), Description Memo, Locations Memo)")
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Employees ADD GeofenceId Number default 0")
                 End Select
                 objOLECmd.CommandText = "Update Employees set GeofenceId=0"
                 MyExecuteNonQuery(objOLECmd)
@@ -605,27 +485,13 @@ Namespace Manage
             End If
 
             If Version = "eTimeTrackLite 12.6" Then
-                ' Each statement has its own Try: a table or column that is already there does not stop
-                ' the others or the version stamp.
                 Select Case DBTypeCode
                     Case "123"
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Employees ADD ( RegAadhaar VARCHAR2(255), RegCategory VARCHAR2(255), RegPosition VARCHAR2(255), RegDepartment VARCHAR2(255), RegPosting VARCHAR2(255), RegDate VARCHAR2(255), RegLocation VARCHAR2(255), RegOfficerName VARCHAR2(255), RegOdfficerDesignation VARCHAR2(255), RegPersonalName1 VARCHAR2(255), RegPersonalDesignation1 VARCHAR2(255), RegPersonalDepartment1 VARCHAR2(255), RegPersonalOrganization1 VARCHAR2(255), RegPersonalName2 VARCHAR2(255), RegPersonalDesignation2 VARCHAR2(255), RegPersonalDepartment2 VARCHAR2(255), RegPersonalOrganization2 VARCHAR2(255), RegPersonalName3 VARCHAR2(255), RegPersonalDesignation3 VARCHAR2(255), RegPersonalDepartment3 VARCHAR2(255), RegPersonalOrganization3 VARCHAR2(255), RegPersonalName4 VARCHAR2(255), RegPersonalDesignation4 VARCHAR2(255), RegPersonalDepartment4 VARCHAR2(255), RegPersonalOrganization4 VARCHAR2(255))"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Employees ADD ( RegAadhaar VARCHAR2(255), RegCategory VARCHAR2(255), RegPosition VARCHAR2(255), RegDepartment VARCHAR2(255), RegPosting VARCHAR2(255), RegDate VARCHAR2(255), RegLocation VARCHAR2(255), RegOfficerName VARCHAR2(255), RegOdfficerDesignation VARCHAR2(255), RegPersonalName1 VARCHAR2(255), RegPersonalDesignation1 VARCHAR2(255), RegPersonalDepartment1 VARCHAR2(255), RegPersonalOrganization1 VARCHAR2(255), RegPersonalName2 VARCHAR2(255), RegPersonalDesignation2 VARCHAR2(255), RegPersonalDepartment2 VARCHAR2(255), RegPersonalOrganization2 VARCHAR2(255), RegPersonalName3 VARCHAR2(255), RegPersonalDesignation3 VARCHAR2(255), RegPersonalDepartment3 VARCHAR2(255), RegPersonalOrganization3 VARCHAR2(255), RegPersonalName4 VARCHAR2(255), RegPersonalDesignation4 VARCHAR2(255), RegPersonalDepartment4 VARCHAR2(255), RegPersonalOrganization4 VARCHAR2(255))")
                     Case "789"
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Employees ADD RegAadhaar nvarchar(255), RegCategory nvarchar(255), RegPosition nvarchar(255), RegDepartment nvarchar(255), RegPosting nvarchar(255), RegDate nvarchar(255), RegLocation nvarchar(255), RegOfficerName nvarchar(255), RegOdfficerDesignation nvarchar(255), RegPersonalName1 nvarchar(255), RegPersonalDesignation1 nvarchar(255), RegPersonalDepartment1 nvarchar(255), RegPersonalOrganization1 nvarchar(255), RegPersonalName2 nvarchar(255), RegPersonalDesignation2 nvarchar(255), RegPersonalDepartment2 nvarchar(255), RegPersonalOrganization2 nvarchar(255), RegPersonalName3 nvarchar(255), RegPersonalDesignation3 nvarchar(255), RegPersonalDepartment3 nvarchar(255), RegPersonalOrganization3 nvarchar(255), RegPersonalName4 nvarchar(255), RegPersonalDesignation4 nvarchar(255), RegPersonalDepartment4 nvarchar(255), RegPersonalOrganization4 nvarchar(255)"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Employees ADD RegAadhaar nvarchar(255), RegCategory nvarchar(255), RegPosition nvarchar(255), RegDepartment nvarchar(255), RegPosting nvarchar(255), RegDate nvarchar(255), RegLocation nvarchar(255), RegOfficerName nvarchar(255), RegOdfficerDesignation nvarchar(255), RegPersonalName1 nvarchar(255), RegPersonalDesignation1 nvarchar(255), RegPersonalDepartment1 nvarchar(255), RegPersonalOrganization1 nvarchar(255), RegPersonalName2 nvarchar(255), RegPersonalDesignation2 nvarchar(255), RegPersonalDepartment2 nvarchar(255), RegPersonalOrganization2 nvarchar(255), RegPersonalName3 nvarchar(255), RegPersonalDesignation3 nvarchar(255), RegPersonalDepartment3 nvarchar(255), RegPersonalOrganization3 nvarchar(255), RegPersonalName4 nvarchar(255), RegPersonalDesignation4 nvarchar(255), RegPersonalDepartment4 nvarchar(255), RegPersonalOrganization4 nvarchar(255)")
                     Case "319"
-                        Try
-                            objOLECmd.CommandText = "ALTER TABLE Employees ADD RegAadhaar Text(255), RegCategory Text(255), RegPosition Text(255), RegDepartment Text(255), RegPosting Text(255), RegDate Text(255), RegLocation Text(255), RegOfficerName Text(255), RegOdfficerDesignation Text(255), RegPersonalName1 Text(255), RegPersonalDesignation1 Text(255), RegPersonalDepartment1 Text(255), RegPersonalOrganization1 Text(255), RegPersonalName2 Text(255), RegPersonalDesignation2 Text(255), RegPersonalDepartment2 Text(255), RegPersonalOrganization2 Text(255), RegPersonalName3 Text(255), RegPersonalDesignation3 Text(255), RegPersonalDepartment3 Text(255), RegPersonalOrganization3 Text(255), RegPersonalName4 Text(255), RegPersonalDesignation4 Text(255), RegPersonalDepartment4 Text(255), RegPersonalOrganization4 Text(255)"
-                            MyExecuteNonQuery(objOLECmd)
-                        Catch ex As Exception
-                        End Try
+                        RunIgnoringFailure(objOLECmd, "ALTER TABLE Employees ADD RegAadhaar Text(255), RegCategory Text(255), RegPosition Text(255), RegDepartment Text(255), RegPosting Text(255), RegDate Text(255), RegLocation Text(255), RegOfficerName Text(255), RegOdfficerDesignation Text(255), RegPersonalName1 Text(255), RegPersonalDesignation1 Text(255), RegPersonalDepartment1 Text(255), RegPersonalOrganization1 Text(255), RegPersonalName2 Text(255), RegPersonalDesignation2 Text(255), RegPersonalDepartment2 Text(255), RegPersonalOrganization2 Text(255), RegPersonalName3 Text(255), RegPersonalDesignation3 Text(255), RegPersonalDepartment3 Text(255), RegPersonalOrganization3 Text(255), RegPersonalName4 Text(255), RegPersonalDesignation4 Text(255), RegPersonalDepartment4 Text(255), RegPersonalOrganization4 Text(255)")
                 End Select
                 objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 12.7'"
                 MyExecuteNonQuery(objOLECmd)
