@@ -131,15 +131,8 @@ Namespace Manage
         ''' </summary>
         Public Shared Sub UPdateVersion65to66()
             setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 6.5" Then
+            Dim objOLECmd As New OleDb.OleDbCommand
+            If StoredVersion() = "eTimeTrackLite 6.5" Then
                 Select Case DBTypeCode
                     Case "123"
                         RunIgnoringFailure(objOLECmd, "ALTER TABLE MasterSettings ADD ( LastBackUpDate DATE)")
@@ -151,8 +144,6 @@ Namespace Manage
                 objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 6.6'"
                 MyExecuteNonQuery(objOLECmd)
             End If
-            dt.Dispose()
-            dt = Nothing
             UnloadDB(False)
         End Sub
 
@@ -162,15 +153,8 @@ Namespace Manage
         ''' </summary>
         Public Shared Sub UPdateVersion66to67()
             setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 6.6" Then
+            Dim objOLECmd As New OleDb.OleDbCommand
+            If StoredVersion() = "eTimeTrackLite 6.6" Then
                 Select Case DBTypeCode
                     Case "123"
                         RunIgnoringFailure(objOLECmd, "ALTER TABLE Devices ADD ( AttPhotoStamp VARCHAR2(255))")
@@ -184,8 +168,6 @@ Namespace Manage
                 objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 6.7'"
                 MyExecuteNonQuery(objOLECmd)
             End If
-            dt.Dispose()
-            dt = Nothing
             UnloadDB(False)
         End Sub
 
@@ -195,15 +177,8 @@ Namespace Manage
         ''' </summary>
         Public Shared Sub UPdateVersion67to75()
             setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 6.7" Then
+            Dim objOLECmd As New OleDb.OleDbCommand
+            If StoredVersion() = "eTimeTrackLite 6.7" Then
                 Select Case DBTypeCode
                     Case "123"
                         RunIgnoringFailure(objOLECmd, "CREATE TABLE CustomOTReportSettings ( CustomOTReportSettingsId NUMBER(10,0) NOT NULL ENABLE, WorkDurationTransactionCode VARCHAR2(255), NormalOTTransactionCode VARCHAR2(255), HolidayOTTransactionCode VARCHAR2(255), WeeklyOffOTTransactionCode VARCHAR2(255), NormalOTMultiplyBy VARCHAR2(255), WeekOffOTMultiplyBy VARCHAR2(255), HolidayOTMultiplyBy VARCHAR2(255))")
@@ -217,10 +192,16 @@ Namespace Manage
                 objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 7.5'"
                 MyExecuteNonQuery(objOLECmd)
             End If
-            dt.Dispose()
-            dt = Nothing
             UnloadDB(False)
         End Sub
+
+        ''' <summary>The version string MasterSettings holds ("" when there is no row).</summary>
+        Private Shared Function StoredVersion() As String
+            Dim dt As New DataTable
+            MyTableFill(New OleDb.OleDbCommand("select Version from MasterSettings"), dt)
+            If dt.Rows.Count > 0 Then Return dt.Rows(0)("Version")
+            Return ""
+        End Function
 
         ''' <summary>
         ''' Runs one upgrade statement; a failure (a table or column that is already there) does not
@@ -240,21 +221,12 @@ Namespace Manage
         ''' </summary>
         Private Shared Sub MoveVersionOn(ByVal strFrom As String, ByVal strTo As String)
             setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = strFrom Then
+            Dim objOLECmd As New OleDb.OleDbCommand
+            If StoredVersion() = strFrom Then
                 objOLECmd.CommandText = "Update  MasterSettings set Version=?"
                 objOLECmd.Parameters.AddWithValue("@Version", strTo)
                 MyExecuteNonQuery(objOLECmd)
             End If
-            dt.Dispose()
-            dt = Nothing
             UnloadDB(False)
         End Sub
 
@@ -329,15 +301,8 @@ Namespace Manage
         ''' </summary>
         Public Shared Sub UPdateVersion1102to1103()
             setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 11.2" Then
+            Dim objOLECmd As New OleDb.OleDbCommand
+            If StoredVersion() = "eTimeTrackLite 11.2" Then
                 Select Case DBTypeCode
                     Case "123"
                         RunIgnoringFailure(objOLECmd, "CREATE TABLE DeviceUsers ( DeviceUserId NUMBER(10,0) NOT NULL ENABLE, DeviceId VARCHAR2(255), EmployeeId NUMBER(10,0), GroupId VARCHAR2(255))")
@@ -354,8 +319,6 @@ Namespace Manage
                 objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 11.3'"
                 MyExecuteNonQuery(objOLECmd)
             End If
-            dt.Dispose()
-            dt = Nothing
             UnloadDB(False)
         End Sub
 
@@ -365,15 +328,8 @@ Namespace Manage
         ''' </summary>
         Public Shared Sub UPdateVersion1103to1104()
             setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 11.3" Then
+            Dim objOLECmd As New OleDb.OleDbCommand
+            If StoredVersion() = "eTimeTrackLite 11.3" Then
                 Select Case DBTypeCode
                     Case "123"
                         RunIgnoringFailure(objOLECmd, "ALTER TABLE Employees ADD ( DeviceExpiryRule NUMBER(10,0), DeviceExpiryStartDate DATE, DeviceExpiryEndDate DATE)")
@@ -387,8 +343,6 @@ Namespace Manage
                 objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 11.4'"
                 MyExecuteNonQuery(objOLECmd)
             End If
-            dt.Dispose()
-            dt = Nothing
             UnloadDB(False)
         End Sub
 
@@ -428,15 +382,8 @@ Namespace Manage
         ''' </summary>
         Public Shared Sub UPdateVersion1110to1200()
             setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 11.10" Then
+            Dim objOLECmd As New OleDb.OleDbCommand
+            If StoredVersion() = "eTimeTrackLite 11.10" Then
                 Select Case DBTypeCode
                     Case "123"
                         RunIgnoringFailure(objOLECmd, "CREATE TABLE Geofences ( GeofenceId NUMBER(10,0) NOT NULL ENABLE, GeofenceName VARCHAR2(255), Description VARCHAR2(4000), Locations CLOB)")
@@ -455,8 +402,6 @@ Namespace Manage
                 objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 12.0'"
                 MyExecuteNonQuery(objOLECmd)
             End If
-            dt.Dispose()
-            dt = Nothing
             UnloadDB(False)
         End Sub
 
@@ -476,15 +421,8 @@ Namespace Manage
         ''' </summary>
         Public Shared Sub UPdateVersion1260to1270()
             setupDB()
-            Dim dt As New DataTable
-            Dim Version As String = ""
-            Dim objOLECmd As New OleDb.OleDbCommand("select Version from MasterSettings")
-            MyTableFill(objOLECmd, dt)
-            If dt.Rows.Count > 0 Then
-                Version = dt.Rows(0)("Version")
-            End If
-
-            If Version = "eTimeTrackLite 12.6" Then
+            Dim objOLECmd As New OleDb.OleDbCommand
+            If StoredVersion() = "eTimeTrackLite 12.6" Then
                 Select Case DBTypeCode
                     Case "123"
                         RunIgnoringFailure(objOLECmd, "ALTER TABLE Employees ADD ( RegAadhaar VARCHAR2(255), RegCategory VARCHAR2(255), RegPosition VARCHAR2(255), RegDepartment VARCHAR2(255), RegPosting VARCHAR2(255), RegDate VARCHAR2(255), RegLocation VARCHAR2(255), RegOfficerName VARCHAR2(255), RegOdfficerDesignation VARCHAR2(255), RegPersonalName1 VARCHAR2(255), RegPersonalDesignation1 VARCHAR2(255), RegPersonalDepartment1 VARCHAR2(255), RegPersonalOrganization1 VARCHAR2(255), RegPersonalName2 VARCHAR2(255), RegPersonalDesignation2 VARCHAR2(255), RegPersonalDepartment2 VARCHAR2(255), RegPersonalOrganization2 VARCHAR2(255), RegPersonalName3 VARCHAR2(255), RegPersonalDesignation3 VARCHAR2(255), RegPersonalDepartment3 VARCHAR2(255), RegPersonalOrganization3 VARCHAR2(255), RegPersonalName4 VARCHAR2(255), RegPersonalDesignation4 VARCHAR2(255), RegPersonalDepartment4 VARCHAR2(255), RegPersonalOrganization4 VARCHAR2(255))")
@@ -496,8 +434,6 @@ Namespace Manage
                 objOLECmd.CommandText = "Update  MasterSettings set Version='eTimeTrackLite 12.7'"
                 MyExecuteNonQuery(objOLECmd)
             End If
-            dt.Dispose()
-            dt = Nothing
             UnloadDB(False)
         End Sub
 
