@@ -1,6 +1,6 @@
 Imports eTimeTrackLiteLibrary.Data.Master
 
-' J27 to J30: controllers, doors, controller logs, access cards, access groups, time zones, first
+' Controllers, doors, controller logs, access cards, access groups, time zones, first
 ' cards, multi-card combinations, multi groups, linkage settings, geofences.
 Public Class AccessControlTests
     ' A controller's address is only stored here; nothing connects to it.

@@ -1,6 +1,6 @@
 Imports eTimeTrackLiteLibrary.Data.Master
 
-' J22: attendance calculation.
+' Attendance calculation.
 Public Class AttendanceTests
     ''' <summary>
     ''' A company with a holiday on Friday 2024-03-08, a category (grace 10, half day under 240,

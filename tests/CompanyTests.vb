@@ -1,6 +1,6 @@
 Imports eTimeTrackLiteLibrary.Data.Master
 
-' J5: companies.
+' Companies.
 Public Class CompanyTests
     Private Shared Function NewCompany(ByVal strName As String) As Company
         Dim objCompany As New Company

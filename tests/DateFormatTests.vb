@@ -1,6 +1,6 @@
 Imports eTimeTrackLiteLibrary.Utilities
 
-' J38: date and text utilities.
+' Date and text utilities.
 Public Class DateFormatTests
     <Fact>
     Public Sub FormatsDatesMonthsAndMinutes()

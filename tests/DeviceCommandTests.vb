@@ -1,6 +1,6 @@
 Imports eTimeTrackLiteLibrary.Data.Master
 
-' J18 device command queue.
+' Device command queue.
 Public Class DeviceCommandTests
     Friend Shared Function AddDevice(ByVal strName As String, ByVal strSerial As String, Optional ByVal intMasterId As Integer = 0, Optional ByVal strFaceType As String = "Normal") As Integer
         Execute("insert into Devices (DeviceFName, DeviceSName, SerialNumber, DeviceType, FaceDeviceType, DeviceActivationCode, MasterId) values ('" & strName & "', '" & strName & "', '" & strSerial & "', 'Attendance', '" & strFaceType & "', '0', " & intMasterId & ")")

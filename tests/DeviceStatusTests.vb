@@ -1,6 +1,6 @@
 Imports eTimeTrackLiteLibrary.Utilities
 
-' J24: the device status monitor.
+' The device status monitor.
 Public Class DeviceStatusTests
     Private Shared Function EmailSettings(ByVal strSender As String, ByVal intPort As Integer) As Dictionary(Of String, String)
         Dim dicSettings As New Dictionary(Of String, String)

@@ -1,7 +1,7 @@
 Imports System.Data.Odbc
 Imports eTimeTrackLiteLibrary.Data.Master
 
-' J16 devices, J17 punches in, J19 biometric templates, J20 log and FTP record formats.
+' Devices, punches in, biometric templates, log and FTP record formats.
 Public Class DeviceTests
     Friend Shared Function NewDevice(ByVal strName As String, ByVal strSerial As String, ByVal strDirection As String) As Device
         Dim objDevice As New Device

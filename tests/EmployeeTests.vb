@@ -1,7 +1,7 @@
 Imports eTimeTrackLiteLibrary.Data.Master
 Imports eTimeTrackLiteLibrary.Utilities
 
-' J8: employees. J9: employee import and export.
+' Employees; employee import and export.
 Public Class EmployeeTests
     ''' <summary>A company, a department and a category to put employees in; returns their ids.</summary>
     Friend Shared Sub NewOrganisation(ByRef CompanyId As Integer, ByRef DepartmentId As Integer, ByRef CategoryId As Integer)

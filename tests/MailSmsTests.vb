@@ -1,7 +1,7 @@
 Imports eTimeTrackLiteLibrary.Data.Master
 Imports eTimeTrackLiteLibrary.Utilities
 
-' J25: mail settings and sending. J26: SMS settings, absentee SMS and the punch SMS.
+' Mail settings and sending; SMS settings, absentee SMS and the punch SMS.
 Public Class MailSmsTests
     Private Shared Function NewMailDetails(ByVal intPort As Integer) As MailDetails
         Dim objMail As New MailDetails

@@ -1,6 +1,6 @@
 Imports eTimeTrackLiteLibrary.Data.Admin
 
-' J4: master settings and the licence (which stays refused without a key).
+' Master settings and the licence (which stays refused without a key).
 Public Class MasterSettingsTests
     Private Shared Function ReadSettings() As MasterSettings
         Dim objSettings As New MasterSettings

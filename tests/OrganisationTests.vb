@@ -1,7 +1,7 @@
 Imports eTimeTrackLiteLibrary.Data.Master
 
-' J6 categories, J7 departments and company-department shifts, J14 holidays, J15 leave types and
-' the leave summary.
+' Categories, departments and company-department shifts, holidays, leave types and the leave
+' summary.
 Public Class OrganisationTests
     Private Shared Function NewCategory(ByVal strFName As String, ByVal strSName As String) As Category
         Dim objCategory As New Category

@@ -2,7 +2,7 @@ Imports System.Data.Odbc
 Imports eTimeTrackLiteLibrary.Data.Master
 Imports eTimeTrackLiteLibrary.Utilities
 
-' J21: parallel export to MySQL, on the MariaDB that .ci/run starts on 127.0.0.1
+' Parallel export to MySQL, on the MariaDB that .ci/run starts on 127.0.0.1
 ' (database etimetrack_parallel, user etime, password etime).
 Public Class ParallelDatabaseTests
     Private Const MariaDb As String = "DRIVER={MySQL ODBC 5.1 Driver};SERVER=127.0.0.1;Port=3306;DATABASE=etimetrack_parallel;UID=etime;PASSWORD=etime;"

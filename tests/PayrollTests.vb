@@ -1,8 +1,8 @@
 Imports eTimeTrackLiteLibrary.Data.Master
 Imports eTimeTrackLiteLibrary.Utilities
 
-' J31 salary structures, J32 payroll formulas, J33 payslips, J34 loans, J35 reimbursements;
-' the salary-structure export and import of J9.
+' Salary structures, payroll formulas, payslips, loans, reimbursements; the salary-structure
+' export and import.
 Public Class PayrollTests
     Private Shared CompanyId As Integer
 

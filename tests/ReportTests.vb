@@ -1,6 +1,6 @@
 Imports eTimeTrackLiteLibrary.Data.Master
 
-' J23: reports; J36: import from another database.
+' Reports; import from another database.
 Public Class ReportTests
     <Fact>
     Public Sub ReportsReturnTheCalculatedAndStoredRows()

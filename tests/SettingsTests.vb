@@ -1,4 +1,4 @@
-' J1: database settings.
+' Database settings.
 Public Class SettingsTests
     <Fact>
     Public Sub SavesAndReadsDatabaseSettings()

@@ -1,7 +1,6 @@
 Imports eTimeTrackLiteLibrary.Data.Master
 
-' J10 shifts and shift groups, J11 shift calendars, J12 employee shifts and schedules, J13
-' extra-hour shifts.
+' Shifts and shift groups, shift calendars, employee shifts and schedules, extra-hour shifts.
 Public Class ShiftTests
     Private Shared Function AddShift(ByVal strFName As String, ByVal strSName As String, ByVal strBegin As String, ByVal strEnd As String) As Shift
         Dim objShift As New Shift With {.ShiftFullName = strFName, .ShiftShortName = strSName, .ShiftBeginTime = strBegin, .ShiftEndTime = strEnd, .ShiftType = "Shift"}

@@ -1,6 +1,6 @@
 Imports eTimeTrackLiteLibrary.Utilities
 
-' J2: database upgrade.
+' Database upgrade.
 Public Class UpgradeTests
     Private Shared ReadOnly RegColumns() As String = {"RegAadhaar", "RegCategory", "RegPosition", "RegDepartment", "RegPosting", "RegDate", "RegLocation", "RegOfficerName", "RegOdfficerDesignation", _
         "RegPersonalName1", "RegPersonalDesignation1", "RegPersonalDepartment1", "RegPersonalOrganization1", "RegPersonalName2", "RegPersonalDesignation2", "RegPersonalDepartment2", "RegPersonalOrganization2", _

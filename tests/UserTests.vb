@@ -1,7 +1,7 @@
 Imports eTimeTrackLiteLibrary.Data.Admin
 Imports eTimeTrackLiteLibrary.Utilities
 
-' J3: users, permissions, login.
+' Users, permissions, login.
 Public Class UserTests
     Private Shared Function NewCompanyId() As Integer
         Execute("insert into Companies(CompanyFName,CompanySName,CompanyeMail) values('Acme Limited','Acme','info@acme.example')")

@@ -1,7 +1,7 @@
 Imports System.Web
 Imports eTimeTrackLiteLibrary.Data.Master
 
-' J37 device web API. The host's part: the request whose URL the members read, and the
+' Device web API. The host's part: the request whose URL the members read, and the
 ' PROCESSOR_ARCHITECTURE variable that Windows sets and the MS Access branch reads.
 Public Class WebApiTests
     Private Shared Sub NewRequest()

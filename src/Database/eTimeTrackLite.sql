@@ -179,7 +179,7 @@ CREATE TABLE Holidays (
     HolidayGroups TEXT(255)
 );
 
--- Area: users and the upgrade (issue 4)
+-- Area: users and the upgrade
 
 CREATE TABLE UserPermissions (
     UserPermissionId COUNTER PRIMARY KEY,
@@ -463,13 +463,13 @@ CREATE TABLE CanteenTimings (
     DefaultItem TEXT(255)
 );
 
--- End of area: users and the upgrade (issue 4)
+-- End of area: users and the upgrade
 
--- Area: master settings and licence (issue 5)
+-- Area: master settings and licence
 
--- End of area: master settings and licence (issue 5)
+-- End of area: master settings and licence
 
--- Area: organisation, holidays, leave (issue 6)
+-- Area: organisation, holidays, leave
 
 CREATE TABLE Categories (
     CategoryId COUNTER PRIMARY KEY,
@@ -571,9 +571,9 @@ CREATE TABLE EmployeeLeaves (
     AllowedLeaves DOUBLE
 );
 
--- End of area: organisation, holidays, leave (issue 6)
+-- End of area: organisation, holidays, leave
 
--- Area: shifts (issue 7)
+-- Area: shifts
 
 INSERT INTO Shifts (ShiftId, ShiftFName, ShiftSName, BeginTime, EndTime, ShiftType, PartialDay, PartialDayBeginTime, PartialDayEndTime, GraceTime) VALUES (1, 'Weekly Off', 'WO', '00:00', '00:00', 'Shift', '', '', '', '');
 
@@ -629,9 +629,9 @@ CREATE TABLE ExtraHourShift (
     CompensatedDate DATETIME
 );
 
--- End of area: shifts (issue 7)
+-- End of area: shifts
 
--- Area: employees (issue 8)
+-- Area: employees
 
 CREATE TABLE ShiftRotationMasters (
     ShiftRotationMasterId COUNTER PRIMARY KEY,
@@ -659,9 +659,9 @@ CREATE TABLE EmployeePayDetails (
 );
 
 
--- End of area: employees (issue 8)
+-- End of area: employees
 
--- Area: devices, punches, parallel export (issues 9, 11)
+-- Area: devices, punches, parallel export
 
 INSERT INTO Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, ConnectionType, IpAddress, BaudRate, ComPort, CommKey, TransactionStamp, OpStamp, AttPhotoStamp, LastPing, DeviceType, DownLoadType, TimeZone, DeviceLocation, TimeOut, FaceDeviceType, DeviceActivationCode) VALUES ('Manual Entry(Attendance)', 'ME(Attendance)', '', 'inout', 'Tcp/IP', '', '', '', '0', '0', '0', '0', '1900-01-01', 'Attendance', 0, '330', '', '300', 'Normal', '0');
 
@@ -873,13 +873,13 @@ CREATE TABLE ParallelDatabaseDetails (
 
 INSERT INTO ParallelDatabaseDetails (DatabaseName, DatabasePassword, DatabaseType, DatabaseUserName, Direction, EmployeeCode, IsReservedField1, IsReservedField2, LogDate, Port, ReservedField1, ReservedField1Value, ReservedField2, ReservedField2Value, Service, ServerName, TableName, WorkCode, IsParallelDatabaseDowload, LogTime, LogDateTime, LogTimeFormat, LogDateTimeFormat, LogDateFormat, InValue, OutValue) VALUES ('TimeTrack', '', 'MS SQL Server', '', 'Direction', 'EmployeeCode', 0, 0, 'LogDate', '', '', '', '', '', '', 'localhost', 'AttendanceLogs', 'WorkCode', 0, 'LogTime', 'LogDateTime', 'yyyy-MM-dd HH:mm:ss', 'yyyy-MM-dd HH:mm:ss', 'yyyy-MM-dd HH:mm:ss', 'in', 'out');
 
--- End of area: devices, punches, parallel export (issues 9, 11)
+-- End of area: devices, punches, parallel export
 
--- Area: device commands and web API (issue 10)
+-- Area: device commands and web API
 
--- End of area: device commands and web API (issue 10)
+-- End of area: device commands and web API
 
--- Area: attendance (issue 12)
+-- Area: attendance
 
 
 CREATE TABLE SpecialEntries (
@@ -916,9 +916,9 @@ CREATE TABLE EmpShiftFromRosters (
     ShiftRosterId INTEGER
 );
 
--- End of area: attendance (issue 12)
+-- End of area: attendance
 
--- Area: reports and other database (issue 13)
+-- Area: reports and other database
 
 CREATE TABLE ReportCustom (
     ReportCustomId COUNTER PRIMARY KEY,
@@ -954,9 +954,9 @@ CREATE TABLE VehicleLogs (
     BadgeRemarks MEMO
 );
 
--- End of area: reports and other database (issue 13)
+-- End of area: reports and other database
 
--- Area: mail, SMS, device status (issue 14)
+-- Area: mail, SMS, device status
 CREATE TABLE MailDetails (
     MaildetailsId COUNTER PRIMARY KEY,
     email TEXT(255),
@@ -990,9 +990,9 @@ CREATE TABLE SMSSettings (
     C7 TEXT(255)
 );
 
--- End of area: mail, SMS, device status (issue 14)
+-- End of area: mail, SMS, device status
 
--- Area: access control (issue 15)
+-- Area: access control
 
 CREATE TABLE BuildingLocations (
     BuildingLocationId COUNTER PRIMARY KEY,
@@ -1169,9 +1169,9 @@ CREATE TABLE LinkageSettings (
     RecordStatus INTEGER
 );
 
--- End of area: access control (issue 15)
+-- End of area: access control
 
--- Area: payroll (issue 16)
+-- Area: payroll
 
 CREATE TABLE SalaryStructures (
     SalaryStructureId COUNTER PRIMARY KEY,
@@ -1301,5 +1301,5 @@ CREATE TABLE Reimbursements (
 );
 
 
--- End of area: payroll (issue 16)
+-- End of area: payroll
 
