@@ -44,8 +44,11 @@ Public Class MasterSettingsTests
 
         ' The service's reader sees the same settings and the same refused licence.
         Dim objService As New MasterSettings
+        MasterSettingsManagement.strActivationCodeFromFile = "stale"
         ServiceManagement.GetMasterSettingsDetails(objService, objError, "", "")
         Assert.Equal("", objError.Message)
+        ' Its licence check compares the activation code that this path read.
+        Assert.Equal(ServiceManagement.GetActivationCode(), MasterSettingsManagement.strActivationCodeFromFile)
         Assert.Equal(3, objService.MinDiffBetweenTwoPunch)
         Assert.False(objService.IsValidLicense)
         Assert.Equal(200, objService.LEmployees)

@@ -38,7 +38,7 @@ Public Class ReportTests
         Execute("insert into LeaveEntries (LeaveTypeId, EmployeeId, FromDate, ToDate, LeaveDuration, LeaveStatus, IsApproved, Remarks) values (1, " & intFirst & ", '2024-03-06', '2024-03-06', 1, 'Approved', -1, 'Family')")
         Execute("insert into SpecialEntries (EmployeeId, FromDate, ToDate, SpecialType, Duration, BeginTime, EndTime, IsApproved, Remarks) values (" & intSecond & ", '2024-03-09', '2024-03-09', 'OD', '480', '09:00', '17:00', -1, 'Site visit')")
         ds = New DataSet
-        ReportManagement.GetLeaveEntryDetailsWithFilterExperession(" EmployeeId=" & intFirst, objError, ds)
+        ReportManagement.GetLeaveEntryDetailsWithFilterExperession("EmployeeId=" & intFirst, objError, ds)
         Assert.Equal("CL", ds.Tables(0).Rows(0)("LeaveTypeSName"))
         ds = New DataSet
         ReportManagement.GetOutDoorEntryDetailsWithFilterExperession("EmployeeId=" & intSecond, objError, ds)
@@ -64,8 +64,7 @@ Public Class ReportTests
         Assert.Equal("", objError.Message)
 
         ' Log, canteen and random-check reports read DeviceLogs (an older version's punches) and
-        ' each month's table; a punch held in both shows once.
-        Execute("update Devices set DeviceDirection='in' where DeviceId=3")
+        ' each month's table; a punch held in both shows once, with the direction it was stored with.
         Execute("insert into CanteenItems (CanteenItemName, CanteenItemCode, CanteenItemSName, EmployeeContribution, EmployerContribution) values ('Lunch', '2', 'LN', '10', '30')")
         Execute("insert into WorkCodes (WorkCode, WorKCodeName) values ('2', 'Lunch')")
         Execute("insert into DeviceLogs (DeviceId, UserId, LogDate, Direction, IsApproved) values (3, '101', '2024-03-07 20:00:00', 'out', -1)")
@@ -75,15 +74,22 @@ Public Class ReportTests
         ds = New DataSet
         ReportManagement.GetEmployeeLogDetailsByDatasset(ds, "UserId='101' and LogDate >= #2024-03-07#", objError, "2024-03-01", "2024-04-30")
         Assert.Equal(5, ds.Tables(0).Rows.Count)
+        Assert.Equal("out", ds.Tables(0).Select("LogDate = #2024-03-07 20:00:00#")(0)("Direction"))
         ds = New DataSet
         ReportManagement.GetEmployeeCanteenLogsInDatasset(ds, "CanteenItemSName='LN'", objError, "2024-03-01", "2024-04-30")
         Assert.Equal({"30", "30"}, ds.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("EmployerContribution"))).ToArray())
         ds = New DataSet
         ReportManagement.GetEmployeeCanteenWorkCodeLogsInDatasset(ds, "WorkCode='2'", objError, "2024-03-01", "2024-04-30")
         Assert.Equal({"Lunch", "Lunch"}, ds.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("WorKCodeName"))).ToArray())
+        ' The random check works out the directions of the alternating gate's punches, and its
+        ' report shows them.
+        Dim objConnection = CalculateAttendenceManagement.OpenCalculateEmployeeAttendanceConnection()
+        CalculateAttendenceManagement.CalculateEmployeeAttendance(intFirst, #3/4/2024#, #3/10/2024#, Nothing, "EmployeeId=" & intFirst, objConnection, True, True)
+        CalculateAttendenceManagement.CloseCalculateEmployeeAttendanceConnection(objConnection)
         ds = New DataSet
         ReportManagement.LoadRandomCheckReportData(ds, #3/10/2024#, objError)
-        Assert.Equal({"in", "in", "out"}, ds.Tables(0).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("AttDirection"))).OrderBy(Function(x) x).ToArray())
+        Assert.Equal("04 08:55 in,04 18:05 out,05 09:40 in,05 18:00 out,07 09:00 in,07 20:00 out,09 10:00 in,09 13:00 out",
+                     String.Join(",", ds.Tables(0).Rows.Cast(Of DataRow).OrderBy(Function(r) CDate(r("LogDate"))).Select(Function(r) CDate(r("LogDate")).ToString("dd HH:mm") & " " & CStr(r("AttDirection")))))
         Assert.Equal("", objError.Message)
 
         ' Payslip, loan and reimbursement records as their managers store them.

@@ -31,8 +31,8 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub SavesAndReadsSchedulerLogin()
-        ' The installer ships the settings file; the save opens it with FileMode.Truncate.
-        File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SchedularLoginSettings.txt"), "")
+        ' A fresh install has no settings file yet: the save makes it.
+        File.Delete(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SchedularLoginSettings.txt"))
         SettingsManagement.SaveSchedularLoginSettings("True", "False", "admin", "secret")
         Dim blnAutoLogin As Boolean, blnRemember As Boolean, strUser As String = "", strPassword As String = ""
         SettingsManagement.getSchedularLoginSettings(blnAutoLogin, blnRemember, strUser, strPassword)

@@ -192,5 +192,12 @@ Public Class ShiftTests
         ExtraHourShiftManagement.AddExtraHourshiftManagement(New ExtraHourshift With {.EmployeeId = intEmployee, .EmployeeName = "Ann", .OnBehalfEmployeeId = intBehalf,
                                                              .OnBehalfEmployeeName = "Bob", .MultiShiftdate = "2024-01-10"}, objSettings, objError)
         Assert.Equal("Multi shift already exists on that date for Employee", objError.Message)
+
+        ' The dates compare as dates: 12/28/2024 comes eight days before 01/05/2025.
+        objError.Message = ""
+        objExtra.MultiShiftdate = "12/28/2024"
+        objExtra.CompensatedDate = "01/05/2025"
+        ExtraHourShiftManagement.UpdateExtraHourShift(objExtra, objSettings, objError)
+        Assert.Equal("", objError.Message)
     End Sub
 End Class

@@ -55,7 +55,7 @@ Public Class ExtraHourShiftManagement
 
             Dim cmd As OleDb.OleDbCommand
             If objExtraHourShift.IsCompensated <> 0 Then
-                If objExtraHourShift.MultiShiftdate >= objExtraHourShift.CompensatedDate Then
+                If CDate(objExtraHourShift.MultiShiftdate) >= CDate(objExtraHourShift.CompensatedDate) Then
                     objError.Message = " On date Should not be greater than CompensatedDate"
 
                 Else

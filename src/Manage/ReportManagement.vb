@@ -348,7 +348,7 @@ ne:
         Try
             setupDB()
             Dim MyCommand As New OleDb.OleDbCommand
-            MyCommand.CommandText = "select * from (select LeaveTypes.LeaveTypeSName, LeaveEntries.LeaveStatus, LeaveEntries.FromDate, LeaveEntries.ToDate, LeaveEntries.Remarks as LeaveRemarks,LeaveEntries.IsApproved,LeaveEntries.ApprovedBy,Employees.* FROM ((Employees INNER JOIN LeaveEntries ON Employees.EmployeeId = LeaveEntries.EmployeeId) INNER JOIN LeaveTypes ON LeaveEntries.LeaveTypeId = LeaveTypes.LeaveTypeId) )  a  where RecordStatus=1 and" & FilterExpression & " order by FromDate DESC,ToDate DESC"
+            MyCommand.CommandText = "select * from (select LeaveTypes.LeaveTypeSName, LeaveEntries.LeaveStatus, LeaveEntries.FromDate, LeaveEntries.ToDate, LeaveEntries.Remarks as LeaveRemarks,LeaveEntries.IsApproved,LeaveEntries.ApprovedBy,Employees.* FROM ((Employees INNER JOIN LeaveEntries ON Employees.EmployeeId = LeaveEntries.EmployeeId) INNER JOIN LeaveTypes ON LeaveEntries.LeaveTypeId = LeaveTypes.LeaveTypeId) )  a  where RecordStatus=1 and " & FilterExpression & " order by FromDate DESC,ToDate DESC"
 
             MyFill(MyCommand, SourceDataSet)
 

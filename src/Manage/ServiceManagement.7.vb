@@ -9,8 +9,8 @@ Imports System.Web
 Namespace Manage
     Partial Public Class ServiceManagement
         ''' <summary>
-        ''' Shared across every caller in the process. GetLicenseKey overwrites
-        ''' strActivationCodeFromFile on each non-cloud call.
+        ''' Shared across every caller in the process. GetLicenseKey sets
+        ''' MasterSettingsManagement.strActivationCodeFromFile, the code ValidateLicense compares.
         ''' </summary>
         Public Shared strActivationCodeFromFile As String
         Public Shared CloudExpiry As String
@@ -67,7 +67,7 @@ Namespace Manage
                     ' strActivationCodeFromFile is set as a side effect of GetLicenseKey, so this
                     ' must stay after that call. In cloud mode GetLicenseKey leaves the field as
                     ' it was.
-                    objMasterSettings.ActivationCodeFromFile = strActivationCodeFromFile
+                    objMasterSettings.ActivationCodeFromFile = MasterSettingsManagement.strActivationCodeFromFile
                     objMasterSettings.MinDiffBetweenTwoPunch = CInt(drDBReader("MinDiffBetweenTwoPunch"))
                     objMasterSettings.Version = drDBReader("Version")
                     objMasterSettings.IsAutoBackUp = CInt(drDBReader("IsAutoBackUp"))
@@ -284,9 +284,9 @@ Namespace Manage
             If isWeb Then MasterSettingsManagement.IsCloudApplication(isCloudFromConfig, CloudExpiryDate)
             Dim licensekey As String = ""
             If Not isCloudFromConfig Then
-                strActivationCodeFromFile = ServiceManagement.GetActivationCode()
-                If strActivationCodeFromFile <> "0" Then
-                    Dim strEncryptedASCode As String = EncryptPassword.getEncryptedPassword(strActivationCodeFromFile)
+                MasterSettingsManagement.strActivationCodeFromFile = ServiceManagement.GetActivationCode()
+                If MasterSettingsManagement.strActivationCodeFromFile <> "0" Then
+                    Dim strEncryptedASCode As String = EncryptPassword.getEncryptedPassword(MasterSettingsManagement.strActivationCodeFromFile)
                     ' The file name is the encrypted activation code plus ".lic" in the
                     ' application base directory. Only its first line is used as the key.
                     If System.IO.File.Exists(AppDomain.CurrentDomain.BaseDirectory + "/" + strEncryptedASCode + ".lic") Then

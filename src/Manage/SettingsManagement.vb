@@ -101,9 +101,9 @@ Namespace Manage
         ''' </summary>
         Public Shared Sub SaveSchedularLoginSettings(ByVal IsAutoLogin As String, ByVal IsRememberPassword As String, ByVal UserName As String, ByVal Password As String)
             Dim serverDBFiletName As String = AppDomain.CurrentDomain.BaseDirectory & "\SchedularLoginSettings.txt"
-            ' Truncate opens an existing file and empties it, and it throws if the file does not
-            ' exist. The seek that follows lands at position zero.
-            Dim fs As FileStream = New FileStream(serverDBFiletName, FileMode.Truncate, FileAccess.Write)
+            ' Create makes the file or empties an existing one. The seek that follows lands at
+            ' position zero.
+            Dim fs As FileStream = New FileStream(serverDBFiletName, FileMode.Create, FileAccess.Write)
             Dim sw As StreamWriter = New StreamWriter(fs)
             sw.BaseStream.Seek(0, SeekOrigin.End)
             ' Four lines are written in a fixed order: auto-login, remember-password, user name,
