@@ -14,8 +14,16 @@ Public Class AttendanceTests
         If Query("select * from Companies").Rows.Count = 0 Then
             Execute("insert into Companies (CompanyFName, CompanySName) values ('Acme Limited', 'Acme')")
             Execute("insert into Departments (DepartmentFName, DepartmentSName) values ('Stores', 'ST')")
-            Execute("insert into Categories (CategoryFName, CategorySName, OTFormula, MinOT, MaxOT, GraceTime, EarlyGoingGraceTime, ConsiderFirstLastPunch, ConsiderEarlyPunch, ConsiderLatePunch, SundayWeeklyOff, SaturdayWeeklyOff, WhichSaturday, CalculateHalfDay, HalfDayMins, CalculateAbsentDay, AbsentDayMins, PCalculateHalfDay, PCalculateAbsentDay, DeductBreakHours, TransferHPintoCompOff, TransferWOPintoCompOff, ForMissedPunch, WeeklyOff1, WeeklyOff2, MarkWOandHAsAbsent, MarkAsAbsentForLate, ContiousLateDay, AbsentDayType, MarkWOandHAsPreDayAbsent, MarkWOandHAsBothDayAbsent, MarkHalfDayForLate, MarkHalfDayForEarlyGoing) " &
-                    "values ('General', 'GEN', 'Total Duration - Shift Hours', 30, 0, 10, 0, 0, -1, -1, -1, 0, 'All', -1, 240, -1, 120, 0, 0, 0, 0, 0, 0, '0', '6', 0, 0, 0, '', 0, 0, 0, 0)")
+            ' The category as a caller saves it: its Yes/No rules given as text.
+            Dim objError As New ErrorObj
+            CategoryManagement.AddCategory(New Category With {.CategoryFName = "General", .CategorySName = "GEN", .OvertimeFormula = "Total Duration - Shift Hours",
+                .MinOT = "30", .MaxOT = "0", .GraceTime = "10", .EarlyGoingGraceTime = "0", .ConsiderFirstLastPunch = "0", .ConsiderEarlyPunch = "True",
+                .ConsiderLatePunch = "True", .SundayWeeklyOff = "True", .SaturdayWeeklyOff = "False", .WhichSaturday = "All", .CalculateHalfDay = "True",
+                .HalfDayMins = "240", .CalculateAbsentDay = "True", .AbsentDayMins = "120", .PCalculateHalfDay = "False", .PCalculateAbsentDay = "False",
+                .DeductBreakHours = "False", .TransferHPintoCompOff = "False", .TransferWOPintoCompOff = "False", .ForMissedPunch = "False", .WeeklyOff1 = "0",
+                .WeeklyOff2 = "6", .MarkWOandHAsAbsent = "0", .MarkAsAbsentForLate = "0", .ContiousLateDay = "0", .MarkWOandHAsPreDayAbsent = "0",
+                .MarkWOandHAsBothDayAbsent = "0"}, objError)
+            Assert.Equal("", objError.Message)
             ' Devices 1 and 2 are the manual-entry devices, so the gate is 3.
             Execute("insert into Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, DeviceType) values ('Gate', 'G1', 'SN1', 'altinout', 'Attendance')")
             Execute("insert into Holidays (HolidayName, CompanyId, HolidayDate, HolidayGroups) values ('Founders Day', 1, '2024-03-08', '')")
@@ -75,6 +83,18 @@ Public Class AttendanceTests
         dt.PrimaryKey = {dt.Columns("EmployeeId"), dt.Columns("AttendanceDate")}
         Assert.Equal(40, CInt(CalculateAttendenceManagement.GetAttendanceDetail("2024-03-05", dt, CStr(intEmployeeId))("LateBy")))
         Assert.Null(CalculateAttendenceManagement.GetAttendanceDetail("2024-02-05", dt, CStr(intEmployeeId)))
+
+        ' The category's Sunday weekly off reads back on, and a worked Sunday is a weekly off worked.
+        Dim objCategory As New Category With {.CategoryId = 1}
+        CategoryManagement.GetCategoryDetailsById(objCategory, New ErrorObj)
+        Assert.True(CBool(objCategory.SundayWeeklyOff))
+        For Each strPunch As String In {"2024-03-10 10:00:00", "2024-03-10 14:00:00"}
+            DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 3, .DeviceEmpCode = "101", .LogDateInString = strPunch, .DownloadDate = strPunch}, New ErrorObj)
+        Next
+        Calculate(intEmployeeId)
+        Dim drSunday As DataRow = Days(intEmployeeId).Rows(6)
+        Assert.Equal("WOP", drSunday("StatusCode"))
+        Assert.Equal(1, CInt(drSunday("WeeklyOff")))
     End Sub
 
     <Fact>

@@ -499,6 +499,11 @@ Namespace Global.System.Data.OleDb
                 For i As Integer = 0 To count - 1
                     Try
                         values(i) = reader.GetValue(i)
+                        ' Mono.Data.Sqlite reads a Yes/No column's text ('True') as a number, 0;
+                        ' the text is read as it is, and ToJet takes it as Jet does.
+                        If TypeOf values(i) Is Boolean Then values(i) = reader.GetString(i)
+                    Catch ex As InvalidCastException
+                        ' Not text: the number it holds, as Boolean.
                     Catch ex As FormatException
                         ' A declared DATETIME holding text Mono.Data.Sqlite cannot read.
                         values(i) = reader.GetString(i)
