@@ -174,7 +174,7 @@ Public Class AccessControlTests
             ControllerManagement.AddLogRecord(objLog, New ErrorObj)
         Next
         Assert.Equal("7", Query("SELECT EmployeeName FROM Employees WHERE EmployeeCodeInDevice='7'").Rows(0)(0))
-        Dim dtDevices As DataTable = Query("SELECT DeviceFName, DeviceType, ConnectionType FROM Devices WHERE DeviceId > 2")
+        Dim dtDevices As DataTable = Query("SELECT DeviceFName, DeviceType, ConnectionType FROM Devices WHERE DeviceId > 3")
         Assert.Equal(1, dtDevices.Rows.Count)
         Assert.Equal("Gate-2|Attendance|Tcp/IP", String.Join("|", dtDevices.Rows(0).ItemArray))
     End Sub
@@ -199,12 +199,12 @@ Public Class AccessControlTests
         TimeZoneManagement.GetTimeZoneListWithoutNoneValue(arrZones, objError)
         Assert.Equal("Accessible 24 Hours", String.Join(",", arrZones.Cast(Of RecordList)().Select(Function(r) r.Name)))
 
-        ' Devices 1 and 2 are the manual-entry devices, so this one is 3.
+        ' Devices 1 to 3 are the manual-entry and Mobile devices, so this one is 4.
         Execute("INSERT INTO Devices (DeviceFName, DeviceSName, SerialNumber) VALUES ('Main Entrance', 'Main', 'SN1')")
         Dim objCard As New AccessCard With {.AccessCardName = "Visitor 1", .AccessCardNumber = "1001", .Description = "Front desk"}
         AccessCardManagement.AddAccessCard(objCard, objError)
         Assert.Equal("", objError.Message)
-        AccessCardManagement.AssignAccessCardToDevice(objCard.AccessCardId, 3, "2024-05-01", "2024-05-31", "09:00", "18:00", 2, objError)
+        AccessCardManagement.AssignAccessCardToDevice(objCard.AccessCardId, 4, "2024-05-01", "2024-05-31", "09:00", "18:00", 2, objError)
         Dim dvDevices As DataView = Nothing
         AccessCardManagement.GetAccessCardDevicesWithFilterExperession(dvDevices, "AccessCardId=" & objCard.AccessCardId, objError)
         Assert.Equal("", objError.Message)

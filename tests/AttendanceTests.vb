@@ -16,7 +16,7 @@ Public Class AttendanceTests
             Execute("insert into Departments (DepartmentFName, DepartmentSName) values ('Stores', 'ST')")
             Execute("insert into Categories (CategoryFName, CategorySName, OTFormula, MinOT, MaxOT, GraceTime, EarlyGoingGraceTime, ConsiderFirstLastPunch, ConsiderEarlyPunch, ConsiderLatePunch, SundayWeeklyOff, SaturdayWeeklyOff, WhichSaturday, CalculateHalfDay, HalfDayMins, CalculateAbsentDay, AbsentDayMins, PCalculateHalfDay, PCalculateAbsentDay, DeductBreakHours, TransferHPintoCompOff, TransferWOPintoCompOff, ForMissedPunch, WeeklyOff1, WeeklyOff2, MarkWOandHAsAbsent, MarkAsAbsentForLate, ContiousLateDay, AbsentDayType, MarkWOandHAsPreDayAbsent, MarkWOandHAsBothDayAbsent, MarkHalfDayForLate, MarkHalfDayForEarlyGoing) " &
                     "values ('General', 'GEN', 'Total Duration - Shift Hours', 30, 0, 10, 0, 0, -1, -1, -1, 0, 'All', -1, 240, -1, 120, 0, 0, 0, 0, 0, 0, '0', '6', 0, 0, 0, '', 0, 0, 0, 0)")
-            ' Devices 1 and 2 are the manual-entry devices, so the gate is 3.
+            ' Devices 1 to 3 are the manual-entry and Mobile devices, so the gate is 4.
             Execute("insert into Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, DeviceType) values ('Gate', 'G1', 'SN1', 'altinout', 'Attendance')")
             Execute("insert into Holidays (HolidayName, CompanyId, HolidayDate, HolidayGroups) values ('Founders Day', 1, '2024-03-08', '')")
         End If
@@ -25,7 +25,7 @@ Public Class AttendanceTests
         ' Mon 4th on time; Tue 5th late; Wed 6th none; Thu 7th until 20:00; Fri 8th holiday;
         ' Sat 9th none; Sun 10th weekly off.
         For Each strPunch As String In {"2024-03-04 08:55:00", "2024-03-04 18:05:00", "2024-03-05 09:40:00", "2024-03-05 18:00:00", "2024-03-07 09:00:00", "2024-03-07 20:00:00"}
-            Dim objLog As New DeviceLogs With {.DeviceId = 3, .DeviceEmpCode = strCode, .LogDateInString = strPunch, .DownloadDate = "2024-03-11 10:00:00"}
+            Dim objLog As New DeviceLogs With {.DeviceId = 4, .DeviceEmpCode = strCode, .LogDateInString = strPunch, .DownloadDate = "2024-03-11 10:00:00"}
             Dim objError As New ErrorObj
             DeviceManagement.AddDeviceLogs(objLog, objError)
             Assert.Equal("", objError.Message)

@@ -105,7 +105,7 @@ Public Class DeviceCommandTests
         AddDevice("Android", "SN201", 0, "Android")
         AddDevice("Empty", "")
         Dim dvDevices As DataView = Devices("0")
-        Assert.Equal(5, dvDevices.Count)
+        Assert.Equal(6, dvDevices.Count)
 
         ServiceManagement.ExecuteDeviceCommands_AddUserFingerPrint("101", "6", "FPDATA", dvDevices, "", "")
         ServiceManagement.ExecuteDeviceCommands_AddUserFace("101", "0", "FACEDATA", dvDevices, "", "")
@@ -157,12 +157,12 @@ Public Class DeviceCommandTests
     <Fact>
     Public Sub FindsTheMobileDeviceAndStoresTheActivationStatus()
         NewDatabase()
+        ' The schema holds the Mobile device the upgrade seeds, after the manual-entry devices.
         Dim strDeviceId As String = Nothing
         ServiceManagement.GetMobileDeviceId(strDeviceId, "", "")
-        Assert.Equal("0", strDeviceId)
-        Dim intMobile As Integer = AddDevice("Mobile", "SN400")
-        ServiceManagement.GetMobileDeviceId(strDeviceId, "", "")
-        Assert.Equal(CStr(intMobile), strDeviceId)
+        Assert.Equal("3", strDeviceId)
+        Dim intMobile As Integer = 3
+        Execute("update Devices set SerialNumber='SN400' where DeviceId=" & intMobile)
 
         ' The code a device must carry: its serial's character sum, reversed, into "1020304050607".
         Dim strCode As String = Nothing
@@ -177,5 +177,8 @@ Public Class DeviceCommandTests
         Assert.Equal(strCode, strStoredCode)
         ServiceManagement.UpdateDeviceValidActivationStaus("SN400", "Valid", "", "")
         Assert.Equal("Valid", Query("select C3 from Devices where DeviceId=" & intMobile).Rows(0)(0))
+        Execute("delete from Devices where DeviceId=" & intMobile)
+        ServiceManagement.GetMobileDeviceId(strDeviceId, "", "")
+        Assert.Equal("0", strDeviceId)
     End Sub
 End Class

@@ -39,7 +39,7 @@ Public Class DeviceTests
         Dim intDeviceId As Integer
         DeviceManagement.AddDevice(intDeviceId, NewDevice("Front", "SN100", "in"), objError)
         Assert.Equal("", objError.Message)
-        Assert.Equal(3, intDeviceId)
+        Assert.Equal(4, intDeviceId)
 
         Dim objDevice As Device = NewDevice("Rear", "SN101", "out")
         objDevice.DeviceId = intDeviceId
@@ -47,11 +47,13 @@ Public Class DeviceTests
         Assert.Equal("", objError.Message)
         Dim dvDevices As DataView = Nothing
         DeviceManagement.GetDeviceDetails(dvDevices, objError, "DeviceSName")
-        Assert.Equal(1, dvDevices.Count)
-        Assert.Equal("Rear Gate", dvDevices(0)("DeviceFName"))
-        Assert.Equal("SN101", dvDevices(0)("SerialNumber1"))
-        Assert.Equal("out", dvDevices(0)("DeviceDirection"))
-        Assert.Equal("Normal", dvDevices(0)("FaceDeviceType"))
+        ' The Mobile device comes first.
+        Assert.Equal(2, dvDevices.Count)
+        Assert.Equal("Mobile", dvDevices(0)("DeviceSName"))
+        Assert.Equal("Rear Gate", dvDevices(1)("DeviceFName"))
+        Assert.Equal("SN101", dvDevices(1)("SerialNumber1"))
+        Assert.Equal("out", dvDevices(1)("DeviceDirection"))
+        Assert.Equal("Normal", dvDevices(1)("FaceDeviceType"))
 
         Dim lstDevices As New ArrayList
         DeviceManagement.GetDeviceNamesList(lstDevices, objError)

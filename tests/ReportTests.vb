@@ -65,12 +65,12 @@ Public Class ReportTests
 
         ' Log, canteen and random-check reports read DeviceLogs (an older version's punches) and
         ' each month's table; a punch held in both shows once.
-        Execute("update Devices set DeviceDirection='in' where DeviceId=3")
-        Execute("insert into CanteenItems (CanteenItemName, CanteenItemCode, CanteenItemSName, EmployeeContribution, EmployerContribution) values ('Lunch', '2', 'LN', '10', '30')")
+        Execute("update Devices set DeviceDirection='in' where DeviceId=4")
+        Execute("update CanteenItems set EmployeeContribution='10', EmployerContribution='30' where CanteenItemCode='2'")
         Execute("insert into WorkCodes (WorkCode, WorKCodeName) values ('2', 'Lunch')")
-        Execute("insert into DeviceLogs (DeviceId, UserId, LogDate, Direction, IsApproved) values (3, '101', '2024-03-07 20:00:00', 'out', -1)")
+        Execute("insert into DeviceLogs (DeviceId, UserId, LogDate, Direction, IsApproved) values (4, '101', '2024-03-07 20:00:00', 'out', -1)")
         For Each strPunch As String In {"2024-03-09 13:00:00", "2024-04-02 13:00:00"}
-            DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 3, .DeviceEmpCode = "101", .LogDateInString = strPunch, .DownloadDate = strPunch, .WorkCode = "2"}, objError)
+            DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 4, .DeviceEmpCode = "101", .LogDateInString = strPunch, .DownloadDate = strPunch, .WorkCode = "2"}, objError)
         Next
         ds = New DataSet
         ReportManagement.GetEmployeeLogDetailsByDatasset(ds, "UserId='101' and LogDate >= #2024-03-07#", objError, "2024-03-01", "2024-04-30")
@@ -114,7 +114,7 @@ Public Class ReportTests
         Execute("insert into Employees (EmployeeName, EmployeeCode, EmployeeCodeInDevice, CompanyId, Status) values ('Ravi', 'E7', '7', 1, 'Working')")
         Execute("insert into EmployeesBio (EmployeeId, BioType, BioVersion, BioId, Bio) values (1, 'Fingerprint', '10', 0, 'TPL')")
         Dim objError As New ErrorObj
-        DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 3, .DeviceEmpCode = "7", .LogDateInString = "2024-03-05 09:00:00", .DownloadDate = "2024-03-05 09:00:00"}, objError)
+        DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 4, .DeviceEmpCode = "7", .LogDateInString = "2024-03-05 09:00:00", .DownloadDate = "2024-03-05 09:00:00"}, objError)
         DatabaseConnection.UnloadDB(True)
 
         NewDatabase()

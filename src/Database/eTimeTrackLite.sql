@@ -463,6 +463,11 @@ CREATE TABLE CanteenTimings (
     DefaultItem TEXT(255)
 );
 
+INSERT INTO CanteenTimings (CanteenTimingName, CanteenTimingCode, ItemsAllowed, BeginTime, EndTime, DefaultItem) VALUES ('Breakfast', '1', '1', '06:00', '10:00', '1');
+INSERT INTO CanteenTimings (CanteenTimingName, CanteenTimingCode, ItemsAllowed, BeginTime, EndTime, DefaultItem) VALUES ('Lunch', '2', '2', '12:00', '15:00', '2');
+INSERT INTO CanteenTimings (CanteenTimingName, CanteenTimingCode, ItemsAllowed, BeginTime, EndTime, DefaultItem) VALUES ('Snacks', '3', '3', '16:00', '18:00', '3');
+INSERT INTO CanteenTimings (CanteenTimingName, CanteenTimingCode, ItemsAllowed, BeginTime, EndTime, DefaultItem) VALUES ('Dinner', '4', '4', '19:00', '22:00', '4');
+
 -- End of area: users and the upgrade
 
 -- Area: master settings and licence
@@ -636,7 +641,84 @@ CREATE TABLE ExtraHourShift (
 CREATE TABLE ShiftRotationMasters (
     ShiftRotationMasterId COUNTER PRIMARY KEY,
     ShiftRotationMasterName TEXT(50),
+    BeginDay DATETIME,
+    EndDay DATETIME,
+    ShiftRotationType TEXT(50),
+    Day1 TEXT(50),
+    ShiftId1 INTEGER,
+    Day2 TEXT(50),
+    ShiftId2 INTEGER,
+    Day3 TEXT(50),
+    ShiftId3 INTEGER,
+    Day4 TEXT(50),
+    ShiftId4 INTEGER,
+    Day5 TEXT(50),
+    ShiftId5 INTEGER,
+    Day6 TEXT(50),
+    ShiftId6 INTEGER,
+    Day7 TEXT(50),
+    ShiftId7 INTEGER,
+    Day8 TEXT(50),
+    ShiftId8 INTEGER,
+    Day9 TEXT(50),
+    ShiftId9 INTEGER,
+    Day10 TEXT(50),
+    ShiftId10 INTEGER,
+    Day11 TEXT(50),
+    ShiftId11 INTEGER,
+    Day12 TEXT(50),
+    ShiftId12 INTEGER,
+    Day13 TEXT(50),
+    ShiftId13 INTEGER,
+    Day14 TEXT(50),
+    ShiftId14 INTEGER,
+    Day15 TEXT(50),
+    ShiftId15 INTEGER,
+    Day16 TEXT(50),
+    ShiftId16 INTEGER,
+    Day17 TEXT(50),
+    ShiftId17 INTEGER,
+    Day18 TEXT(50),
+    ShiftId18 INTEGER,
+    Day19 TEXT(50),
+    ShiftId19 INTEGER,
+    Day20 TEXT(50),
+    ShiftId20 INTEGER,
+    Day21 TEXT(50),
+    ShiftId21 INTEGER,
+    Day22 TEXT(50),
+    ShiftId22 INTEGER,
+    Day23 TEXT(50),
+    ShiftId23 INTEGER,
+    Day24 TEXT(50),
+    ShiftId24 INTEGER,
+    Day25 TEXT(50),
+    ShiftId25 INTEGER,
+    Day26 TEXT(50),
+    ShiftId26 INTEGER,
+    Day27 TEXT(50),
+    ShiftId27 INTEGER,
+    Day28 TEXT(50),
+    ShiftId28 INTEGER,
+    Day29 TEXT(50),
+    ShiftId29 INTEGER,
+    Day30 TEXT(50),
+    ShiftId30 INTEGER,
+    Day31 TEXT(50),
+    ShiftId31 INTEGER,
+    SundayWeeklyOff INTEGER,
+    SaturdayWeeklyOff INTEGER,
+    WeeklyOff1 TEXT(50),
+    WeeklyOff2 TEXT(50),
+    WhichSaturday TEXT(50),
     RecordStatus INTEGER DEFAULT 1
+);
+
+CREATE TABLE ShiftRotationMasterShifts (
+    ShiftRotationMasterShiftId COUNTER PRIMARY KEY,
+    ShiftDate DATETIME,
+    ShiftId INTEGER,
+    ShiftRotationMasterId INTEGER
 );
 
 CREATE TABLE EmployeeDepartments (
@@ -663,9 +745,11 @@ CREATE TABLE EmployeePayDetails (
 
 -- Area: devices, punches, parallel export
 
-INSERT INTO Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, ConnectionType, IpAddress, BaudRate, ComPort, CommKey, TransactionStamp, OpStamp, AttPhotoStamp, LastPing, DeviceType, DownLoadType, TimeZone, DeviceLocation, TimeOut, FaceDeviceType, DeviceActivationCode) VALUES ('Manual Entry(Attendance)', 'ME(Attendance)', '', 'inout', 'Tcp/IP', '', '', '', '0', '0', '0', '0', '1900-01-01', 'Attendance', 0, '330', '', '300', 'Normal', '0');
+INSERT INTO Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, ConnectionType, IpAddress, BaudRate, ComPort, CommKey, TransactionStamp, AttPhotoStamp, LastPing, DeviceType, DownLoadType, TimeZone, DeviceLocation, TimeOut, FaceDeviceType, DeviceActivationCode) VALUES ('Manual Entry(Attendance)', 'ME(Attendance)', '', 'inout', 'Tcp/IP', '', '', '', '0', '0', '0', '1900-01-01', 'Attendance', 1, '330', '', '300', 'Normal', '0');
 
-INSERT INTO Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, ConnectionType, IpAddress, BaudRate, ComPort, CommKey, TransactionStamp, OpStamp, AttPhotoStamp, LastPing, DeviceType, DownLoadType, TimeZone, DeviceLocation, TimeOut, FaceDeviceType, DeviceActivationCode) VALUES ('Manual Entry(Canteen)', 'ME(Canteen)', '', 'inout', 'Tcp/IP', '', '', '', '0', '0', '0', '0', '1900-01-01', 'Canteen', 0, '330', '', '300', 'Normal', '0');
+INSERT INTO Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, ConnectionType, IpAddress, BaudRate, ComPort, CommKey, TransactionStamp, AttPhotoStamp, LastPing, DeviceType, DownLoadType, TimeZone, DeviceLocation, TimeOut, FaceDeviceType, DeviceActivationCode) VALUES ('Manual Entry(Canteen)', 'ME(Canteen)', '', 'inout', 'Tcp/IP', '', '', '', '0', '0', '0', '1900-01-01', 'Canteen', 1, '330', '', '300', 'Normal', '0');
+
+INSERT INTO Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, ConnectionType, IpAddress, CommKey, TransactionStamp, OpStamp, LastPing, DeviceType, DownLoadType, TimeZone, DeviceLocation, TimeOut, FaceDeviceType, DeviceActivationCode) VALUES ('Mobile', 'Mobile', '', 'altinout', 'Tcp/IP', '', '0', '0', '0', '1900-01-01', 'Attendance', 1, '330', '', '300', 'Normal', '0');
 
 CREATE TABLE DevicesStatus (
     DeviceStatusId COUNTER PRIMARY KEY,
@@ -686,6 +770,61 @@ CREATE TABLE DeviceOperationLogs (
     DeviceOperationLogCode INTEGER,
     DeviceOperationLogExecutedOn TEXT(50),
     SerialNumber TEXT(100)
+);
+
+CREATE TABLE DeviceOperationLogTypes (
+    OperationLogTypeId COUNTER PRIMARY KEY,
+    OperationLogTypeCode INTEGER,
+    OperationLogTypeName TEXT(255)
+);
+
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (0, 'Power On');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (1, 'Power Off');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (2, 'The Authentication is Failed');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (3, 'Alarm');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (4, 'Enter into the Main Menu');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (5, 'Change The Setting');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (6, 'Enroll a FingerPrint');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (7, 'Enroll a Password');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (8, 'Enroll a HID Card');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (9, 'Delete a User');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (10, 'Delete a FingerPrint');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (11, 'Delete a Password');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (12, 'Delete a RFID Card');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (13, 'Clear the Data');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (14, 'Create a MF Card');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (15, 'Enroll a MF Card');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (16, 'Register  a MF Card');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (17, 'Delete The Registration of MF Card');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (18, 'Clear the MF Cards Content');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (19, 'Move The Enroll Data into Card');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (20, 'Coyp The Data in The Card to The Machine');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (21, 'Set The Time');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (22, 'Factory Setting');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (23, 'Delete The In And Out Record');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (24, 'Clear The Administrator Privilege');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (25, 'Modify The Setting of Access Control Group');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (26, 'Modify The Setting Of User Access Control');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (27, 'Modify The Time Field Of Access Control');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (28, 'Modify The Setting Of Unclock Combination');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (29, 'Unclock');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (30, 'Enroll a User');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (31, 'Change The Finger Prints Attribute');
+INSERT INTO DeviceOperationLogTypes (OperationLogTypeCode, OperationLogTypeName) VALUES (32, 'Duress Alarm');
+
+CREATE TABLE DeviceGreetings (
+    DeviceGreetingId COUNTER PRIMARY KEY,
+    GreetingType TEXT(255),
+    StartTime DATETIME,
+    ValidMinutes INTEGER,
+    DeviceId INTEGER,
+    Content TEXT(255)
+);
+
+CREATE TABLE EmployeesGreetings (
+    EmployeesGreetingId COUNTER PRIMARY KEY,
+    EmployeeCodeInDevice TEXT(255),
+    DeviceGreetingId INTEGER
 );
 
 CREATE TABLE DeviceErrorMessages (
@@ -723,6 +862,8 @@ CREATE TABLE WorkCodes (
     Description MEMO
 );
 
+INSERT INTO WorkCodes (WorkCode, WorKCodeName, Description) VALUES ('0', '0', '');
+
 CREATE TABLE CanteenItems (
     CanteenItemId COUNTER PRIMARY KEY,
     CanteenItemName TEXT(255),
@@ -731,6 +872,11 @@ CREATE TABLE CanteenItems (
     EmployeeContribution TEXT(255),
     EmployerContribution TEXT(255)
 );
+
+INSERT INTO CanteenItems (CanteenItemName, CanteenItemCode, CanteenItemSName, EmployeeContribution, EmployerContribution) VALUES ('Breakfast', '1', 'BF', '0', '0');
+INSERT INTO CanteenItems (CanteenItemName, CanteenItemCode, CanteenItemSName, EmployeeContribution, EmployerContribution) VALUES ('Lunch', '2', 'LN', '0', '0');
+INSERT INTO CanteenItems (CanteenItemName, CanteenItemCode, CanteenItemSName, EmployeeContribution, EmployerContribution) VALUES ('Snacks', '3', 'SN', '0', '0');
+INSERT INTO CanteenItems (CanteenItemName, CanteenItemCode, CanteenItemSName, EmployeeContribution, EmployerContribution) VALUES ('Dinner', '4', 'DN', '0', '0');
 
 CREATE TABLE VerificationMode (
     VerifyMethodCode INTEGER PRIMARY KEY,
@@ -777,6 +923,8 @@ CREATE TABLE LogRecordFormat (
     MSAccessStatus TEXT(255),
     OracleStatus TEXT(255)
 );
+
+INSERT INTO LogRecordFormat (Status, FileName, FileFormat, Separator, DataField1, DataField2, DataField3, DataField4, DataField5, DataField6, DataField7, Format1, Format2, Format3, Format4, Format5, Format6, Format7, Lbl1, Lbl2, InDir, OutDir, BreakIn, BreakOut, SqlStatus, MSAccessStatus, OracleStatus, DataField8, Format8, PrefixFileName) VALUES ('True', 'dd-MM-yyyy', 'dat', 'Tab', 'Employee code', 'Punch DateTime', 'Device Id', 'Direction', 'None', 'None', 'None', '9', 'dd-MMM-yyyy HH:mm:ss', '9', '0', '', '', '', 'lbl_Out_Dir4', 'txt_OutDirSymbol4', '0', '1', '3', '2', 'False', 'False', 'False', '', '', '');
 
 CREATE TABLE FTPRecordFormat (
     LogFormatId COUNTER PRIMARY KEY,
@@ -825,7 +973,11 @@ CREATE TABLE FTPRecordFormat (
     ProxyPassword TEXT(255),
     DailyRunTime TEXT(255),
     LastRunTime TEXT(255),
-    FTPReportType TEXT(255)
+    FTPReportType TEXT(255),
+    C1 TEXT(255),
+    C2 TEXT(255),
+    C3 TEXT(255),
+    C4 TEXT(255)
 );
 
 CREATE TABLE ParallelDatabaseDetails (
@@ -873,9 +1025,79 @@ CREATE TABLE ParallelDatabaseDetails (
 
 INSERT INTO ParallelDatabaseDetails (DatabaseName, DatabasePassword, DatabaseType, DatabaseUserName, Direction, EmployeeCode, IsReservedField1, IsReservedField2, LogDate, Port, ReservedField1, ReservedField1Value, ReservedField2, ReservedField2Value, Service, ServerName, TableName, WorkCode, IsParallelDatabaseDowload, LogTime, LogDateTime, LogTimeFormat, LogDateTimeFormat, LogDateFormat, InValue, OutValue) VALUES ('TimeTrack', '', 'MS SQL Server', '', 'Direction', 'EmployeeCode', 0, 0, 'LogDate', '', '', '', '', '', '', 'localhost', 'AttendanceLogs', 'WorkCode', 0, 'LogTime', 'LogDateTime', 'yyyy-MM-dd HH:mm:ss', 'yyyy-MM-dd HH:mm:ss', 'yyyy-MM-dd HH:mm:ss', 'in', 'out');
 
+CREATE TABLE ParallelAttLogExportDetails (
+    IsParallelDatabaseDowload INTEGER,
+    DatabaseType TEXT(255),
+    Service TEXT(255),
+    Port TEXT(255),
+    ServerName TEXT(255),
+    DatabaseName TEXT(255),
+    DatabaseUserName TEXT(255),
+    DatabasePassword TEXT(255),
+    TableName TEXT(255),
+    DBPath TEXT(255),
+    AttendanceDate TEXT(255),
+    AttendanceDateFormat TEXT(255),
+    EmployeeCode TEXT(255),
+    Company TEXT(255),
+    Category TEXT(255),
+    Department TEXT(255),
+    Designation TEXT(255),
+    EmployementType TEXT(255),
+    InDate TEXT(255),
+    InDateFormat TEXT(255),
+    InTime TEXT(255),
+    InTimeFormat TEXT(255),
+    InDevice TEXT(255),
+    InLocation TEXT(255),
+    OutDate TEXT(255),
+    OutDateFormat TEXT(255),
+    OutTime TEXT(255),
+    OutTimeFormat TEXT(255),
+    OutDevice TEXT(255),
+    OutLocation TEXT(255),
+    Status TEXT(255),
+    StatusCode TEXT(255),
+    Duration TEXT(255),
+    LateBy TEXT(255),
+    EarlyBy TEXT(255),
+    OverTime TEXT(255),
+    IsOnLeave TEXT(255),
+    LeaveType TEXT(255),
+    IsOnOD TEXT(255),
+    ODDuration TEXT(255),
+    PunchRecords TEXT(255),
+    ShiftName TEXT(255),
+    IsReservedField1 INTEGER,
+    IsReservedField2 INTEGER,
+    IsReservedField3 INTEGER,
+    ReservedField1 TEXT(255),
+    ReservedField1Value TEXT(255),
+    ReservedField2 TEXT(255),
+    ReservedField2Value TEXT(255),
+    ReservedField3 TEXT(255),
+    ReservedField3Value TEXT(255)
+);
+
+INSERT INTO ParallelAttLogExportDetails (IsParallelDatabaseDowload, DatabaseType, Service, Port, ServerName, DatabaseName, DatabaseUserName, DatabasePassword, TableName, DBPath, AttendanceDate, AttendanceDateFormat, EmployeeCode, Company, Category, Department, Designation, EmployementType, InDate, InDateFormat, InTime, InTimeFormat, InDevice, InLocation, OutDate, OutDateFormat, OutTime, OutTimeFormat, OutDevice, OutLocation, Status, StatusCode, Duration, LateBy, EarlyBy, OverTime, IsOnLeave, LeaveType, IsOnOD, ODDuration, PunchRecords, ShiftName, IsReservedField1, IsReservedField2, IsReservedField3, ReservedField1, ReservedField1Value, ReservedField2, ReservedField2Value, ReservedField3, ReservedField3Value) VALUES (0, 'Oracle', 'XE', '1521', 'Localhost', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', ' ', 0, 0, 0, ' ', ' ', ' ', ' ', ' ', ' ');
+
 -- End of area: devices, punches, parallel export
 
 -- Area: device commands and web API
+
+CREATE TABLE TransactionsDump (
+    DeviceTransactionId COUNTER PRIMARY KEY,
+    DeviceTransactionName TEXT(255),
+    DeviceTransactionData MEMO,
+    CreatedDate DATETIME
+);
+
+CREATE TABLE UsersDump (
+    DeviceUserId COUNTER PRIMARY KEY,
+    DeviceUserName TEXT(255),
+    DeviceUserData MEMO,
+    CreatedDate DATETIME
+);
 
 -- End of area: device commands and web API
 
@@ -896,7 +1118,8 @@ CREATE TABLE SpecialEntries (
     EndTime2 TEXT(10),
     Remarks MEMO,
     IsApproved INTEGER DEFAULT 0,
-    ApprovedBy TEXT(50)
+    ApprovedBy TEXT(50),
+    LastModifiedBy TEXT(50)
 );
 
 CREATE TABLE AttendanceLogUpdateDetails (
@@ -952,6 +1175,50 @@ CREATE TABLE VehicleLogs (
     Status TEXT(255),
     BadgeValidity TEXT(255),
     BadgeRemarks MEMO
+);
+
+CREATE TABLE Visitors (
+    VisitorId COUNTER PRIMARY KEY,
+    VisitorName TEXT(255),
+    VisitorCompany TEXT(255),
+    IsRegularVisitor YESNO,
+    IsVIPVisitor YESNO,
+    VisitorDesignation TEXT(255),
+    VisitorLocation TEXT(255),
+    VisitorAddress MEMO,
+    VisitorPhoneNo TEXT(255),
+    VisitorMobileNo TEXT(255),
+    VisitorEMail TEXT(255),
+    VisitorType TEXT(255),
+    VisitorRemarks MEMO,
+    RecordStatus INTEGER
+);
+
+CREATE TABLE VisitorLogs (
+    VisitorLogId COUNTER PRIMARY KEY,
+    VisitorId INTEGER,
+    EmployeeId INTEGER,
+    Purpose TEXT(255),
+    VisitorIntime DATETIME,
+    VisitorOutTime DATETIME,
+    GateNo TEXT(255),
+    IsAlone YESNO,
+    VehicleType TEXT(255),
+    VechileRegNo TEXT(255),
+    VisitorLogRemarks MEMO,
+    VisitorStatus TEXT(255),
+    IdCard TEXT(255),
+    NoofPeople TEXT(255),
+    BadgeValidity TEXT(255),
+    MaterialCarried MEMO,
+    AccessCardId INTEGER
+);
+
+CREATE TABLE VisitorFingerPrints (
+    VisitorFingerPrintId COUNTER PRIMARY KEY,
+    VisitorId INTEGER,
+    FPTemplate1 MEMO,
+    FPTemplate2 MEMO
 );
 
 -- End of area: reports and other database
@@ -1053,6 +1320,25 @@ CREATE TABLE ControllerLogs (
     UserId TEXT(255),
     EventType MEMO,
     RecordStatus INTEGER
+);
+
+CREATE TABLE ControllerHolidays (
+    HolidayId COUNTER PRIMARY KEY,
+    HolidayName TEXT(255),
+    HolidayTypeId INTEGER,
+    HolidayType TEXT(255),
+    HolidayDate DATETIME,
+    IsAnnualCycle YESNO,
+    RecordStatus INTEGER
+);
+
+CREATE TABLE ControllerCommands (
+    ControllerCommandId COUNTER PRIMARY KEY,
+    ControllerId INTEGER,
+    CommandContent MEMO,
+    CreatedDate DATETIME,
+    ExecutionDate DATETIME,
+    Status INTEGER
 );
 
 CREATE TABLE TimeZones (
