@@ -24,7 +24,7 @@ Public Class AttendanceTests
                 .WeeklyOff2 = "6", .MarkWOandHAsAbsent = "0", .MarkAsAbsentForLate = "0", .ContiousLateDay = "0", .MarkWOandHAsPreDayAbsent = "0",
                 .MarkWOandHAsBothDayAbsent = "0"}, objError)
             Assert.Equal("", objError.Message)
-            ' Devices 1 and 2 are the manual-entry devices, so the gate is 3.
+            ' Devices 1 to 3 are the manual-entry and Mobile devices, so the gate is 4.
             Execute("insert into Devices (DeviceFName, DeviceSName, SerialNumber, DeviceDirection, DeviceType) values ('Gate', 'G1', 'SN1', 'altinout', 'Attendance')")
             Execute("insert into Holidays (HolidayName, CompanyId, HolidayDate, HolidayGroups) values ('Founders Day', 1, '2024-03-08', '')")
         End If
@@ -33,7 +33,7 @@ Public Class AttendanceTests
         ' Mon 4th on time; Tue 5th late; Wed 6th none; Thu 7th until 20:00; Fri 8th holiday;
         ' Sat 9th none; Sun 10th weekly off.
         For Each strPunch As String In {"2024-03-04 08:55:00", "2024-03-04 18:05:00", "2024-03-05 09:40:00", "2024-03-05 18:00:00", "2024-03-07 09:00:00", "2024-03-07 20:00:00"}
-            Dim objLog As New DeviceLogs With {.DeviceId = 3, .DeviceEmpCode = strCode, .LogDateInString = strPunch, .DownloadDate = "2024-03-11 10:00:00"}
+            Dim objLog As New DeviceLogs With {.DeviceId = 4, .DeviceEmpCode = strCode, .LogDateInString = strPunch, .DownloadDate = "2024-03-11 10:00:00"}
             Dim objError As New ErrorObj
             DeviceManagement.AddDeviceLogs(objLog, objError)
             Assert.Equal("", objError.Message)
@@ -89,7 +89,7 @@ Public Class AttendanceTests
         CategoryManagement.GetCategoryDetailsById(objCategory, New ErrorObj)
         Assert.True(CBool(objCategory.SundayWeeklyOff))
         For Each strPunch As String In {"2024-03-10 10:00:00", "2024-03-10 14:00:00"}
-            DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 3, .DeviceEmpCode = "101", .LogDateInString = strPunch, .DownloadDate = strPunch}, New ErrorObj)
+            DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 4, .DeviceEmpCode = "101", .LogDateInString = strPunch, .DownloadDate = strPunch}, New ErrorObj)
         Next
         Calculate(intEmployeeId)
         Dim drSunday As DataRow = Days(intEmployeeId).Rows(6)
