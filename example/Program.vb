@@ -48,10 +48,12 @@ Module Program
             .Designation = "Clerk", .EmployementType = "Permanent", .Status = "Working", .DOJ = #1/1/2020#, .LastModifiedBy = "admin"}
         EmployeeManagement.AddEmployee(objEmployee, objError)
         Console.WriteLine("AddEmployee: id " & objEmployee.EmployeeId & If(objError.Message = "", "", " (" & objError.Message & ")"))
-        For Each strPunch As String In {"2024-03-04 08:55:00", "2024-03-04 18:05:00"}
+        ' The manual-entry device keeps the direction given with each punch: 0 in, 1 out.
+        Dim strPunches() As String = {"2024-03-04 08:55:00", "2024-03-04 18:05:00"}
+        For intDirection As Integer = 0 To 1
             objError = New ErrorObj
-            DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 1, .DeviceEmpCode = strStamp, .LogDateInString = strPunch, .DownloadDate = strPunch}, objError)
-            Console.WriteLine("Punch " & strPunch & If(objError.Message = "", "", " (" & objError.Message & ")"))
+            DeviceManagement.AddDeviceLogs(New DeviceLogs With {.DeviceId = 1, .DeviceEmpCode = strStamp, .LogDateInString = strPunches(intDirection), .DownloadDate = strPunches(intDirection), .PunchDirectionId = intDirection}, objError)
+            Console.WriteLine("Punch " & strPunches(intDirection) & If(objError.Message = "", "", " (" & objError.Message & ")"))
         Next
         ServiceManagement.CalculateAttendanceProcess(#3/4/2024#, #3/4/2024#, "EmployeeId=" & objEmployee.EmployeeId, "", "")
         Dim dsAttendance As DataSet = Nothing
