@@ -10,6 +10,7 @@
 '   CREATE TABLE / ALTER TABLE ... ADD: an AUTOINCREMENT or COUNTER column becomes
 '     INTEGER PRIMARY KEY AUTOINCREMENT (another primary key of that table becomes UNIQUE);
 '     text columns compare without case, as in Jet (COLLATE NOCASE); MEMO becomes LONGTEXT;
+'     Yes/No types become JETYESNO, which Mono.Data.Sqlite hands back as stored;
 '     "ADD [COLUMN] a X, b Y" becomes one ADD COLUMN per column, all or none;
 '   ALTER TABLE ... ALTER COLUMN / DROP CONSTRAINT / ADD PRIMARY KEY: nothing to do in SQLite;
 '   SELECT * INTO new FROM old ...: new gets old's declaration, then the rows.
@@ -448,6 +449,11 @@ Namespace Global.System.Data.OleDb
                 Case "TEXT", "VARCHAR", "NVARCHAR", "CHAR", "NCHAR", "CHARACTER", "STRING", "ALPHANUMERIC"
                     type = type & size & " COLLATE NOCASE"
                     size = ""
+                Case "BIT", "YESNO", "LOGICAL", "LOGICAL1", "BOOLEAN"
+                    ' Mono.Data.Sqlite reads a column declared under these names as a number, so a
+                    ' stored 'True' would come back 0. Under JETYESNO it gives the stored value, and
+                    ' ToJet takes text and numbers as Jet does.
+                    type = "JETYESNO"
             End Select
             If otherKey Then rest = Regex.Replace(rest, "PRIMARY\s+KEY", "UNIQUE", OptionsI)
             Return (name & " " & type & size & rest).TrimEnd()
@@ -472,7 +478,7 @@ Namespace Global.System.Data.OleDb
                     Return GetType(Single)
                 Case "CURRENCY", "MONEY", "DECIMAL", "NUMERIC", "DEC"
                     Return GetType(Decimal)
-                Case "BIT", "YESNO", "LOGICAL", "LOGICAL1", "BOOLEAN"
+                Case "BIT", "YESNO", "LOGICAL", "LOGICAL1", "BOOLEAN", "JETYESNO"
                     Return GetType(Boolean)
                 Case "DATETIME", "DATE", "TIME", "TIMESTAMP", "SMALLDATETIME"
                     Return GetType(DateTime)
@@ -499,11 +505,6 @@ Namespace Global.System.Data.OleDb
                 For i As Integer = 0 To count - 1
                     Try
                         values(i) = reader.GetValue(i)
-                        ' Mono.Data.Sqlite reads a Yes/No column's text ('True') as a number, 0;
-                        ' the text is read as it is, and ToJet takes it as Jet does.
-                        If TypeOf values(i) Is Boolean Then values(i) = reader.GetString(i)
-                    Catch ex As InvalidCastException
-                        ' Not text: the number it holds, as Boolean.
                     Catch ex As FormatException
                         ' A declared DATETIME holding text Mono.Data.Sqlite cannot read.
                         values(i) = reader.GetString(i)
