@@ -71,10 +71,10 @@ Public Class AccessCardManagement
         Try
             setupDB()
 
-            objAccessCard.AccessCardName = objAccessCard.AccessCardName.Replace("'", "''")
-            objAccessCard.AccessCardNumber = objAccessCard.AccessCardNumber.Replace("'", "''")
-            objAccessCard.Description = objAccessCard.Description.Replace("'", "''")
-            Dim objCmd As New OleDbCommand("Insert into AccessCards(AccessCardNumber,AccessCardName,Description) values('" & Trim(objAccessCard.AccessCardNumber) & "','" & Trim(objAccessCard.AccessCardName) & "','" & Trim(objAccessCard.Description) & "')")
+            Dim strName As String = objAccessCard.AccessCardName.Replace("'", "''")
+            Dim strNumber As String = objAccessCard.AccessCardNumber.Replace("'", "''")
+            Dim strDescription As String = objAccessCard.Description.Replace("'", "''")
+            Dim objCmd As New OleDbCommand("Insert into AccessCards(AccessCardNumber,AccessCardName,Description) values('" & Trim(strNumber) & "','" & Trim(strName) & "','" & Trim(strDescription) & "')")
             MyExecuteNonQuery(objCmd)
             Dim objCmd1 As New OleDbCommand("Select max(AccessCardId) as AccessCardId  From AccessCards")
             Dim dt As DataTable
@@ -100,10 +100,10 @@ Public Class AccessCardManagement
 
         Try
             setupDB()
-            objAccessCard.AccessCardName = objAccessCard.AccessCardName.Replace("'", "''")
-            objAccessCard.AccessCardNumber = objAccessCard.AccessCardNumber.Replace("'", "''")
-            objAccessCard.Description = objAccessCard.Description.Replace("'", "''")
-            Dim objCmd As New OleDbCommand("update AccessCards set AccessCardNumber='" & Trim(objAccessCard.AccessCardNumber) & "',AccessCardName='" & Trim(objAccessCard.AccessCardName) & "',Description='" & Trim(objAccessCard.Description) & "'  where AccessCardId=" & objAccessCard.AccessCardId)
+            Dim strName As String = objAccessCard.AccessCardName.Replace("'", "''")
+            Dim strNumber As String = objAccessCard.AccessCardNumber.Replace("'", "''")
+            Dim strDescription As String = objAccessCard.Description.Replace("'", "''")
+            Dim objCmd As New OleDbCommand("update AccessCards set AccessCardNumber='" & Trim(strNumber) & "',AccessCardName='" & Trim(strName) & "',Description='" & Trim(strDescription) & "'  where AccessCardId=" & objAccessCard.AccessCardId)
             MyExecuteNonQuery(objCmd)
 
         Catch ex As Exception
