@@ -53,7 +53,8 @@ Public Class AccessGroupManagement
             MyExecuteNonQuery(objcommand)
             Dim objdatatable As DataTable
             Dim objSelectCommand As OleDbCommand
-            objSelectCommand = New OleDbCommand("Select max(AccessGroupId) as AccessGroupId From AccessGroups")
+            objSelectCommand = New OleDbCommand("Select max(AccessGroupId) as AccessGroupId From AccessGroups where AccessGroupName=? and RecordStatus=1")
+            objSelectCommand.Parameters.AddWithValue("@AccessGroupName", Trim(objAccessGroup.AccessGroupName))
             objdatatable = New DataTable
             MyTableFill(objSelectCommand, objdatatable)
             If objdatatable.Rows.Count > 0 Then
