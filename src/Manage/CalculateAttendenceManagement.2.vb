@@ -27,6 +27,9 @@ Namespace Manage
                 For iCounter1 As Integer = 0 To dsAttendanceLogs.Tables(0).Rows.Count - 1
                     Try
                         Dim dsAttendanceLogsUpdated As DataRow = Nothing
+                        iOverTime = 0
+                        iOverTimeE = 0
+                        Remarks = ""
                         ' Calculated overtime is loaded again for each row. A correction found
                         ' below may still replace it.
                         iOverTime = dsAttendanceLogs.Tables(0).Rows(iCounter1).Item("OverTime")
@@ -156,7 +159,7 @@ Namespace Manage
                     Catch ex As Exception
                         ' Any insert failure, not only a duplicate key, lands here and is treated
                         ' as "the day's record already exists". If the UPDATE also fails, that row
-                        ' keeps its stored values and the loop moves on without setting objError.
+                        ' keeps its stored values, objError is set and the loop moves on.
                         Try
                             ' Every column except the key is overwritten with the calculated
                             ' values. OverTime, OverTimeE and Remarks use the same values as the
@@ -204,14 +207,15 @@ Namespace Manage
                             objOleDBCommand.CommandText &= "AND EmployeeId = " & dsAttendanceLogs.Tables(0).Rows(iCounter1).Item("EmployeeId")
                             MyExecuteNonQuery(objOleDBCommand, objOLETransConnection)
                         Catch ex1 As Exception
-
+                            objError = New ErrorObj
+                            objError.Message = ex1.Message
                         End Try
                     End Try
                 Next
                 strDebugLog &= vbCrLf & "InsertInToAttendanceLogs End: " & Now.ToString("HH:mm:ss.fff")
             Catch ex As Exception
-                ' Only failures outside the per-row handling reach here, so objError stays
-                ' untouched when individual rows fail.
+                ' Only failures outside the per-row handling reach here. A row whose insert
+                ' and update both fail sets objError in the per-row handling.
                 objError = New ErrorObj
                 objError.Message = ex.Message
             Finally
