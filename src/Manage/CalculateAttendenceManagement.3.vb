@@ -137,6 +137,9 @@ Namespace Manage
                     InsertInToAttendanceLogs(dsGlobalAttendanceLogs, objInsertError, objOLECommand, FromDate, ToDate, dsEmployeeData, objOLEAttConnection)
 
                 End If
+                If objInsertError.Message <> "" Then
+                    ErrorMessage = objInsertError.Message
+                End If
                 Log &= vbNewLine & "InsertInToAttendanceLogs End: " & Now.ToString("HH:mm:ss.ffff")
                 Log &= vbNewLine & "LogRecords Begin: " & Now.ToString("HH:mm:ss.ffff")
                 Dim drLogs() As DataRow = GlobalDataSet.Tables("LogRecords").Select("UserId='" & UserId & "'")
@@ -147,7 +150,7 @@ Namespace Manage
                 dsEmployeeData.Dispose()
                 dsEmployeeData = Nothing
             Catch ex As Exception
-                ErrorMessage = ex.StackTrace
+                ErrorMessage = ex.Message & vbNewLine & ex.StackTrace
             End Try
             dsGlobalAttendanceLogs = Nothing
             Return ErrorMessage
