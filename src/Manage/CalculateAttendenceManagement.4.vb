@@ -94,8 +94,8 @@ Partial Public Class CalculateAttendenceManagement
 
             Dim strFilterExpression As String = FilterExpression
             If strFilterExpression.Contains("ShiftId In") Then
-                Dim filterRegx As New System.Text.RegularExpressions.Regex("ShiftId In(.*\))")
-                strFilterExpression = filterRegx.Replace(strFilterExpression, "")
+                Dim filterRegx As New System.Text.RegularExpressions.Regex("(\s+and\s+ShiftId In\s*\([^)]*\))|(ShiftId In\s*\([^)]*\)(\s+and\s+)?)", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                strFilterExpression = filterRegx.Replace(strFilterExpression, "").Trim()
             End If
 
             ''Load Attendance Updated logs
@@ -132,7 +132,7 @@ Partial Public Class CalculateAttendenceManagement
                 Try
                     GlobalDataSet.Tables("EmployeeShift").PrimaryKey = New DataColumn() {GlobalDataSet.Tables("EmployeeShift").Columns("EmployeeId"), GlobalDataSet.Tables("EmployeeShift").Columns("ShiftId"), GlobalDataSet.Tables("EmployeeShift").Columns("FromDate"), GlobalDataSet.Tables("EmployeeShift").Columns("ToDate")}
 
-                    GlobalDataSet.Tables("Departmentshift").PrimaryKey = New DataColumn() {GlobalDataSet.Tables("EmployeeShift").Columns("DepartmentId"), GlobalDataSet.Tables("EmployeeShift").Columns("ShiftId"), GlobalDataSet.Tables("EmployeeShift").Columns("FromDate"), GlobalDataSet.Tables("EmployeeShift").Columns("ToDate")}
+                    GlobalDataSet.Tables("Departmentshift").PrimaryKey = New DataColumn() {GlobalDataSet.Tables("Departmentshift").Columns("DepartmentId"), GlobalDataSet.Tables("Departmentshift").Columns("ShiftId"), GlobalDataSet.Tables("Departmentshift").Columns("FromDate"), GlobalDataSet.Tables("Departmentshift").Columns("ToDate")}
 
                 Catch ex As Exception
 
