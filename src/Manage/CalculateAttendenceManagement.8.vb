@@ -108,9 +108,8 @@ Partial Public Class CalculateAttendenceManagement
     Private Shared Sub GetShiftDetails(ByVal GlobalDataset As DataSet, ByVal objAttendanceLog As AttendenceLogs, ByRef objShift As Shift)
         Dim result() As DataRow
         result = GlobalDataset.Tables("ShiftDetails").Select("ShiftId = " & objShift.ShiftId)
-        ' Any exception, including no row matching ShiftId, ends the loading here. Fields assigned
-        ' before the failure keep their new values, and the rest keep whatever objShift already
-        ' held.
+        ' Any exception, including no row matching ShiftId, ends the loading here and is passed to
+        ' the caller. Fields assigned before the failure keep their new values.
         Try
             objShift.ShiftBeginTime = CDate(result(0).Item("BeginTime")).ToString("HH:mm")
             objShift.ShiftEndTime = CDate(result(0).Item("EndTime")).ToString("HH:mm")
@@ -214,6 +213,7 @@ Partial Public Class CalculateAttendenceManagement
                 End If
             End If
         Catch ex As Exception
+            Throw
         End Try
         result = Nothing
     End Sub
