@@ -155,7 +155,7 @@ Namespace Manage
                 For i = 0 To dt.Rows.Count - 1
                     Dim ToDate As String
                     ToDate = CDate(dt.Rows(i).Item("ToDate")).ToString("yyyy-MM-dd")
-                    Dim cmdInsert As New OleDbCommand("Insert into CompanyDepartmentShifts(CompanyId,DepartmentId,FromDate,ToDate,ShiftId,ShiftType,LastModifiedDate) values('" & objCompanyDepartmentShift.CompanyId & "','" & objCompanyDepartmentShift.DepartmentId & "','" & DateAdd(DateInterval.Day, 1, objCompanyDepartmentShift.ToDate).ToString("yyyy-MM-dd") & "','" & ToDate & "','" & dt.Rows(i).Item("ShiftId") & "','" & dt.Rows(i).Item("ShiftType") & "','" & Now.ToString("yyyy-MM-dd") & "')")
+                    Dim cmdInsert As New OleDbCommand("Insert into CompanyDepartmentShifts(CompanyId,DepartmentId,FromDate,ToDate,ShiftId,ShiftType,LastModifiedDate) values('" & objCompanyDepartmentShift.CompanyId & "','" & objCompanyDepartmentShift.DepartmentId & "','" & DateAdd(DateInterval.Day, 1, objCompanyDepartmentShift.ToDate).ToString("yyyy-MM-dd") & "','" & ToDate & "','" & dt.Rows(i).Item("ShiftId") & "','" & Replace(dt.Rows(i).Item("ShiftType").ToString(), "'", "''") & "','" & Now.ToString("yyyy-MM-dd") & "')")
                     MyExecuteNonQuery(cmdInsert)
                     Dim cmddot As New OleDbCommand("Update CompanyDepartmentShifts set ToDate= '" & DateAdd(DateInterval.Day, -1, objCompanyDepartmentShift.FromDate).ToString("yyyy-MM-dd") & "' Where CompanyDepartmentShiftId=" & CInt(dt.Rows(i).Item("CompanyDepartmentShiftId")))
                     MyExecuteNonQuery(cmddot)
