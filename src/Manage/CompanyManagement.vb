@@ -27,9 +27,11 @@ Namespace Manage
                 oCmd.Parameters.AddWithValue("@CompanyWebsite", objCompany.CompanyWebsite)
                 MyExecuteNonQuery(oCmd)
 
-                ' The largest CompanyId is taken as the id of the row just inserted. The user
-                ' grants and the logo update below both use this id.
-                Dim ostrDtlsComp As New OleDb.OleDbCommand("Select max(CompanyId) as CompanyId From Companies")
+                ' The largest CompanyId with the inserted names is taken as the id of the row just
+                ' inserted. The user grants and the logo update below both use this id.
+                Dim ostrDtlsComp As New OleDb.OleDbCommand("Select max(CompanyId) as CompanyId From Companies Where CompanyFName=? and CompanySName=?")
+                ostrDtlsComp.Parameters.AddWithValue("@CompanyFName", Trim(objCompany.CompanyFName))
+                ostrDtlsComp.Parameters.AddWithValue("@CompanySName", Trim(objCompany.CompanySName))
                 Dim dtDtlsComp As New DataTable
                 MyTableFill(ostrDtlsComp, dtDtlsComp)
 
@@ -96,14 +98,14 @@ Namespace Manage
                         MyExecuteNonQuery(ocmduserphoto)
                     End If
                 ElseIf objCompany.CompanyId > 0 Then
-                    ' A Nothing pic clears the logo by writing it as the value. When DBTypeCode is
+                    ' A Nothing pic clears the logo by writing NULL. When DBTypeCode is
                     ' "319" the logo is left unchanged and a message is set, even though the field
                     ' update above has already run. Callers therefore see a non-empty message
                     ' after a successful update.
                     If (DBTypeCode <> "319") Then
                         Dim ocmduserphoto As New OleDb.OleDbCommand
                         ocmduserphoto.CommandText = "update Companies set Logo=? where CompanyId=?"
-                        ocmduserphoto.Parameters.AddWithValue("@Logo", objCompany.pic)
+                        ocmduserphoto.Parameters.Add("@Logo", OleDb.OleDbType.LongVarBinary).Value = DBNull.Value
                         ocmduserphoto.Parameters.AddWithValue("@CompanyId", objCompany.CompanyId)
                         MyExecuteNonQuery(ocmduserphoto)
                     Else
@@ -134,7 +136,7 @@ Namespace Manage
                     If (DBTypeCode <> "319") Then
                         Dim ocmduserphoto As New OleDb.OleDbCommand
                         ocmduserphoto.CommandText = "update Companies set Logo=? where CompanyId=?"
-                        ocmduserphoto.Parameters.AddWithValue("@Logo", objCompany.pic)
+                        ocmduserphoto.Parameters.Add("@Logo", OleDb.OleDbType.LongVarBinary).Value = DBNull.Value
                         ocmduserphoto.Parameters.AddWithValue("@CompanyId", objCompany.CompanyId)
                         MyExecuteNonQuery(ocmduserphoto)
                     Else
@@ -309,6 +311,7 @@ Namespace Manage
                 If placeholders <> "" Then placeholders &= ","
                 placeholders &= "?"
             Next
+            If placeholders = "" Then Return "NULL"
             Return placeholders
         End Function
         ''' <summary>
