@@ -107,6 +107,9 @@ Namespace Manage
                     LastLogDownloadDate = CStr(objDataTable.Rows(0)("LastLogDownloadDate"))
                 End If
             Catch Ex As Exception
+                objError.Message = Ex.Message
+            Finally
+                UnloadDB()
             End Try
         End Sub
 #End Region
