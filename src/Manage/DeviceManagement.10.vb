@@ -35,6 +35,8 @@ Namespace Manage
                 ' InDir/OutDir take the In/Out direction values. Every value, the Boolean statuses
                 ' included, is written as a quoted text literal. For example, SqlStatus True is
                 ' stored as 'True'.
+                Dim cmd As New OleDbCommand
+                Try
                 _SQL = "Insert into  FTPRecordFormat" & _
                         "(Status,FileName,PrefixFileName,FileFormat,Separator,DataField1,DataField2,DataField3,DataField4,DataField5,DataField6,DataField7,DataField8,DataField9," & _
                         "Format1,Format2,Format3,Format4,Format5,Format6,Format7,Format8,Format9,Lbl1,Lbl2,InDir,OutDir,BreakIn,BreakOut,SqlStatus,MSAccessStatus," & _
@@ -72,22 +74,20 @@ Namespace Manage
                         IIf(Not objFormatSettings.SqlStatus, objFormatSettings.SqlStatus.ToString(), objFormatSettings.SqlStatus.ToString()) & Chr(39) & Chr(44) & Chr(39) & _
                         IIf(Not objFormatSettings.MSAccessStatus, objFormatSettings.MSAccessStatus.ToString, objFormatSettings.MSAccessStatus.ToString) & Chr(39) & Chr(44) & Chr(39) & _
                         IIf(Not objFormatSettings.OracleStatus, objFormatSettings.OracleStatus.ToString, objFormatSettings.OracleStatus.ToString()) & Chr(39) & Chr(44) & Chr(39) & _
-                        SqlText(IIf(objFormatSettings.EnableFTPSettings = Nothing, objFormatSettings.EnableFTPSettings.ToString(), objFormatSettings.EnableFTPSettings.ToString())) & Chr(39) & Chr(44) & Chr(39) & _
-                        SqlText(IIf(objFormatSettings.SettingsType = Nothing, objFormatSettings.SettingsType.ToString(), objFormatSettings.SettingsType.ToString())) & Chr(39) & Chr(44) & Chr(39) & _
-                        SqlText(IIf(objFormatSettings.HostName = Nothing, objFormatSettings.HostName.ToString(), objFormatSettings.HostName.ToString())) & Chr(39) & Chr(44) & Chr(39) & _
-                        SqlText(IIf(objFormatSettings.UserName = Nothing, objFormatSettings.UserName.ToString(), objFormatSettings.UserName.ToString())) & Chr(39) & Chr(44) & Chr(39) & _
-                        SqlText(IIf(objFormatSettings.UserPassword = Nothing, objFormatSettings.UserPassword.ToString(), objFormatSettings.UserPassword.ToString())) & Chr(39) & Chr(44) & Chr(39) & _
-                        SqlText(IIf(objFormatSettings.Port = Nothing, objFormatSettings.Port.ToString(), objFormatSettings.Port.ToString())) & Chr(39) & Chr(44) & Chr(39) & _
-                        SqlText(IIf(objFormatSettings.Directory = Nothing, objFormatSettings.Directory.ToString(), objFormatSettings.Directory.ToString())) & Chr(39) & Chr(44) & Chr(39) & _
-                        SqlText(IIf(objFormatSettings.EnableProxy = Nothing, objFormatSettings.EnableProxy.ToString(), objFormatSettings.EnableProxy.ToString())) & Chr(39) & Chr(44) & Chr(39) & _
-                        SqlText(IIf(objFormatSettings.ProxyAddress = Nothing, objFormatSettings.ProxyAddress.ToString(), objFormatSettings.ProxyAddress.ToString())) & Chr(39) & Chr(44) & Chr(39) & _
-                        SqlText(IIf(objFormatSettings.ProxyUserName = Nothing, objFormatSettings.ProxyUserName.ToString(), objFormatSettings.ProxyUserName.ToString())) & Chr(39) & Chr(44) & Chr(39) & _
-                        SqlText(IIf(objFormatSettings.ProxyPassword = Nothing, objFormatSettings.ProxyPassword.ToString(), objFormatSettings.ProxyPassword.ToString())) & Chr(39) & Chr(44) & Chr(39) & _
-                        SqlText(IIf(objFormatSettings.DailyRunTime = Nothing, objFormatSettings.DailyRunTime.ToString(), objFormatSettings.DailyRunTime.ToString())) & Chr(39) & Chr(44) & Chr(39) & _
-                        SqlText(IIf(objFormatSettings.LastRunTime = Nothing, objFormatSettings.LastRunTime.ToString(), objFormatSettings.LastRunTime.ToString())) & Chr(39) & Chr(44) & Chr(39) & _
-                        SqlText(IIf(objFormatSettings.FTPReportType = Nothing, objFormatSettings.FTPReportType.ToString(), objFormatSettings.FTPReportType.ToString())) & Chr(39) & Chr(41)
-                Dim cmd As New OleDbCommand
-                Try
+                        SqlText(Convert.ToString(objFormatSettings.EnableFTPSettings)) & Chr(39) & Chr(44) & Chr(39) & _
+                        SqlText(Convert.ToString(objFormatSettings.SettingsType)) & Chr(39) & Chr(44) & Chr(39) & _
+                        SqlText(Convert.ToString(objFormatSettings.HostName)) & Chr(39) & Chr(44) & Chr(39) & _
+                        SqlText(Convert.ToString(objFormatSettings.UserName)) & Chr(39) & Chr(44) & Chr(39) & _
+                        SqlText(Convert.ToString(objFormatSettings.UserPassword)) & Chr(39) & Chr(44) & Chr(39) & _
+                        SqlText(Convert.ToString(objFormatSettings.Port)) & Chr(39) & Chr(44) & Chr(39) & _
+                        SqlText(Convert.ToString(objFormatSettings.Directory)) & Chr(39) & Chr(44) & Chr(39) & _
+                        SqlText(Convert.ToString(objFormatSettings.EnableProxy)) & Chr(39) & Chr(44) & Chr(39) & _
+                        SqlText(Convert.ToString(objFormatSettings.ProxyAddress)) & Chr(39) & Chr(44) & Chr(39) & _
+                        SqlText(Convert.ToString(objFormatSettings.ProxyUserName)) & Chr(39) & Chr(44) & Chr(39) & _
+                        SqlText(Convert.ToString(objFormatSettings.ProxyPassword)) & Chr(39) & Chr(44) & Chr(39) & _
+                        SqlText(Convert.ToString(objFormatSettings.DailyRunTime)) & Chr(39) & Chr(44) & Chr(39) & _
+                        SqlText(Convert.ToString(objFormatSettings.LastRunTime)) & Chr(39) & Chr(44) & Chr(39) & _
+                        SqlText(Convert.ToString(objFormatSettings.FTPReportType)) & Chr(39) & Chr(41)
 
                     cmd = New OleDbCommand(_SQL)
                     MyExecuteNonQuery(cmd)
