@@ -144,10 +144,9 @@ Partial Public Class DeviceManagement
                 objGetFormatSettings.ProxyPassword = CType(IIf(IsDBNull(mytable.Rows(0).Item("ProxyPassword")), "", mytable.Rows(0).Item("ProxyPassword")), String)
                 DailyRunTime = CType(IIf(IsDBNull(mytable.Rows(0).Item("DailyRunTime")), "", mytable.Rows(0).Item("DailyRunTime")), String)
                 objGetFormatSettings.DailyRunTime = CType(IIf(IsDBNull(mytable.Rows(0).Item("DailyRunTime")), "", mytable.Rows(0).Item("DailyRunTime")), String)
-                ' For a null FTPReportType, the parameter gets an empty string but the object
-                ' property on the next line gets "Custom". The two outputs differ only in that
-                ' case.
-                FTPReportType = CType(IIf(IsDBNull(mytable.Rows(0).Item("FTPReportType")), "", mytable.Rows(0).Item("FTPReportType")), String)
+                ' For a null FTPReportType, both the parameter and the object property on the
+                ' next line get "Custom".
+                FTPReportType = CType(IIf(IsDBNull(mytable.Rows(0).Item("FTPReportType")), "Custom", mytable.Rows(0).Item("FTPReportType")), String)
                 objGetFormatSettings.FTPReportType = CType(IIf(IsDBNull(mytable.Rows(0).Item("FTPReportType")), "Custom", mytable.Rows(0).Item("FTPReportType")), String)
                 ' The LastRunTime column feeds the LastRunDate parameter. A null becomes the
                 ' string "1900-01-01", and no date parsing is done here.
