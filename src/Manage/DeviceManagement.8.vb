@@ -106,15 +106,14 @@ Partial Public Class DeviceManagement
                 objGetFormatSettings.BreakIn_txtbx_value = CType(IIf(IsDBNull(mytable.Rows(0).Item("BreakIn")), "", mytable.Rows(0).Item("BreakIn")), String)
                 BreakOut = CType(IIf(IsDBNull(mytable.Rows(0).Item("BreakOut")), "", mytable.Rows(0).Item("BreakOut")), String)
                 objGetFormatSettings.BreakOut_txtbx_value = CType(IIf(IsDBNull(mytable.Rows(0).Item("BreakOut")), "", mytable.Rows(0).Item("BreakOut")), String)
-                ' The three database flags have no DBNull check. A null in SqlStatus,
-                ' MSAccessStatus or OracleStatus throws, and every output from this line on keeps
-                ' the value it had before the call.
-                SqlStatus = CType(mytable.Rows(0).Item("SqlStatus"), Boolean)
-                objGetFormatSettings.SqlStatus = CType(mytable.Rows(0).Item("SqlStatus"), Boolean)
-                MSAccessStatus = CType(mytable.Rows(0).Item("MSAccessStatus"), Boolean)
-                objGetFormatSettings.MSAccessStatus = CType(mytable.Rows(0).Item("MSAccessStatus"), Boolean)
-                OracleStatus = CType(mytable.Rows(0).Item("OracleStatus"), Boolean)
-                objGetFormatSettings.OracleStatus = CType(mytable.Rows(0).Item("OracleStatus"), Boolean)
+                ' A null in SqlStatus, MSAccessStatus or OracleStatus becomes False, so the
+                ' outputs after these flags are still read.
+                SqlStatus = CType(IIf(IsDBNull(mytable.Rows(0).Item("SqlStatus")), "False", mytable.Rows(0).Item("SqlStatus")), Boolean)
+                objGetFormatSettings.SqlStatus = CType(IIf(IsDBNull(mytable.Rows(0).Item("SqlStatus")), "False", mytable.Rows(0).Item("SqlStatus")), Boolean)
+                MSAccessStatus = CType(IIf(IsDBNull(mytable.Rows(0).Item("MSAccessStatus")), "False", mytable.Rows(0).Item("MSAccessStatus")), Boolean)
+                objGetFormatSettings.MSAccessStatus = CType(IIf(IsDBNull(mytable.Rows(0).Item("MSAccessStatus")), "False", mytable.Rows(0).Item("MSAccessStatus")), Boolean)
+                OracleStatus = CType(IIf(IsDBNull(mytable.Rows(0).Item("OracleStatus")), "False", mytable.Rows(0).Item("OracleStatus")), Boolean)
+                objGetFormatSettings.OracleStatus = CType(IIf(IsDBNull(mytable.Rows(0).Item("OracleStatus")), "False", mytable.Rows(0).Item("OracleStatus")), Boolean)
                 ' The EnableSettings column feeds EnableFTP. It stays a string, with "0" as the
                 ' fallback, and is not converted to Boolean.
                 EnableFTP = CType(IIf(IsDBNull(mytable.Rows(0).Item("EnableSettings")), "0", mytable.Rows(0).Item("EnableSettings")), String)

@@ -66,12 +66,11 @@ Namespace Manage
                     objGetFormatSettings.Out_Dir_txtbox_Value = CStr(IIf(IsDBNull(myTable.Rows(0).Item("OutDir")), "", myTable.Rows(0).Item("OutDir")))
                     objGetFormatSettings.BreakIn_txtbx_value = CStr(IIf(IsDBNull(myTable.Rows(0).Item("BreakIn")), "", myTable.Rows(0).Item("BreakIn")))
                     objGetFormatSettings.BreakOut_txtbx_value = CStr(IIf(IsDBNull(myTable.Rows(0).Item("BreakOut")), "", myTable.Rows(0).Item("BreakOut")))
-                    ' A null in SqlStatus, MSAccessStatus or OracleStatus makes CBool throw. The
-                    ' catch then sets the message, and this flag and every field after it keep
-                    ' their defaults.
-                    objGetFormatSettings.SqlStatus = CBool(myTable.Rows(0).Item("SqlStatus"))
-                    objGetFormatSettings.MSAccessStatus = CBool(myTable.Rows(0).Item("MSAccessStatus"))
-                    objGetFormatSettings.OracleStatus = CBool(myTable.Rows(0).Item("OracleStatus"))
+                    ' A null in SqlStatus, MSAccessStatus or OracleStatus becomes False, so the
+                    ' fields after these flags are still read.
+                    objGetFormatSettings.SqlStatus = CBool(IIf(IsDBNull(myTable.Rows(0).Item("SqlStatus")), "False", myTable.Rows(0).Item("SqlStatus")))
+                    objGetFormatSettings.MSAccessStatus = CBool(IIf(IsDBNull(myTable.Rows(0).Item("MSAccessStatus")), "False", myTable.Rows(0).Item("MSAccessStatus")))
+                    objGetFormatSettings.OracleStatus = CBool(IIf(IsDBNull(myTable.Rows(0).Item("OracleStatus")), "False", myTable.Rows(0).Item("OracleStatus")))
                     ' EnableSettings and EnableProxy are kept as strings, not booleans. "0" is
                     ' their default when the column is null.
                     objGetFormatSettings.EnableFTPSettings = CStr(IIf(IsDBNull(myTable.Rows(0).Item("EnableSettings")), "0", myTable.Rows(0).Item("EnableSettings")))
