@@ -88,7 +88,7 @@ Namespace Manage
 
                     End Try
 
-                    objCommand = New OleDbCommand("Select 1 from " & DeviceMonthlyLogs & " where UserId='" & Replace(objDeviceLogs.DeviceEmpCode, "'", "''") & "' and LogDate='" & Replace(objDeviceLogs.LogDateInString, "'", "''") & "'")
+                    objCommand = New OleDbCommand("Select 1 from " & DeviceMonthlyLogs & " where UserId='" & Replace(Trim(objDeviceLogs.DeviceEmpCode), "'", "''") & "' and LogDate='" & Replace(objDeviceLogs.LogDateInString, "'", "''") & "'")
                     objCommand.CommandText = RefineQueryForWeb(objCommand.CommandText, objOleDBConnectionAddDeviceLogs)
                     objCommand.CommandType = CommandType.Text
                     objCommand.Connection = objOleDBConnectionAddDeviceLogs
@@ -102,7 +102,7 @@ Namespace Manage
                         objInsertCommand.ExecuteNonQuery()
 
                         objInsertCommand.Dispose()
-                        Dim objSelectCommand As OleDbCommand = New OleDbCommand("Select DeviceLogId from " & DeviceMonthlyLogs & " where UserId='" & Replace(objDeviceLogs.DeviceEmpCode, "'", "''") & "' and LogDate='" & Replace(objDeviceLogs.LogDateInString, "'", "''") & "'  order by DeviceLogId desc")
+                        Dim objSelectCommand As OleDbCommand = New OleDbCommand("Select DeviceLogId from " & DeviceMonthlyLogs & " where UserId='" & Replace(Trim(objDeviceLogs.DeviceEmpCode), "'", "''") & "' and LogDate='" & Replace(objDeviceLogs.LogDateInString, "'", "''") & "'  order by DeviceLogId desc")
                         objSelectCommand.CommandType = CommandType.Text
                         objSelectCommand.Connection = objOleDBConnectionAddDeviceLogs
                         objSelectCommand.CommandText = RefineQueryForWeb(objSelectCommand.CommandText, objOleDBConnectionAddDeviceLogs)

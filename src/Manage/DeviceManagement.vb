@@ -56,7 +56,7 @@ Partial Public Class DeviceManagement
             ' The main DeviceLogs table is checked first. A match there skips the monthly table
             ' entirely, including the insert, device update and SMS.
             Dim cmd As New OleDbCommand("Select 1 from DeviceLogs where UserId=? and LogDate=?")
-            cmd.Parameters.AddWithValue("@UserId", AsText(objDeviceLogs.DeviceEmpCode))
+            cmd.Parameters.AddWithValue("@UserId", Trim(objDeviceLogs.DeviceEmpCode))
             ' An unparseable LogDateInString throws here and ends in the outer catch, whose
             ' message replaces objError.
             cmd.Parameters.AddWithValue("@LogDate", Convert.ToDateTime(objDeviceLogs.LogDateInString).ToString("yyyy-MM-dd HH:mm:ss"))
@@ -220,7 +220,7 @@ Partial Public Class DeviceManagement
                 ' This re-checks the monthly table itself, because the DeviceLogs lookup above
                 ' does not cover rows stored only here.
                 cmd = New OleDbCommand("Select count(1) from " & strTableName & " where UserId=? and LogDate=?")
-                cmd.Parameters.AddWithValue("@UserId", AsText(objDeviceLogs.DeviceEmpCode))
+                cmd.Parameters.AddWithValue("@UserId", Trim(objDeviceLogs.DeviceEmpCode))
                 cmd.Parameters.AddWithValue("@LogDate", Convert.ToDateTime(objDeviceLogs.LogDateInString).ToString("yyyy-MM-dd HH:mm:ss"))
 
                 Dim IsRecordExist As Boolean = False
@@ -244,7 +244,7 @@ Partial Public Class DeviceManagement
                     MyExecuteNonQuery(cmd2)
 
                     Dim cmd3 As New OleDbCommand("Select DeviceLogId from " & strTableName & " where UserId=? and LogDate=? order by DeviceLogId desc")
-                    cmd3.Parameters.AddWithValue("@UserId", AsText(objDeviceLogs.DeviceEmpCode))
+                    cmd3.Parameters.AddWithValue("@UserId", Trim(objDeviceLogs.DeviceEmpCode))
                     cmd3.Parameters.AddWithValue("@LogDate", Convert.ToDateTime(objDeviceLogs.LogDateInString).ToString("yyyy-MM-dd HH:mm:ss"))
                     Dim dt2 As New DataTable
                     MyTableFill(cmd3, dt2)
@@ -308,7 +308,7 @@ Partial Public Class DeviceManagement
                     ' the table is picked by the punch month; both agree only when the check below
                     ' passes.
                     Dim cmdAtt As New OleDbCommand("Select count(1) from " & strTableName & " where UserId=? and LogDate>=#" & Now.ToString("yyyy-MM-dd") & " 00:00# and LogDate<=#" & Now.ToString("yyyy-MM-dd") & " 23:59#")
-                    cmdAtt.Parameters.AddWithValue("@UserId", AsText(objDeviceLogs.DeviceEmpCode))
+                    cmdAtt.Parameters.AddWithValue("@UserId", Trim(objDeviceLogs.DeviceEmpCode))
                     MyExecuteScalarSMS(cmdAtt, IsAttendanceExistForDay)
 
                     Dim strLogDate As String = Now.ToString("yyyy-MM-dd")
@@ -376,7 +376,7 @@ Partial Public Class DeviceManagement
             cmd.CommandText = "update " & strTableName & " set EmployeeImage=?,FileName=? where UserId=? and LogDate=?"
             cmd.Parameters.AddWithValue("@EmployeeImage", ImageByte)
             cmd.Parameters.AddWithValue("@FileName", objDeviceLogs.FileName)
-            cmd.Parameters.AddWithValue("@UserId", objDeviceLogs.DeviceEmpCode)
+            cmd.Parameters.AddWithValue("@UserId", Trim(objDeviceLogs.DeviceEmpCode))
             cmd.Parameters.AddWithValue("@LogDate", Convert.ToDateTime(objDeviceLogs.LogDateInString).ToString("yyyy-MM-dd HH:mm:ss"))
             MyExecuteNonQuery(cmd)
             cmd.Dispose()
