@@ -59,17 +59,17 @@ Public Class DoorManagement
             If objDoor.CurrentPanel And objDoor.AllPanel Then
                 ' When both flags are set, AllPanel wins: every active door gets these settings.
                 ' DoorName is left unchanged, so the names stay unique.
-                ocmd.CommandText = "Update ControllerDoors set SensorType=?,VerifyMode=?,ValidTimeZoneId='" & objDoor.ValidTimeZoneId & "',NormalOpenTimeZoneId='" & objDoor.NormalOpenTimeZoneId & "',PunchInterval='" & CInt(objDoor.PunchInterval) & "',LockDriveDuration='" & CInt(objDoor.LockDriveDuration) & "',DuressPassword='" & CInt(objDoor.DuressPassword) & "',EmergencyPassword='" & CInt(objDoor.EmergencyPassword) & "',CurrentPanel='" & CInt(objDoor.CurrentPanel) & "',AllPanel='" & CInt(objDoor.AllPanel) & "', DoorStatusDelay=" & objDoor.DoorStatusDelay & ", CloseAndReverseLock=" & CInt(objDoor.CloseAndReverseLock) & ", IsAttendance=" & CInt(objDoor.IsAttendance) & " where  RecordStatus=1"
+                ocmd.CommandText = "Update ControllerDoors set SensorType=?,VerifyMode=?,ValidTimeZoneId='" & objDoor.ValidTimeZoneId & "',NormalOpenTimeZoneId='" & objDoor.NormalOpenTimeZoneId & "',PunchInterval='" & CInt(objDoor.PunchInterval) & "',LockDriveDuration='" & CInt(objDoor.LockDriveDuration) & "',DuressPassword='" & If(objDoor.DuressPassword = "", 0, CInt(objDoor.DuressPassword)) & "',EmergencyPassword='" & If(objDoor.EmergencyPassword = "", 0, CInt(objDoor.EmergencyPassword)) & "',CurrentPanel='" & CInt(objDoor.CurrentPanel) & "',AllPanel='" & CInt(objDoor.AllPanel) & "', DoorStatusDelay=" & objDoor.DoorStatusDelay & ", CloseAndReverseLock=" & CInt(objDoor.CloseAndReverseLock) & ", IsAttendance=" & CInt(objDoor.IsAttendance) & " where  RecordStatus=1"
             ElseIf objDoor.AllPanel Then
-                ocmd.CommandText = "Update ControllerDoors set SensorType=?,VerifyMode=?,ValidTimeZoneId='" & objDoor.ValidTimeZoneId & "',NormalOpenTimeZoneId='" & objDoor.NormalOpenTimeZoneId & "',PunchInterval='" & CInt(objDoor.PunchInterval) & "',LockDriveDuration='" & CInt(objDoor.LockDriveDuration) & "',DuressPassword='" & CInt(objDoor.DuressPassword) & "',EmergencyPassword='" & CInt(objDoor.EmergencyPassword) & "',CurrentPanel='" & CInt(objDoor.CurrentPanel) & "',AllPanel='" & CInt(objDoor.AllPanel) & "', DoorStatusDelay=" & objDoor.DoorStatusDelay & ", CloseAndReverseLock=" & CInt(objDoor.CloseAndReverseLock) & " , IsAttendance=" & CInt(objDoor.IsAttendance) & " where  RecordStatus=1"
+                ocmd.CommandText = "Update ControllerDoors set SensorType=?,VerifyMode=?,ValidTimeZoneId='" & objDoor.ValidTimeZoneId & "',NormalOpenTimeZoneId='" & objDoor.NormalOpenTimeZoneId & "',PunchInterval='" & CInt(objDoor.PunchInterval) & "',LockDriveDuration='" & CInt(objDoor.LockDriveDuration) & "',DuressPassword='" & If(objDoor.DuressPassword = "", 0, CInt(objDoor.DuressPassword)) & "',EmergencyPassword='" & If(objDoor.EmergencyPassword = "", 0, CInt(objDoor.EmergencyPassword)) & "',CurrentPanel='" & CInt(objDoor.CurrentPanel) & "',AllPanel='" & CInt(objDoor.AllPanel) & "', DoorStatusDelay=" & objDoor.DoorStatusDelay & ", CloseAndReverseLock=" & CInt(objDoor.CloseAndReverseLock) & " , IsAttendance=" & CInt(objDoor.IsAttendance) & " where  RecordStatus=1"
             ElseIf objDoor.CurrentPanel Then
                 ' CurrentPanel alone applies the settings to every active door on this door's
                 ' controller.
-                ocmd.CommandText = "Update ControllerDoors set SensorType=?,VerifyMode=?,ValidTimeZoneId='" & objDoor.ValidTimeZoneId & "',NormalOpenTimeZoneId='" & objDoor.NormalOpenTimeZoneId & "',PunchInterval='" & CInt(objDoor.PunchInterval) & "',LockDriveDuration='" & CInt(objDoor.LockDriveDuration) & "',DuressPassword='" & CInt(objDoor.DuressPassword) & "',EmergencyPassword='" & CInt(objDoor.EmergencyPassword) & "',CurrentPanel='" & CInt(objDoor.CurrentPanel) & "',AllPanel='" & CInt(objDoor.AllPanel) & "', DoorStatusDelay=" & objDoor.DoorStatusDelay & ", CloseAndReverseLock=" & CInt(objDoor.CloseAndReverseLock) & " , IsAttendance=" & CInt(objDoor.IsAttendance) & "  where ControllerId=  " & objDoor.ControllerId & "  and RecordStatus=1"
+                ocmd.CommandText = "Update ControllerDoors set SensorType=?,VerifyMode=?,ValidTimeZoneId='" & objDoor.ValidTimeZoneId & "',NormalOpenTimeZoneId='" & objDoor.NormalOpenTimeZoneId & "',PunchInterval='" & CInt(objDoor.PunchInterval) & "',LockDriveDuration='" & CInt(objDoor.LockDriveDuration) & "',DuressPassword='" & If(objDoor.DuressPassword = "", 0, CInt(objDoor.DuressPassword)) & "',EmergencyPassword='" & If(objDoor.EmergencyPassword = "", 0, CInt(objDoor.EmergencyPassword)) & "',CurrentPanel='" & CInt(objDoor.CurrentPanel) & "',AllPanel='" & CInt(objDoor.AllPanel) & "', DoorStatusDelay=" & objDoor.DoorStatusDelay & ", CloseAndReverseLock=" & CInt(objDoor.CloseAndReverseLock) & " , IsAttendance=" & CInt(objDoor.IsAttendance) & "  where ControllerId=  " & objDoor.ControllerId & "  and RecordStatus=1"
             Else
                 ' Only a single-door save also writes DoorName. That name was already checked for
                 ' uniqueness in ValidateDoor.
-                ocmd.CommandText = "Update ControllerDoors set DoorName=?,SensorType=?,VerifyMode=?,ValidTimeZoneId='" & objDoor.ValidTimeZoneId & "',NormalOpenTimeZoneId='" & objDoor.NormalOpenTimeZoneId & "',PunchInterval='" & CInt(objDoor.PunchInterval) & "',LockDriveDuration='" & CInt(objDoor.LockDriveDuration) & "',DuressPassword='" & CInt(objDoor.DuressPassword) & "',EmergencyPassword='" & CInt(objDoor.EmergencyPassword) & "',CurrentPanel='" & CInt(objDoor.CurrentPanel) & "',AllPanel='" & CInt(objDoor.AllPanel) & "', DoorStatusDelay=" & objDoor.DoorStatusDelay & ", CloseAndReverseLock=" & CInt(objDoor.CloseAndReverseLock) & " , IsAttendance=" & CInt(objDoor.IsAttendance) & "  where ControllerDoorId=  " & objDoor.ControllerDoorId & " and RecordStatus=1"
+                ocmd.CommandText = "Update ControllerDoors set DoorName=?,SensorType=?,VerifyMode=?,ValidTimeZoneId='" & objDoor.ValidTimeZoneId & "',NormalOpenTimeZoneId='" & objDoor.NormalOpenTimeZoneId & "',PunchInterval='" & CInt(objDoor.PunchInterval) & "',LockDriveDuration='" & CInt(objDoor.LockDriveDuration) & "',DuressPassword='" & If(objDoor.DuressPassword = "", 0, CInt(objDoor.DuressPassword)) & "',EmergencyPassword='" & If(objDoor.EmergencyPassword = "", 0, CInt(objDoor.EmergencyPassword)) & "',CurrentPanel='" & CInt(objDoor.CurrentPanel) & "',AllPanel='" & CInt(objDoor.AllPanel) & "', DoorStatusDelay=" & objDoor.DoorStatusDelay & ", CloseAndReverseLock=" & CInt(objDoor.CloseAndReverseLock) & " , IsAttendance=" & CInt(objDoor.IsAttendance) & "  where ControllerDoorId=  " & objDoor.ControllerDoorId & " and RecordStatus=1"
                 ocmd.Parameters.AddWithValue("?", Trim(objDoor.DoorName))
             End If
             ' A Nothing SensorType is written as an empty string.
@@ -93,7 +93,7 @@ Public Class DoorManagement
             Dim obj As RecordList
             ocmd = New OleDbCommand
             ' Rows are appended to the caller's list, which is not cleared first. If a failure
-            ' occurs partway, the caller keeps the rows added so far and gets no error message.
+            ' occurs partway, the caller keeps the rows added so far and gets the error message.
             ocmd.CommandText = "Select ControllerDoorId,DoorName from ControllerDoors where ControllerId=" & ControllerId & " and RecordStatus=1 order by DoorName"
             dt = New DataTable
             MyTableFill(ocmd, dt)
@@ -105,6 +105,9 @@ Public Class DoorManagement
                 obj = Nothing
             Next
         Catch ex As Exception
+            objError.Message = ex.Message
+        Finally
+            UnloadDB()
         End Try
     End Sub
 
@@ -183,7 +186,7 @@ Public Class DoorManagement
             ' doors. The door's own ControllerDoorId is excluded, so saving it again under its
             ' current name passes.
             ocmd = New OleDbCommand("Select ControllerDoorId From ControllerDoors where (DoorName=?) and ControllerDoorId <>" & objDoor.ControllerDoorId & " and  RecordStatus = 1")
-            ocmd.Parameters.AddWithValue("?", objDoor.DoorName)
+            ocmd.Parameters.AddWithValue("?", Trim(objDoor.DoorName))
             dt = New DataTable
             MyTableFill(ocmd, dt)
             If dt.Rows.Count > 0 Then
