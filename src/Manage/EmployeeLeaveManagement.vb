@@ -116,12 +116,12 @@ Public Class EmployeeLeaveManagement
             If dtLeave.Rows.Count > 0 Then
                 'Update
                 Dim cmdUpdateLeave As OleDbCommand
-                cmdUpdateLeave = New OleDbCommand("Update EmployeeLeaves set AllowedLeaves=" & AllowedLeaves & " where EmployeeLeavesId=" & dtLeave.Rows(0).Item("EmployeeLeavesId"))
+                cmdUpdateLeave = New OleDbCommand("Update EmployeeLeaves set AllowedLeaves=" & AllowedLeaves.ToString(System.Globalization.CultureInfo.InvariantCulture) & " where EmployeeLeavesId=" & dtLeave.Rows(0).Item("EmployeeLeavesId"))
                 MyExecuteNonQuery(cmdUpdateLeave)
             Else
                 'Insert
                 Dim cmdInsertLeave As OleDbCommand
-                cmdInsertLeave = New OleDbCommand("Insert into EmployeeLeaves(EmployeeId,LeaveTypeId,LeaveYear,AllowedLeaves) values(" & EmployeeId & "," & LeaveTypeId & "," & CInt(Year) & "," & AllowedLeaves & ")")
+                cmdInsertLeave = New OleDbCommand("Insert into EmployeeLeaves(EmployeeId,LeaveTypeId,LeaveYear,AllowedLeaves) values(" & EmployeeId & "," & LeaveTypeId & "," & CInt(Year) & "," & AllowedLeaves.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")")
                 MyExecuteNonQuery(cmdInsertLeave)
             End If
 
@@ -159,12 +159,12 @@ Public Class EmployeeLeaveManagement
                 If dtLeave.Rows.Count > 0 Then
                     'Update
                     Dim cmdUpdateLeave As OleDbCommand
-                    cmdUpdateLeave = New OleDbCommand("Update EmployeeLeaves set AllowedLeaves=" & AllowedLeaves & " where EmployeeLeavesId=" & dtLeave.Rows(0).Item("EmployeeLeavesId"))
+                    cmdUpdateLeave = New OleDbCommand("Update EmployeeLeaves set AllowedLeaves=" & AllowedLeaves.ToString(System.Globalization.CultureInfo.InvariantCulture) & " where EmployeeLeavesId=" & dtLeave.Rows(0).Item("EmployeeLeavesId"))
                     MyExecuteNonQuery(cmdUpdateLeave)
                 Else
                     'Insert
                     Dim cmdInsertLeave As OleDbCommand
-                    cmdInsertLeave = New OleDbCommand("Insert into EmployeeLeaves(EmployeeId,LeaveTypeId,LeaveYear,AllowedLeaves) values(" & CInt(arrEmployeeId(i)) & "," & CInt(arrLeaveTypeId(i)) & "," & CInt(Year) & "," & AllowedLeaves & ")")
+                    cmdInsertLeave = New OleDbCommand("Insert into EmployeeLeaves(EmployeeId,LeaveTypeId,LeaveYear,AllowedLeaves) values(" & CInt(arrEmployeeId(i)) & "," & CInt(arrLeaveTypeId(i)) & "," & CInt(Year) & "," & AllowedLeaves.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")")
                     MyExecuteNonQuery(cmdInsertLeave)
                 End If
                 i = i + 1
