@@ -178,7 +178,7 @@ Namespace Manage
                 If DBTypeCode = 319 Then
                     commandText = "Select ShiftRotationMasterId From ShiftRotationMasters  Where (ShiftRotationMasterName= " & " '" & Replace(objEmployee.ShiftRosterMasterName, "'", "''") & "')  and RecordStatus=1 "
                 Else
-                    commandText = "Select ShiftRotationMasterId From ShiftRotationMasters  Where ( UPPER(ShiftRotationMasterName)= " & " '" & Replace(objEmployee.ShiftRosterMasterName, "'", "''") & "')  and RecordStatus=1 "
+                    commandText = "Select ShiftRotationMasterId From ShiftRotationMasters  Where ( UPPER(ShiftRotationMasterName)= " & " '" & UCase(Replace(objEmployee.ShiftRosterMasterName, "'", "''")) & "')  and RecordStatus=1 "
                 End If
                 objOleDbCommand = New OleDbCommand(commandText)
                 If objOLEConnection.State = ConnectionState.Closed Then
@@ -435,6 +435,7 @@ Namespace Manage
         End Function
         Public Shared Sub GetEmployeeIdList(ByRef arrEmployees As ArrayList, ByVal ObjCompanyIdList As String, ByVal FilterExperession As String, Optional ByVal AscDesc As String = " asc")
             setupDB()
+            Try
             Dim objDataTable As DataTable
             Dim i As Integer
             Dim objOleDbCommand As New OleDbCommand
@@ -449,7 +450,9 @@ Namespace Manage
                 If arrEmployees Is Nothing Then arrEmployees = New ArrayList
                 arrEmployees.Add(objDataTable.Rows(i)("EmployeeId"))
             Next
-            UnloadDB(False)
+            Finally
+                UnloadDB(False)
+            End Try
         End Sub
 #End Region
 
