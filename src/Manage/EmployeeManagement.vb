@@ -44,7 +44,7 @@ Namespace Manage
                     Else
                         ObjEmployee.C1 = (dt.Rows(0)("C1"))
                     End If
-                    ObjEmployee.Email = dt.Rows(0)("EmployeeCodeInDevice")
+                    ObjEmployee.DeviceCode = dt.Rows(0)("EmployeeCodeInDevice")
                     If IsDBNull(dt.Rows(0)("IsRecieveNotification")) = True Or dt.Rows(0)("IsRecieveNotification") Is Nothing Then
                         ObjEmployee.IsRecieveNotification = 0
                     Else
@@ -128,7 +128,7 @@ Namespace Manage
                     cmd = New OleDbCommand("Insert into Employees(EmployeeName,EmployeeCode,Gender,CompanyId,DepartmentId,Designation,CategoryId,EmployementType,Status,DOJ,DOR,DOC,EmployeeCodeInDevice,StringCode,NumericCode,Location,Grade,Team,HolidayGroup," &
                                            "ShiftGroupId,ShiftRosterId,LastModifiedBy,AadhaarNumber,C7,EmployeeRFIDNumber,DeviceExpiryRule,DeviceExpiryStartDate,DeviceExpiryEndDate,GeofenceId,SubDepartment,Division,VerificationType) values('" & Replace(Trim(objEmployee.EmployeeName), "'", "''") & "','" & Replace(Trim(objEmployee.EmployeeCode), "'", "''") & "','" & Replace(Trim(objEmployee.Gender), "'", "''") & "','" & objEmployee.CompanyId & "','" & objEmployee.DepartmentId & "','" & objEmployee.Designation & "','" & objEmployee.CategoryId & "','" & objEmployee.EmployementType & "','" & Replace(objEmployee.Status, "'", "''") & "','" & objEmployee.DOJ.ToString("yyyy-MM-dd") & "','" & objEmployee.DOR.ToString("yyyy-MM-dd") & "','" & objEmployee.DOC.ToString("yyyy-MM-dd") & "','" & Trim(objEmployee.DeviceCode) & "','" & Replace(objEmployee.StringCode, "'", "''") & "'," & objEmployee.NumericCode & " ,'" & objEmployee.Location & "','" & objEmployee.Grade & "','" & objEmployee.Team & "'," & objEmployee.HolidayGroup & "," & objEmployee.ShiftGroupId & "," & objEmployee.ShiftRosterId & ",'" & Replace(objEmployee.LastModifiedBy, "'", "''") & "','" & Trim(objEmployee.AadhaarNumber) & "','" & Replace(objEmployee.Privilege, "'", "''") & "','" & objEmployee.EmployeeRFIDNumber & "'," & objEmployee.DeviceExpiryRule & ",'" & Replace(objEmployee.DeviceExpirySartDate, "'", "''") & "','" & Replace(objEmployee.DeviceExpiryEndDate, "'", "''") & "','" & objEmployee.GeofenceId & "','" & objEmployee.SubDepartment & "','" & objEmployee.Division & "','" & objEmployee.VerificationType & "' )")
                     Call MyExecuteNonQuery(cmd)
-                    cmd1 = New OleDbCommand("Select max(EmployeeId) as EmployeeId From Employees")
+                    cmd1 = New OleDbCommand("Select max(EmployeeId) as EmployeeId From Employees where EmployeeCode='" & Replace(Trim(objEmployee.EmployeeCode), "'", "''") & "'")
                     Dim dt As New DataTable
                     Call MyTableFill(cmd1, dt)
                     If dt.Rows.Count > 0 Then
@@ -142,11 +142,11 @@ Namespace Manage
                                 Call MyExecuteNonQuery(cmdUpdatePhoto)
                             End If
                         Catch ex As Exception
-
+                            objErrorObj.Message = ex.Message
                         End Try
                     End If
                 Catch ex As Exception
-
+                    objErrorObj.Message = ex.Message
                 End Try
             Catch ex As Exception
                 objErrorObj.Message = ex.Message
@@ -191,7 +191,7 @@ Namespace Manage
                         Call MyExecuteNonQuery(cmdUpdatePhoto)
                     End If
                 Catch ex As Exception
-
+                    objErrorObj.Message = ex.Message
                 End Try
 
             Catch ex As Exception
@@ -234,7 +234,7 @@ Namespace Manage
                         If DBTypeCode <> "319" Then
                             Dim cmd As New OleDbCommand
                             cmd.CommandText = "update Employees set EmployeePhoto=? where EmployeeId=?"
-                            cmd.Parameters.AddWithValue("@EmployeePhoto", objEmployee.EmployeePic)
+                            cmd.Parameters.Add("@EmployeePhoto", OleDbType.VarBinary).Value = DBNull.Value
                             cmd.Parameters.AddWithValue("@EmployeeId", objEmployee.EmployeeId)
                             Call MyExecuteNonQuery(cmd)
                         Else

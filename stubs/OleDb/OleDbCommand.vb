@@ -158,6 +158,7 @@ Namespace Global.System.Data.OleDb
         VarChar = 200
         LongVarChar = 201
         LongVarWChar = 203
+        VarBinary = 204
         LongVarBinary = 205
     End Enum
 
