@@ -45,11 +45,12 @@ Public Class FirstCardManagement
             MyExecuteNonQuery(objOleDbCommand)
 
             ' Get the FirstCard Id of newly added FirstCard 
-            objOleDbCommand = New OleDb.OleDbCommand("Select max(FirstCardId) as FirstCardId From FirstCards")
+            objOleDbCommand = New OleDb.OleDbCommand("Select max(FirstCardId) as FirstCardId From FirstCards where FirstCardName='" & Trim(objFirstCard.FirstCardName).Replace("'", "''") & "' and TimeZoneId=" & objFirstCard.TimeZoneId & " and DoorId=" & objFirstCard.DoorId & " and RecordStatus=1")
             Dim objDatatable As New DataTable
             MyTableFill(objOleDbCommand, objDatatable)
             If objDatatable.Rows.Count > 0 Then
-                ' The highest FirstCardId is written back as the new card's id. With no row
+                ' The highest FirstCardId of the active card with this name, timezone and door is
+                ' written back as the new card's id. With no row
                 ' returned, the id keeps its previous value.
                 objFirstCard.FirstCardId = objDatatable.Rows(0)("FirstCardId")
             End If
@@ -145,7 +146,7 @@ Public Class FirstCardManagement
             ' On one door, an active card is rejected if another active card has the same name or
             ' the same timezone; either match is enough. Excluding the card's own id lets an
             ' update keep its values.
-            ObjOleDbCommand = New OleDb.OleDbCommand("Select FirstCardId From FirstCards where (FirstCardName='" & objFirstCard.FirstCardName.Replace("'", "''") & "' or (TimeZoneId=" & objFirstCard.TimeZoneId & "))  and FirstCardId <>" & objFirstCard.FirstCardId & " and DoorId=" & objFirstCard.DoorId & " and  RecordStatus = 1")
+            ObjOleDbCommand = New OleDb.OleDbCommand("Select FirstCardId From FirstCards where (FirstCardName='" & Trim(objFirstCard.FirstCardName).Replace("'", "''") & "' or (TimeZoneId=" & objFirstCard.TimeZoneId & "))  and FirstCardId <>" & objFirstCard.FirstCardId & " and DoorId=" & objFirstCard.DoorId & " and  RecordStatus = 1")
             Dim ObjDatatable As New DataTable
             MyTableFill(ObjOleDbCommand, ObjDatatable)
             If ObjDatatable.Rows.Count > 0 Then
