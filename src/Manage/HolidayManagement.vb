@@ -21,7 +21,7 @@ Public Class HolidayManagement
         Try
 
             DatabaseConnection.setupDB()
-            objHoliday.Description = objHoliday.Description.Replace("'", "''")
+            Dim strDescription As String = objHoliday.Description.Replace("'", "''")
             If objHoliday.CompanyId = 0 Then
 
                 Dim DelObjOleDbCommand As New OleDbCommand("delete From Holidays where HolidayDate = #" + CDate(objHoliday.HolidayDate).ToString("yyyy-MM-dd") + "#")
@@ -29,7 +29,7 @@ Public Class HolidayManagement
 
             End If
             Dim objOleDbCommand As New OleDbCommand( _
-            "Insert into Holidays(HolidayName,CompanyId,HolidayDate,Description,HolidayGroups) values('" + Trim(objHoliday.HolidayName) + "','" + CStr(objHoliday.CompanyId) + "','" + CDate(objHoliday.HolidayDate).ToString("yyyy-MM-dd") + "','" + Trim(objHoliday.Description) + "','" + Replace(Trim(objHoliday.HolidayGroups), "'", "''") + "')")
+            "Insert into Holidays(HolidayName,CompanyId,HolidayDate,Description,HolidayGroups) values('" + Trim(objHoliday.HolidayName) + "','" + CStr(objHoliday.CompanyId) + "','" + CDate(objHoliday.HolidayDate).ToString("yyyy-MM-dd") + "','" + Trim(strDescription) + "','" + Replace(Trim(objHoliday.HolidayGroups), "'", "''") + "')")
             DatabaseConnection.MyExecuteNonQuery((objOleDbCommand))
 
             Dim objOleDbCommand2 As New OleDbCommand("Select max(HolidayId) as HolidayId From Holidays")
@@ -58,7 +58,7 @@ Public Class HolidayManagement
         Try
 
             DatabaseConnection.setupDB()
-            objHoliday.Description = objHoliday.Description.Replace("'", "''")
+            Dim strDescription As String = objHoliday.Description.Replace("'", "''")
 
             If objHoliday.CompanyId = 0 Then
 
@@ -68,7 +68,7 @@ Public Class HolidayManagement
             End If
 
             Dim objOleDbCommand1 As New OleDbCommand(
-            "Update  Holidays set HolidayName='" + Trim(objHoliday.HolidayName) + "',CompanyId='" + CStr(objHoliday.CompanyId) + "', HolidayDate='" + CDate(objHoliday.HolidayDate).ToString("yyyy-MM-dd") + "',Description= '" + Trim(objHoliday.Description) + "' ,HolidayGroups= '" + Replace(Trim(objHoliday.HolidayGroups), "'", "''") + "' where HolidayId=  " + CStr(objHoliday.HolidayId) + "")
+            "Update  Holidays set HolidayName='" + Trim(objHoliday.HolidayName) + "',CompanyId='" + CStr(objHoliday.CompanyId) + "', HolidayDate='" + CDate(objHoliday.HolidayDate).ToString("yyyy-MM-dd") + "',Description= '" + Trim(strDescription) + "' ,HolidayGroups= '" + Replace(Trim(objHoliday.HolidayGroups), "'", "''") + "' where HolidayId=  " + CStr(objHoliday.HolidayId) + "")
 
             DatabaseConnection.MyExecuteNonQuery(objOleDbCommand1)
 
