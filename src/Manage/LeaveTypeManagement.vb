@@ -32,9 +32,11 @@ Namespace Manage
                 objOLDCommand.Parameters.AddWithValue("@Description", If(objLeaveType.Description, ""))
                 objOLDCommand.Parameters.AddWithValue("@IsAllowNegativeBalance", objLeaveType.IsAllowNegativeBalance)
                 MyExecuteNonQuery(objOLDCommand)
-                ' After the insert, the highest LeaveTypeId is read back as the id of the new row
-                ' and written into the caller's object.
-                Dim objOleDbCommand As New OleDbCommand("Select max(LeaveTypeId) as LeaveTypeId From LeaveTypes")
+                ' After the insert, the LeaveTypeId of the row with these names is read back as
+                ' the id of the new row and written into the caller's object.
+                Dim objOleDbCommand As New OleDbCommand("Select max(LeaveTypeId) as LeaveTypeId From LeaveTypes Where LeaveTypeFName=? and LeaveTypeSName=?")
+                objOleDbCommand.Parameters.AddWithValue("@LeaveTypeFName", Trim(objLeaveType.LeaveTypeFName))
+                objOleDbCommand.Parameters.AddWithValue("@LeaveTypeSName", Trim(objLeaveType.LeaveTypeSName))
                 Dim DTlt As New DataTable
                 MyTableFill(objOleDbCommand, DTlt)
                 If DTlt.Rows.Count > 0 Then
