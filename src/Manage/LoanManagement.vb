@@ -14,10 +14,7 @@ Namespace Manage
             Try
                 Call setupDB()
 
-                objLoan.LoanType = objLoan.LoanType.Replace("'", "''")
-                objLoan.Remarks = objLoan.Remarks.Replace("'", "''")
-
-                Dim ObjCmd As New OleDbCommand("Insert into LoanDetails(EmployeeId,LoanDate,LoanType, LoanAmount,InterestRate, TotalAmount , Remarks,IsSalaryAdvance) values(" & objLoan.EmployeeId & ",'" & Replace(objLoan.LoanDate, "'", "''") & "','" & objLoan.LoanType & "'," & CDbl(objLoan.LoanAmount) & " ," & CDbl(objLoan.InterestRate) & " ," & CDbl(objLoan.TotalAmount) & ",'" & objLoan.Remarks & "'," & CInt(objLoan.IsSalaryAdvance) & ")")
+                Dim ObjCmd As New OleDbCommand("Insert into LoanDetails(EmployeeId,LoanDate,LoanType, LoanAmount,InterestRate, TotalAmount , Remarks,IsSalaryAdvance) values(" & objLoan.EmployeeId & ",'" & Replace(objLoan.LoanDate, "'", "''") & "','" & objLoan.LoanType.Replace("'", "''") & "'," & CDbl(objLoan.LoanAmount).ToString(System.Globalization.CultureInfo.InvariantCulture) & " ," & CDbl(objLoan.InterestRate).ToString(System.Globalization.CultureInfo.InvariantCulture) & " ," & CDbl(objLoan.TotalAmount).ToString(System.Globalization.CultureInfo.InvariantCulture) & ",'" & objLoan.Remarks.Replace("'", "''") & "'," & CInt(objLoan.IsSalaryAdvance) & ")")
                 Call MyExecuteNonQuery(ObjCmd)
                 Dim ObjTable As DataTable
                 Dim ObjCmdForId As New OleDbCommand("Select max(LoanId) as LoanId  From LoanDetails")
@@ -38,10 +35,8 @@ Namespace Manage
             If objError.Message <> "" Then Exit Sub
             Try
                 Call setupDB()
-                objLoan.LoanType = objLoan.LoanType.Replace("'", "''")
-                objLoan.Remarks = objLoan.Remarks.Replace("'", "''")
 
-                Dim ObjCmd As New OleDbCommand("Update LoanDetails set EmployeeId=" & objLoan.EmployeeId & ",IsSalaryAdvance=" & CInt(objLoan.IsSalaryAdvance) & ", LoanDate='" & Replace(objLoan.LoanDate, "'", "''") & "',LoanType='" & objLoan.LoanType & "',LoanAmount=" & CDbl(objLoan.LoanAmount) & ",InterestRate=" & CDbl(objLoan.InterestRate) & ",TotalAmount=" & CDbl(objLoan.TotalAmount) & " , Remarks='" & objLoan.Remarks & "'where LoanId =" & objLoan.LoanId)
+                Dim ObjCmd As New OleDbCommand("Update LoanDetails set EmployeeId=" & objLoan.EmployeeId & ",IsSalaryAdvance=" & CInt(objLoan.IsSalaryAdvance) & ", LoanDate='" & Replace(objLoan.LoanDate, "'", "''") & "',LoanType='" & objLoan.LoanType.Replace("'", "''") & "',LoanAmount=" & CDbl(objLoan.LoanAmount).ToString(System.Globalization.CultureInfo.InvariantCulture) & ",InterestRate=" & CDbl(objLoan.InterestRate).ToString(System.Globalization.CultureInfo.InvariantCulture) & ",TotalAmount=" & CDbl(objLoan.TotalAmount).ToString(System.Globalization.CultureInfo.InvariantCulture) & " , Remarks='" & objLoan.Remarks.Replace("'", "''") & "'where LoanId =" & objLoan.LoanId)
                 Call MyExecuteNonQuery(ObjCmd)
             Catch ex As Exception
                 objError.Message = ex.Message
