@@ -16,7 +16,7 @@ Namespace Manage
                 Dim ObjCmd As New OleDbCommand("Insert into LoanRepayments(LoanId,RepaymentMonth,RepaymentYear,TotalAmount,IsAutoDeduct,Remarks) values(" & objLoanRepayment.LoanId & "," & CInt(objLoanRepayment.RepaymentMonth) & "," & CInt(objLoanRepayment.RepaymentYear) & "," & CDbl(objLoanRepayment.TotalAmount) & "," & CInt(objLoanRepayment.IsAutoDeduct) & ",'" & Replace(objLoanRepayment.Remarks, "'", "''") & "')")
                 Call MyExecuteNonQuery(ObjCmd)
                 Dim ObjTable As DataTable
-                Dim ObjCmdForId As New OleDbCommand("Select max(LoanRepaymentId) as LoanRepaymentId From LoanRepayments")
+                Dim ObjCmdForId As New OleDbCommand("Select max(LoanRepaymentId) as LoanRepaymentId From LoanRepayments where LoanId=" & objLoanRepayment.LoanId)
                 ObjTable = New DataTable
                 Call MyTableFill(ObjCmdForId, ObjTable)
                 If ObjTable.Rows.Count > 0 Then
