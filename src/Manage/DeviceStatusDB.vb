@@ -212,7 +212,7 @@ Namespace Manage
                 Dim networkCredential As NetworkCredential
                 ' DMSMTPPassword is passed through Encryption64.Decrypt, so the stored value must
                 ' be in the form that Decrypt accepts.
-                networkCredential = New NetworkCredential(senderMail, Encryption64.Decrypt(password, "ENCRYPTION_KEY_PLACEHOLDER"))
+                networkCredential = New NetworkCredential(userName, Encryption64.Decrypt(password, "ENCRYPTION_KEY_PLACEHOLDER"))
                 smtpClient.Credentials = networkCredential
                 mailMessage = New System.Net.Mail.MailMessage(senderMail, toMail)
                 With mailMessage

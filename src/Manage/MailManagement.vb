@@ -104,7 +104,7 @@ Public Class MailManagement
 
         Dim message As String = ""
         Dim basicAuthenticationInfo As NetworkCredential
-        Dim SmtpServer As SmtpClient
+        Dim SmtpServer As SmtpClient = Nothing
         Dim mail As MailMessage = Nothing
 
         Dim ObjMailDetails As New eTimeTrackLiteLibrary.Data.Master.MailDetails
@@ -112,6 +112,7 @@ Public Class MailManagement
         ' Settings are loaded on every send, so a change saved by UpdateMailDetails applies to the
         ' next message.
         GetMailDetails(ObjMailDetails, objError)
+        If objError.Message <> "" Then Return objError.Message
         Try
 
             SmtpServer = New SmtpClient(ObjMailDetails.SMTPHost, ObjMailDetails.Port)
@@ -123,7 +124,7 @@ Public Class MailManagement
 
             ' The stored password goes through Encryption64.Decrypt, so the value saved by
             ' UpdateMailDetails must already be in that encrypted form.
-            basicAuthenticationInfo = New NetworkCredential(ObjMailDetails.email, eTimeTrackLiteLibrary.Utilities.Encryption64.Decrypt(ObjMailDetails.SMTPPassword, "YOUR_ENCRYPTION_KEY"))
+            basicAuthenticationInfo = New NetworkCredential(ObjMailDetails.SMTPUserName, eTimeTrackLiteLibrary.Utilities.Encryption64.Decrypt(ObjMailDetails.SMTPPassword, "YOUR_ENCRYPTION_KEY"))
             SmtpServer.Credentials = basicAuthenticationInfo
             mail = New MailMessage(ObjMailDetails.email, toMail)
             With mail
@@ -139,8 +140,10 @@ Public Class MailManagement
             SmtpServer.Send(mail)
             ' The message is disposed on both the success and the failure path.
             mail.Dispose()
+            SmtpServer.Dispose()
         Catch ex As Exception
             If mail IsNot Nothing Then mail.Dispose()
+            If SmtpServer IsNot Nothing Then SmtpServer.Dispose()
             message = ex.Message
             Return message
         End Try
