@@ -175,7 +175,7 @@ Namespace Manage
                 ' Only active groups are compared, and the group's own id is excluded, so an
                 ' update may keep its name and names of deleted groups can be reused.
                 objOleDbCommand = New OleDbCommand("Select MultiGroupId From MultiGroups where MultiGroupName=? " & " and MultiGroupId <>" & objMultiGroup.MultiGroupId & " and  RecordStatus = 1")
-                objOleDbCommand.Parameters.AddWithValue("@MultiGroupName", objMultiGroup.MultiGroupName)
+                objOleDbCommand.Parameters.AddWithValue("@MultiGroupName", Trim(objMultiGroup.MultiGroupName))
                 objDataTable = New DataTable
                 MyTableFill(objOleDbCommand, objDataTable)
 
