@@ -15,10 +15,10 @@ Public Class ReimbursementManagement
         Try
             setupDB()
 
-            objReimbursement.ReimbursementReason = objReimbursement.ReimbursementReason.Replace("'", "''")
-            objReimbursement.Remarks = objReimbursement.Remarks.Replace("'", "''")
+            Dim strReason As String = objReimbursement.ReimbursementReason.Replace("'", "''")
+            Dim strRemarks As String = objReimbursement.Remarks.Replace("'", "''")
 
-            Dim ocmd As New OleDbCommand("Insert into Reimbursements(EmployeeId,ReimbursementDate,ReimbursementReason,ReimbursementAmount,IsApproved,Remarks) values(" & objReimbursement.EmployeeId & ",'" & objReimbursement.ReimbursementDate.Replace("'", "''") & "','" & objReimbursement.ReimbursementReason & "'," & objReimbursement.ReimbursementAmount & "," & CInt(objReimbursement.IsApproved) & ",'" & objReimbursement.Remarks & "' )")
+            Dim ocmd As New OleDbCommand("Insert into Reimbursements(EmployeeId,ReimbursementDate,ReimbursementReason,ReimbursementAmount,IsApproved,Remarks) values(" & objReimbursement.EmployeeId & ",'" & objReimbursement.ReimbursementDate.Replace("'", "''") & "','" & strReason & "'," & objReimbursement.ReimbursementAmount & "," & CInt(objReimbursement.IsApproved) & ",'" & strRemarks & "' )")
             MyExecuteNonQuery(ocmd)
 
             Dim Dt As New DataTable
@@ -43,9 +43,9 @@ Public Class ReimbursementManagement
 
         Try
             setupDB()
-            objReimbursement.ReimbursementReason = objReimbursement.ReimbursementReason.Replace("'", "''")
-            objReimbursement.Remarks = objReimbursement.Remarks.Replace("'", "''")
-            Dim ocmd As New OleDbCommand("Update Reimbursements set EmployeeId=" & objReimbursement.EmployeeId & ",ReimbursementDate='" & objReimbursement.ReimbursementDate.Replace("'", "''") & "',ReimbursementReason= '" & objReimbursement.ReimbursementReason & "',ReimbursementAmount=" & objReimbursement.ReimbursementAmount & ", IsApproved=" & CInt(objReimbursement.IsApproved) & ", Remarks='" & objReimbursement.Remarks & "'where ReimbursementId=" & objReimbursement.ReimbursementId)
+            Dim strReason As String = objReimbursement.ReimbursementReason.Replace("'", "''")
+            Dim strRemarks As String = objReimbursement.Remarks.Replace("'", "''")
+            Dim ocmd As New OleDbCommand("Update Reimbursements set EmployeeId=" & objReimbursement.EmployeeId & ",ReimbursementDate='" & objReimbursement.ReimbursementDate.Replace("'", "''") & "',ReimbursementReason= '" & strReason & "',ReimbursementAmount=" & objReimbursement.ReimbursementAmount & ", IsApproved=" & CInt(objReimbursement.IsApproved) & ", Remarks='" & strRemarks & "'where ReimbursementId=" & objReimbursement.ReimbursementId)
             MyExecuteNonQuery(ocmd)
 
         Catch ex As Exception
