@@ -185,6 +185,7 @@ Public Class SMSManagement
             Dim strContactNo As String
             Dim strEmpCode As String
             Dim strEmpName As String
+            Dim strSendError As String = ""
             For i = 0 To ds.Tables(0).Rows.Count - 1
                 strEmpCode = ds.Tables(0).Rows(i).Item("EmployeeCode").ToString()
                 strEmpName = ds.Tables(0).Rows(i).Item("EmployeeName").ToString()
@@ -194,12 +195,17 @@ Public Class SMSManagement
                 strAttenDate = CDate(ds.Tables(0).Rows(i).Item("AttendanceDate").ToString()).ToString("yyyy-MM-dd")
                 ' One SMS is sent per absent attendance row. An employee absent on three days in
                 ' the range gets three messages.
-                SMSALertForAbsentees(objSMSAlertDetails, strContactNo, strEmpCode, strEmpName, CDate(strAttenDate))
+                Try
+                    SMSALertForAbsentees(objSMSAlertDetails, strContactNo, strEmpCode, strEmpName, CDate(strAttenDate))
+                Catch ex As Exception
+                    strSendError = ex.Message
+                End Try
             Next
+            If strSendError <> "" Then Throw New Exception(strSendError)
 
             Cmd = New OleDb.OleDbCommand
-            ' This records today's date even if some or all sends failed, because per-employee
-            ' failures never reach this method.
+            ' This records today's date only when every send succeeded. A failed send is
+            ' reported in objError after the other employees are tried.
             Cmd.CommandText = "Update SMSSettings set LastRunTime='" & Now.ToString("yyyy-MM-dd") & "'"
             MyExecuteNonQuery(Cmd)
 
@@ -259,6 +265,7 @@ Public Class SMSManagement
                         If strSMSFormat.Contains("<<<LogTime>>>") Then
                             strSMSFormat = strSMSFormat.Replace("<<<LogTime>>>", "")
                         End If
+                        strSMSFormat = Uri.EscapeDataString(strSMSFormat)
 
                         Dim bURLPredefined As Boolean
                         bURLPredefined = False
@@ -285,9 +292,8 @@ Public Class SMSManagement
                         Dim objUri As New Uri(strURL)
                         Dim getparameters As String
                         ' Uri throws on a URL it cannot parse. That exception, like an HTTP error
-                        ' from GetResponse, lands in the empty catch at the end. This employee is
-                        ' then skipped without any error being reported, and the caller's loop
-                        ' carries on.
+                        ' from GetResponse, lands in the catch at the end, which passes it on to
+                        ' the caller.
                         getparameters = objUri.Query
                         getparameters = getparameters.TrimStart(New [Char]() {"?"c})
                         Dim paras As String()
@@ -316,12 +322,12 @@ Public Class SMSManagement
                                         strURL = strURL + "&send_to=" + EmployeeContactNo + ""
                                     End If
 
-                                ElseIf paras(i).Contains("to") = True Then
+                                ElseIf paras(i).StartsWith("to=") = True Then
                                     If i = 0 Then
-                                        strURL = strURL.Replace("?to", "?toold")
+                                        strURL = strURL.Replace("?to=", "?toold=")
                                         strURL = strURL + "&to=" + EmployeeContactNo + ""
                                     Else
-                                        strURL = strURL.Replace("&to", "&toold")
+                                        strURL = strURL.Replace("&to=", "&toold=")
                                         strURL = strURL + "&to=" + EmployeeContactNo + ""
                                     End If
                                 ElseIf paras(i).Contains("receipientno") = True Then
@@ -522,7 +528,7 @@ Public Class SMSManagement
                 End If
 
             Catch ex As Exception
-
+                Throw
             End Try
         End If
     End Sub

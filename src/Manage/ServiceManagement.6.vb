@@ -40,6 +40,7 @@ Partial Public Class ServiceManagement
                     If SMSTextFormat.Contains("<<<LogTime>>>") Then
                         SMSTextFormat = SMSTextFormat.Replace("<<<LogTime>>>", "")
                     End If
+                    SMSTextFormat = System.Uri.EscapeDataString(SMSTextFormat)
                     CheckForGatewayURL = False
                     CheckForSMSTextFormat = False
                     If gateway.Contains("1717171717") Then
@@ -68,12 +69,12 @@ Partial Public Class ServiceManagement
                                     gateway = gateway + "&send_to=" + EmployeeContactNo
                                 End If
 
-                            ElseIf queries(i).Contains("to") Then
+                            ElseIf queries(i).StartsWith("to=") Then
                                 If i = 0 Then
-                                    gateway = gateway.Replace("?to", "?toold")
+                                    gateway = gateway.Replace("?to=", "?toold=")
                                     gateway = gateway + "&to=" + EmployeeContactNo
                                 Else
-                                    gateway = gateway.Replace("&to", "&toold")
+                                    gateway = gateway.Replace("&to=", "&toold=")
                                     gateway = gateway + "&to=" + EmployeeContactNo
                                 End If
 
@@ -282,7 +283,7 @@ Partial Public Class ServiceManagement
                 End If
             End If
         Catch ex As Exception
-
+            Throw
         End Try
 
 
@@ -298,6 +299,7 @@ Partial Public Class ServiceManagement
         Dim strEmployeeCode As String
         Dim strEmployeeName As String
         Dim strContactNo As String
+        Dim strSendError As String = ""
         objError.Message = ""
         Try
             Call setupDB1(objOleDbConnection, sSource, sPreviousPage)
@@ -321,8 +323,13 @@ Partial Public Class ServiceManagement
                 strEmployeeName = objDataSet.Tables(0).Rows(Index).Item("EmployeeName").ToString
                 strContactNo = objDataSet.Tables(0).Rows(Index).Item("ContactNo").ToString
                 strDateStringTransfer = CDate((objDataSet.Tables(0).Rows(Index).Item("AttendanceDate").ToString)).ToString("yyyy-MM-dd")
-                Call SMSALertForAbsentees(objSMSAlertDetails, strContactNo, strEmployeeCode, strEmployeeName, CDate(strDateStringTransfer))
+                Try
+                    Call SMSALertForAbsentees(objSMSAlertDetails, strContactNo, strEmployeeCode, strEmployeeName, CDate(strDateStringTransfer))
+                Catch ex As Exception
+                    strSendError = ex.Message
+                End Try
             Next
+            If strSendError <> "" Then Throw New Exception(strSendError)
 
             objOleDbCommand = New OleDbCommand
             objOleDbCommand.Connection = objOleDbConnection
