@@ -32,7 +32,9 @@ Public Class SalaryStructureManagement
                                     CInt(objSalaryStructure.LOPApplicable) & "," & CDbl(objSalaryStructure.LOPPerHour) & "," & _
                                     CInt(objSalaryStructure.IsLOPFixed) & "," & CInt(objSalaryStructure.IsPFFloating) & "," & CInt(objSalaryStructure.IsESICFloating) & "," & CInt(objSalaryStructure.IsPTFloating) & ")")
             MyExecuteNonQuery(objOleCmd)
-            Dim objOleCmdselect As New OleDbCommand("Select max(SalaryStructureId) as SalaryStructureId From SalaryStructures")
+            Dim objOleCmdselect As New OleDbCommand("Select max(SalaryStructureId) as SalaryStructureId From SalaryStructures Where " & _
+                                              "EmployeeId=  " & objSalaryStructure.EmployeeId & " and EffectiveDate= ?")
+            objOleCmdselect.Parameters.Add("@EffectiveDate", OleDbType.Date).Value = CDate(objSalaryStructure.EffectiveDate)
             Dim objDataTable As New DataTable
             MyTableFill(objOleCmdselect, objDataTable)
             If objDataTable.Rows.Count > 0 Then
@@ -258,6 +260,8 @@ Public Class SalaryStructureManagement
             ElseIf ValidateNumeric(objSalaryStructure.OTPerHour) = False Then
                 Return "OTPerHour should be Numeric only."
             End If
+        Else
+            objSalaryStructure.OTPerHour = 0
         End If
         If objSalaryStructure.LOPApplicable = True Then
             If objSalaryStructure.LOPPerHour = "" Then
@@ -265,6 +269,8 @@ Public Class SalaryStructureManagement
             ElseIf ValidateNumeric(objSalaryStructure.LOPPerHour) = False Then
                 Return "LOP should be Numeric only."
             End If
+        Else
+            objSalaryStructure.LOPPerHour = 0
         End If
         If ValidateNumeric(objSalaryStructure.LTA) = False And objSalaryStructure.LTA <> "" Then
             Return "LTA should be Numeric only."
