@@ -65,7 +65,7 @@ Partial Public Class ServiceManagement
             DBCmd.Connection = DBCon
             DBCmd.CommandText = RefineQueryForWeb(SQL, DBCon)
             ' The string DeviceId is converted to an integer when the query runs. A non-numeric
-            ' value fails, and the swallowed error leaves objdataview as passed in.
+            ' value fails, the error goes to objError, and objdataview is left as passed in.
             DBCmd.Parameters.Add("@MasterId", OleDbType.Integer).Value = DeviceId
             DBCmd.CommandType = CommandType.Text
             DBAdapter = New OleDbDataAdapter
@@ -77,6 +77,7 @@ Partial Public Class ServiceManagement
             DBCmd.Dispose()
             DBAdapter.Dispose()
         Catch ex As Exception
+            objError.Message = ex.Message
         Finally
             If DBCon.State <> ConnectionState.Closed Then
                 DBCon.Close()
@@ -155,19 +156,18 @@ Partial Public Class ServiceManagement
                         If objDeviceCommand.DeviceFaceBioId <> "121" Then
 
                             Dim len1 As Integer = objDeviceCommand.DeviceCommand.Length
-                            ' Assigning the result of / to an Integer rounds it, so an even length
+                            ' Integer division takes the lower half, so an even length
                             ' splits exactly: a 10-character string gives characters 0-4 to
                             ' DeviceCommand and 5-9 to DeviceCommandFace.
-                            Dim length As Integer = len1 / 2
+                            Dim length As Integer = len1 \ 2
                             Dim DeviceCommand1 = objDeviceCommand.DeviceCommand.Substring(0, length)
-                            Dim DeviceCommandface = objDeviceCommand.DeviceCommand.Substring(length, length)
+                            Dim DeviceCommandface = objDeviceCommand.DeviceCommand.Substring(length)
 
                             Dim strInsert As String
                             strInsert = "insert into DeviceCommands(Title, DeviceCommand,DeviceCommandFace, SerialNumber, Status, Type, CreationDate, ExecutionDate) values (?,?,?,?,?,?,?,?)"
 
                             ' The split insert runs on its own connection built from ConStr. Any
-                            ' error from it is swallowed here, so objError stays empty even if no
-                            ' row is stored.
+                            ' error from it is reported in objError.
                             Using cnn As New OleDbConnection(ConStr)
                                 With New OleDbCommand(strInsert, cnn)
                                     With .Parameters
@@ -188,15 +188,16 @@ Partial Public Class ServiceManagement
                                         .ExecuteNonQuery()
 
                                     Catch ex As Exception
+                                        objError.Message = ex.Message
 
                                     End Try
                                 End With
                             End Using
                         Else
                             Dim len2 As Integer = objDeviceCommand.DeviceFaceBio.Length
-                            Dim length1 As Integer = len2 / 2
+                            Dim length1 As Integer = len2 \ 2
                             Dim DeviceCommand2 = objDeviceCommand.DeviceFaceBio.Substring(0, length1)
-                            Dim DeviceCommandface1 = objDeviceCommand.DeviceFaceBio.Substring(length1, length1)
+                            Dim DeviceCommandface1 = objDeviceCommand.DeviceFaceBio.Substring(length1)
                             ' Example: DeviceCommand "AB" and DeviceFaceBio "wxyz" store "ABwx" as
                             ' the command and "yz" plus a line feed as the face part.
                             DeviceCommand2 = objDeviceCommand.DeviceCommand & DeviceCommand2
@@ -226,6 +227,7 @@ Partial Public Class ServiceManagement
                                         .ExecuteNonQuery()
 
                                     Catch ex As Exception
+                                        objError.Message = ex.Message
 
                                     End Try
                                 End With
@@ -235,10 +237,10 @@ Partial Public Class ServiceManagement
 
 
                         If objDeviceCommand.Title.Contains("Add User Pic") Then
-                            Dim len2 As Integer = objDeviceCommand.DeviceFaceBio.Length
-                            Dim length1 As Integer = len2 / 2
-                            Dim DeviceCommand2 = objDeviceCommand.DeviceFaceBio.Substring(0, length1)
-                            Dim DeviceCommandface1 = objDeviceCommand.DeviceFaceBio.Substring(length1, length1)
+                            Dim len2 As Integer = If(objDeviceCommand.DeviceFaceBio, "").Length
+                            Dim length1 As Integer = len2 \ 2
+                            Dim DeviceCommand2 = If(objDeviceCommand.DeviceFaceBio, "").Substring(0, length1)
+                            Dim DeviceCommandface1 = If(objDeviceCommand.DeviceFaceBio, "").Substring(length1)
 
                             ' Both halves computed above are replaced, so this row stores
                             ' DeviceCommand unchanged and an empty DeviceCommandFace.
@@ -268,6 +270,7 @@ Partial Public Class ServiceManagement
                                         .ExecuteNonQuery()
 
                                     Catch ex As Exception
+                                        objError.Message = ex.Message
 
                                     End Try
                                 End With
@@ -317,13 +320,13 @@ Partial Public Class ServiceManagement
             If objemployee.DeviceExpiryRule <> "0" Then
 
                 ' The whole string is built before it is assigned, so if either expiry date fails
-                ' CDate the catch leaves the command with no Expires field at all.
+                ' CDate the catch returns False and the user is not queued.
                 objDeviceCommand.DeviceCommand = objDeviceCommand.DeviceCommand & vbTab & "Expires=" & objemployee.DeviceExpiryRule & vbTab & "StartDatetime=" & CDate(objemployee.DeviceExpirySartDate).ToString("yyyy-MM-dd") & vbTab & "EndDatetime=" & CDate(objemployee.DeviceExpiryEndDate).ToString("yyyy-MM-dd")
             Else
                 objDeviceCommand.DeviceCommand = objDeviceCommand.DeviceCommand & vbTab & "Expires=" & objemployee.DeviceExpiryRule
             End If
         Catch ex As Exception
-
+            Return False
         End Try
 
         objDeviceCommand.DeviceCommand = objDeviceCommand.DeviceCommand & vbLf
@@ -346,7 +349,7 @@ Partial Public Class ServiceManagement
                 Call AddDeviceCommand(SerialNumber, objDeviceCommand, CreationDate, ExecutionDate, objerror_device, sSource, sPreviousPage)
             End If
         Next
-        ' Always returns True, whatever happens for each device.
+        ' Returns True here, whatever happens for each device.
         Return True
     End Function
     Public Shared Sub ExecuteDeviceCommands_AddUserFingerPrint(ByVal UserPin As String, ByVal FID As String, ByVal FingerPrint As String, ByVal objdataview As DataView, ByVal sSource As String, ByVal sPreviousPage As String)
