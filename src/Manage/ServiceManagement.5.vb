@@ -144,6 +144,7 @@ Namespace Manage
                                 myCon3.Open()
                                 sql_cmd_insert_photo.ExecuteNonQuery()
                             Catch exNull As Exception
+                                objError.Message = exNull.Message
                             End Try
                         End Using
                     Else
@@ -178,6 +179,7 @@ Namespace Manage
                                 myCon3.Open()
                                 sql_cmd_insert_photo.ExecuteNonQuery()
                             Catch exNull As Exception
+                                objError.Message = exNull.Message
                             End Try
                         End Using
                     End If
