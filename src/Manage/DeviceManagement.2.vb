@@ -356,8 +356,8 @@ Partial Public Class DeviceManagement
 
     ''' <summary>
     ''' Sets C6 to '0' on the row with the given DeviceLogId. TableName is placed into the SQL text
-    ''' as is, so it must be a plain table name. A Nothing id is bound as "". Errors are swallowed,
-    ''' so the caller gets no signal of failure.
+    ''' as is, so it must be a plain table name. A Nothing id is bound as "". Errors are passed
+    ''' on to the caller.
     ''' </summary>
     Public Shared Sub UpdateDeviceLogC6(ByVal DeviceLogId As String, ByVal TableName As String)
         Try
@@ -370,6 +370,7 @@ Partial Public Class DeviceManagement
             MyExecuteNonQuery(oOleDbCommand)
 
         Catch ex As Exception
+            Throw
         Finally
             ' This runs in Finally so the shared connection is released even when the update
             ' throws.

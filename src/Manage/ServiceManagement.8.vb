@@ -111,7 +111,7 @@ Namespace Manage
         End Sub
         ''' <summary>
         ''' Marks one punch as processed by setting C6 to '0' in the given monthly table. Any error
-        ''' is swallowed, so the caller gets no sign that the update failed.
+        ''' is passed on to the caller, so a failed update is not silent.
         ''' </summary>
         Public Shared Sub UpdateDeviceLogC6(ByVal sSource As String, ByVal sPreviousPage As String, ByVal DeviceLogId As String, ByVal TableName As String)
             Dim cn As OleDbConnection = Nothing
@@ -128,6 +128,7 @@ Namespace Manage
                 cmd.CommandType = CommandType.Text
                 cmd.ExecuteNonQuery()
             Catch ex As Exception
+                Throw
             Finally
                 Try
                     If cn.State <> ConnectionState.Closed Then
