@@ -28,9 +28,11 @@ Namespace Manage
                 MyExecuteNonQuery(MyCommand)
                 'get new max shiftid
                 Dim ObjTable As DataTable
-                ' The new id is read back as the largest ShiftGroupId, so this must run after the
-                ' insert. Once the row is in, MAX returns exactly one row.
-                MyCommand = New OleDb.OleDbCommand("Select max(ShiftGroupId) as ShiftGroupId From ShiftGroups")
+                ' The new id is read back as the largest ShiftGroupId with the inserted names, so
+                ' this must run after the insert. Once the row is in, MAX returns exactly one row.
+                MyCommand = New OleDb.OleDbCommand("Select max(ShiftGroupId) as ShiftGroupId From ShiftGroups where ShiftGroupFName=? and ShiftGroupSName=?")
+                MyCommand.Parameters.AddWithValue("?", Trim(objShiftGroup.ShiftGroupFName))
+                MyCommand.Parameters.AddWithValue("?", Trim(objShiftGroup.ShiftGroupSName))
                 ObjTable = New DataTable
                 MyTableFill(MyCommand, ObjTable)
                 If ObjTable.Rows.Count > 0 Then
@@ -75,7 +77,7 @@ Namespace Manage
                 MyCommand = New OleDb.OleDbCommand("Delete from ShiftGroupShifts  where ShiftGroupId=" & objShiftGroup.ShiftGroupId & "")
                 MyExecuteNonQuery(MyCommand)
                 For i As Integer = 0 To objShiftGroup.ShiftList.Count - 1
-                    MyCommand = New OleDb.OleDbCommand("insert into ShiftGroupShifts(ShiftGroupId,ShiftId) values(" & objShiftGroup.ShiftGroupId & "," & CType(objShiftGroup.ShiftList.Item(i), Data.Common.RecordList).Id & ")")
+                    MyCommand = New OleDb.OleDbCommand("insert into ShiftGroupShifts(ShiftGroupId,ShiftId) values(" & objShiftGroup.ShiftGroupId & "," & ShiftIdOf(objShiftGroup.ShiftList.Item(i)) & ")")
                     'runs command to insert data into table
                     MyExecuteNonQuery(MyCommand)
                 Next
@@ -86,6 +88,13 @@ Namespace Manage
                 UnloadDB(False)
             End Try
         End Sub
+        'Shift id of a ShiftList item, which is either a RecordList or an Integer id
+        Private Shared Function ShiftIdOf(ByVal item As Object) As Integer
+            If TypeOf item Is Data.Common.RecordList Then
+                Return CType(item, Data.Common.RecordList).Id
+            End If
+            Return CInt(item)
+        End Function
         'Validate ShiftGroup before Add and Update
         Public Shared Function ValidateShiftGroup(ByVal objShiftGroup As Data.Master.ShiftGroup) As String
             ' VB's Trim and Len treat Nothing as "", so a missing name gets the empty-name message
