@@ -542,7 +542,7 @@ Public Class MasterSettingsManagement
                 Catch ex As Exception
                     Return "Please enter valid End Time. "
                 End Try
-                If (ObjMasterSettings.shiftBeginTime = ObjMasterSettings.shiftEndTime) Then
+                If ShiftBeginTime.ToString("HH:mm") = ShiftEndTime.ToString("HH:mm") Then
                     Return "Shift End Time should be greater than shift begin time."
                 End If
             End If

@@ -505,9 +505,9 @@ Public Class ShiftManagement
             Exit Function
         End Try
 
-        ' Compares the raw strings, so times written differently but meaning the same clock time
-        ' are not caught here.
-        If objShift.ShiftBeginTime = objShift.ShiftEndTime Then
+        ' Compares the parsed clock times to the minute, as CheckShift does, so times written
+        ' differently but meaning the same clock time are caught here.
+        If datePunchBegin.ToString("HH:mm") = datePunchBegin1.ToString("HH:mm") Then
             ValidateShift = "Shift End Time should be greater than shift begin time."
             Exit Function
         End If
@@ -659,9 +659,8 @@ Public Class ShiftManagement
         shiftBT = CDate(objShift.ShiftBeginTime).ToString("HH:mm")
         shiftET = CDate(objShift.ShiftEndTime).ToString("HH:mm")
 
-        ' Validation compares the raw strings, so "8:00" and "08:00" can both pass it. Here they
-        ' become equal and fall to the Else branch, which puts the end on tomorrow and gives a
-        ' 1440-minute shift.
+        ' Validation rejects equal clock times, so begin and end never fall to the Else branch
+        ' as the same time.
         If shiftBT < shiftET Then
             objShift.ShiftBeginDateTime = CDate(CDate(DateAndTime.Today & " " & objShift.ShiftBeginTime).ToString("yyyy-MM-dd HH:mm"))
             objShift.ShiftEndDateTime = CDate(CDate(DateAndTime.Today & " " & objShift.ShiftEndTime).ToString("yyyy-MM-dd HH:mm"))
@@ -728,13 +727,13 @@ Public Class ShiftManagement
                 objShift.Break2BeginDateTime = CDate(CDate(DateAdd(DateInterval.Day, 1, DateAndTime.Today) & " " & objShift.Break2BeginTime).ToString("yyyy-MM-dd HH:mm"))
                 objShift.Break2EndDateTime = CDate(CDate(DateAdd(DateInterval.Day, 1, DateAndTime.Today) & " " & objShift.Break2EndTime).ToString("yyyy-MM-dd HH:mm"))
             End If
-            ' Break2 must start after Break1 ends. When Break1 is off, this compares against
-            ' whatever Break1EndDateTime the object already holds.
-            If objShift.Break2BeginDateTime <= objShift.Break1EndDateTime Or objShift.Break2BeginDateTime >= objShift.ShiftEndDateTime Then
+            ' Break2 must start after Break1 ends. When Break1 is off, it must start after the
+            ' shift begins.
+            If objShift.Break2BeginDateTime <= If(objShift.Break1 = True, objShift.Break1EndDateTime, objShift.ShiftBeginDateTime) Or objShift.Break2BeginDateTime >= objShift.ShiftEndDateTime Then
                 CheckShift = "Break2 Begin Time  should be in between Break1 End Time and Shift End Time."
                 Exit Function
             End If
-            If objShift.Break2EndDateTime <= objShift.Break1EndDateTime Or objShift.Break2EndDateTime >= objShift.ShiftEndDateTime Then
+            If objShift.Break2EndDateTime <= If(objShift.Break1 = True, objShift.Break1EndDateTime, objShift.ShiftBeginDateTime) Or objShift.Break2EndDateTime >= objShift.ShiftEndDateTime Then
                 CheckShift = "Break2 End Time should be in between Break1 End Time and Shift End Time."
                 Exit Function
             End If
