@@ -212,7 +212,7 @@ Namespace Manage
                     ' Looks for another active schedule with the same name, leaving out this one's
                     ' id. A database error is returned as the message, which also blocks the save.
                     cmd = New OleDbCommand("Select TimeZoneId From TimeZones where TimeZoneName=? and TimeZoneId <>" & objTimeZone.TimeZoneId & " and  RecordStatus = 1")
-                    cmd.Parameters.AddWithValue("@TimeZoneName", objTimeZone.TimeZoneName)
+                    cmd.Parameters.AddWithValue("@TimeZoneName", Trim(objTimeZone.TimeZoneName))
 
                     Dim dt As DataTable
                     dt = New DataTable
@@ -259,8 +259,7 @@ Namespace Manage
 
         ''' <summary>
         ''' Adds a "None" entry with Id 0, then the active schedules by name. Items are appended to
-        ''' the caller's list, which is not cleared first. Errors are swallowed and objError is not
-        ''' set.
+        ''' the caller's list, which is not cleared first. Errors are returned in objError.Message.
         ''' </summary>
         Public Shared Sub GetTimeZoneList(ByRef objarrTimeZone As ArrayList, ByRef objError As ErrorObj)
             Try
@@ -287,6 +286,9 @@ Namespace Manage
                     objRecord = Nothing
                 Next
             Catch ex As Exception
+                objError.Message = ex.Message
+            Finally
+                UnloadDB(False)
             End Try
         End Sub
 
@@ -312,6 +314,9 @@ Namespace Manage
                     objRecord = Nothing
                 Next
             Catch ex As Exception
+                objError.Message = ex.Message
+            Finally
+                UnloadDB(False)
             End Try
         End Sub
 
