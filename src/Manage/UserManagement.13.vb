@@ -244,9 +244,12 @@ Namespace Manage
                                               " dual;" & _
                                               " end;"
                             MyExecuteNonQuery(cmd)
-                            ' The upload columns are added in the same Try as the create. On a
-                            ' database where FTPRecordFormat already exists, this step is skipped
-                            ' as well.
+                        Catch exp As Exception
+
+                        End Try
+                        ' The upload columns have their own Try, so they are still added when
+                        ' FTPRecordFormat already exists or the trigger step fails.
+                        Try
                             cmd.CommandText = "ALTER TABLE FTPRecordFormat ADD ( EnableSettings NUMBER(10,0) ," & _
                                               " SettingsType varchar2(100) ," & _
                                               " HostName varchar2(2000) ," & _
@@ -272,10 +275,14 @@ Namespace Manage
                     Case "789"
                         Try
                             ' This copies the column layout of LogRecordFormat with no rows,
-                            ' because 1 = 2 never holds. The ALTER below then only runs if the
-                            ' copy succeeded.
+                            ' because 1 = 2 never holds. The ALTER below has its own Try, so it
+                            ' still runs when FTPRecordFormat already exists.
                             cmd.CommandText = "select * into FTPRecordFormat from  LogRecordFormat where 1 = 2"
                             MyExecuteNonQuery(cmd)
+                        Catch exp As Exception
+
+                        End Try
+                        Try
                             cmd.CommandText = "ALTER TABLE FTPRecordFormat ADD  EnableSettings int ," & _
                                               " SettingsType nvarchar(100) ," & _
                                               " HostName nvarchar(2000) ," & _
@@ -299,6 +306,10 @@ Namespace Manage
                         Try
                             cmd.CommandText = "select * into FTPRecordFormat from  LogRecordFormat where 1 = 2"
                             MyExecuteNonQuery(cmd)
+                        Catch exp As Exception
+
+                        End Try
+                        Try
                             ' Access Text columns hold at most 255 characters, so the 2000-length
                             ' fields used on the other databases are 255 here.
                             cmd.CommandText = "ALTER TABLE FTPRecordFormat ADD  EnableSettings Number ," & _
