@@ -45,15 +45,19 @@ Partial Public Class UserManagement
                     Try
                         Try
                             ' These statements use Oracle syntax (NUMBER, VARCHAR2, BLOB,
-                            ' parenthesised ADD). They share one Try, so if this first ALTER
-                            ' fails, for example because IsApproved already exists, the image and
-                            ' location columns are not added to DeviceLogs either.
+                            ' parenthesised ADD). The image and location columns have their own
+                            ' Try, so they are still added to DeviceLogs when this first ALTER
+                            ' fails, for example because IsApproved already exists.
                             versionCmd.CommandText = "ALTER TABLE DeviceLogs ADD ( IsApproved NUMBER(10,0) default -1) "
                             MyExecuteNonQuery(versionCmd)
                             ' Existing rows are set to -1 explicitly rather than relying on the
                             ' column default to back-fill them.
                             versionCmd = New OleDbCommand("Update DeviceLogs set IsApproved=-1 ")
                             MyExecuteNonQuery(versionCmd)
+                        Catch ex As Exception
+
+                        End Try
+                        Try
                             versionCmd = New OleDbCommand("ALTER TABLE DeviceLogs ADD ( EmployeeImage BLOB,FileName VARCHAR2(255),Longitude VARCHAR2(255),Latitude VARCHAR2(255))")
                             MyExecuteNonQuery(versionCmd)
                         Catch ex As Exception
@@ -100,6 +104,10 @@ Partial Public Class UserManagement
                             MyExecuteNonQuery(versionCmd)
                             versionCmd = New OleDbCommand("Update DeviceLogs set IsApproved=-1 ")
                             MyExecuteNonQuery(versionCmd)
+                        Catch ex As Exception
+
+                        End Try
+                        Try
                             versionCmd = New OleDbCommand("ALTER TABLE DeviceLogs ADD  EmployeeImage IMAGE,FileName nvarchar(255),Longitude nvarchar(255),Latitude nvarchar(255)")
                             MyExecuteNonQuery(versionCmd)
                         Catch ex As Exception
@@ -136,6 +144,10 @@ Partial Public Class UserManagement
                             MyExecuteNonQuery(versionCmd)
                             versionCmd = New OleDbCommand("Update DeviceLogs set IsApproved=-1 ")
                             MyExecuteNonQuery(versionCmd)
+                        Catch ex As Exception
+
+                        End Try
+                        Try
                             versionCmd = New OleDbCommand("ALTER TABLE DeviceLogs ADD EmployeeImage OLEOBJECT,FileName Text(255),Longitude Text(255),Latitude Text(255)")
                             MyExecuteNonQuery(versionCmd)
                         Catch ex As Exception
@@ -180,7 +192,7 @@ Partial Public Class UserManagement
                 If Isexists = False Then
                     ' LastPing is written as today's date in yyyy-MM-dd form. DeviceSName must
                     ' stay 'Mobile' to match the existence check above.
-                    Dim strQuery As String = "Insert into Devices(DeviceFName,DeviceSName,DeviceDirection,ConnectionType,CommKey,TransactionStamp,OpStamp,DeviceType,DownLoadType,Timezone,TimeOut,SerialNumber,IpAddress,DeviceLocation,LastPing) Values('Mobile','Mobile','altinout','Tcp/IP','0','0','0','Attendance','1','330','300','','','','" & Now.ToString("yyyy-MM-dd") & "')"
+                    Dim strQuery As String = "Insert into Devices(DeviceFName,DeviceSName,DeviceDirection,ConnectionType,CommKey,TransactionStamp,OpStamp,DeviceType,DownLoadType,Timezone,TimeOut,SerialNumber,IpAddress,DeviceLocation,LastPing) Values('Mobile','Mobile','altinout','Tcp/IP','0','0','0','Attendance','1','330','300','','','',#" & Now.ToString("yyyy-MM-dd") & "#)"
                     Dim objCmd1 As New OleDbCommand(strQuery)
                     MyExecuteNonQuery(objCmd1)
                 End If
@@ -338,10 +350,14 @@ Partial Public Class UserManagement
             Select Case DBTypeCode
                 Case "123"
                     Try
-                        ' If the table already exists, this CREATE throws and the trigger below is
-                        ' skipped, because both share one Try.
+                        ' If the table already exists, this CREATE throws; the trigger below has
+                        ' its own Try, so it is still created.
                         versionCmd.CommandText = "CREATE TABLE EmployeeShiftSchedule ( EmployeeShiftScheduleId   NUMBER(10,0) NOT NULL ENABLE, EmployeeId NUMBER(10,0), ShiftId NUMBER(10,0) ,ShiftDate DATE NOT NULL ENABLE,CONSTRAINT EmployeeShiftSchedule_PK PRIMARY KEY (EmployeeShiftScheduleId))"
                         MyExecuteNonQuery(versionCmd)
+                    Catch ex As Exception
+
+                    End Try
+                    Try
                         ' Fills the key only when an insert supplies none: with a highest existing
                         ' id of 41 the new row gets 42, and on an empty table NVL yields 0, so the
                         ' first row gets 1.
