@@ -268,6 +268,7 @@ Partial Public Class UserManagement
         End If
         DataTable1.Dispose()
         DataTable1 = Nothing
+        UnloadDB(False)
     End Sub
 
     Public Shared Sub UPdateVersion20to21()
@@ -512,6 +513,7 @@ Partial Public Class UserManagement
         End If
         DataTable1.Dispose()
         DataTable1 = Nothing
+        UnloadDB(False)
     End Sub
 End Class
 End Namespace
