@@ -144,6 +144,7 @@ Partial Public Class UserManagement
         End If
         myDataTable.Dispose()
         myDataTable = Nothing
+        UnloadDB(False)
 
     End Sub
 
@@ -175,10 +176,12 @@ Partial Public Class UserManagement
         End If
         myDataTable.Dispose()
         myDataTable = Nothing
+        UnloadDB(False)
     End Sub
 
     Public Shared Sub UPdateVersion43to44()
         setupDB()
+        Try
         Dim myDataTable As DataTable
         Dim myOleCommand As OleDbCommand
         Dim strCurrent As String = ""
@@ -204,6 +207,9 @@ Partial Public Class UserManagement
                     Try
                         myOleCommand.CommandText = "ALTER TABLE AttendanceLogs ADD  LeaveTypeId  int"
                         MyExecuteNonQuery(myOleCommand)
+                    Catch ex As Exception
+                    End Try
+                    Try
                         ' Only the SQL Server and Access branches create PunchTimeDetails.
                         myOleCommand.CommandText = "Create Table PunchTimeDetails(PunchTimeDetailsId Int identity(1,1), tktno Nvarchar(255), hhmm Float, tmmm Float, hh_mm Float, flag Nvarchar(255) , [date] DateTime, sno float , INOUT Nvarchar(255) , Constraint PunchTimeDetails_Pk Primary Key (PunchTimeDetailsId))"
                         MyExecuteNonQuery(myOleCommand)
@@ -213,6 +219,9 @@ Partial Public Class UserManagement
                     Try
                         myOleCommand.CommandText = "ALTER TABLE AttendanceLogs ADD Column LeaveTypeId NUMBER "
                         MyExecuteNonQuery(myOleCommand)
+                    Catch ex As Exception
+                    End Try
+                    Try
                         myOleCommand.CommandText = "Create Table PunchTimeDetails(PunchTimeDetailsId AUTOINCREMENT Not Null Primary key,  tktno Text(255), hhmm Number, tmmm Number, hh_mm Number, flag Text(255) , [date] DateTime, sno Number  , INOUT Text(255) )"
                         MyExecuteNonQuery(myOleCommand)
                     Catch ex As Exception
@@ -232,7 +241,9 @@ Partial Public Class UserManagement
             ' logs whose LeaveType is 'Sick Leave'. If two types share a name after stripping, the
             ' later one in the list wins.
             While recList.Count > i
-                myOleCommand.CommandText = "Update  AttendanceLogs set LeaveTypeId=" & DirectCast(recList.Item(i), RecordList).Id & "  where LeaveType='" & Trim(DirectCast(recList.Item(i), RecordList).Name.Replace("del_", "")).Replace("'", "''") & "'"
+                Dim strLeaveName As String = DirectCast(recList.Item(i), RecordList).Name
+                If strLeaveName.StartsWith("del_", StringComparison.Ordinal) Then strLeaveName = strLeaveName.Substring(4)
+                myOleCommand.CommandText = "Update  AttendanceLogs set LeaveTypeId=" & DirectCast(recList.Item(i), RecordList).Id & "  where LeaveType='" & Trim(strLeaveName).Replace("'", "''") & "'"
                 MyExecuteNonQuery(myOleCommand)
                 i = i + 1
             End While
@@ -242,6 +253,9 @@ Partial Public Class UserManagement
         End If
         myDataTable.Dispose()
         myDataTable = Nothing
+        Finally
+            UnloadDB(False)
+        End Try
 
     End Sub
 
