@@ -326,7 +326,7 @@ Partial Public Class UserManagement
                 Case "319"
 
                     cmd.CommandText = "CREATE TABLE PayrollFormulas" & _
-                            " ( EmployeeDepartmentId   AUTOINCREMENT Not Null Primary key," & _
+                            " ( PayrollFormulaId   AUTOINCREMENT Not Null Primary key," & _
                             " FormulaName Text(255), FormulaValue memo )"
                     MyExecuteNonQuery(cmd)
 
