@@ -18,9 +18,9 @@ Partial Public Class UserManagement
         End If
         Try
             setupDB()
-            objUser.RoleName = objUser.RoleName.Replace("'", "''")
+            Dim strRoleName As String = objUser.RoleName.Replace("'", "''")
 
-            Dim objCmd As New OleDbCommand("Insert into Users(LoginName,LoginPassword,Role,IsAdmin,AccessI,C1,IsWebAPI,TwoFactor) values('" & Replace(Trim(objUser.Login), "'", "''") & "','" & Replace(objUser.Password, "'", "''") & "','" & Trim(objUser.RoleName) & "','" & CInt(objUser.IsAdmin) & "','" & CInt(objUser.AccessInvisible) & "','" & Replace(objUser.C1Email, "'", "''") & "','" & CInt(objUser.ISWebAPI) & "','" & objUser.TwoFactor & "')")
+            Dim objCmd As New OleDbCommand("Insert into Users(LoginName,LoginPassword,Role,IsAdmin,AccessI,C1,IsWebAPI,TwoFactor) values('" & Replace(Trim(objUser.Login), "'", "''") & "','" & Replace(objUser.Password, "'", "''") & "','" & Trim(strRoleName) & "','" & CInt(objUser.IsAdmin) & "','" & CInt(objUser.AccessInvisible) & "','" & Replace(objUser.C1Email, "'", "''") & "','" & CInt(objUser.ISWebAPI) & "','" & objUser.TwoFactor & "')")
             MyExecuteNonQuery(objCmd)
             Dim objUserCmd As New OleDbCommand("Select max(UserId) as UserId From Users")
             Dim dt As New DataTable
@@ -60,9 +60,9 @@ Partial Public Class UserManagement
         Try
 
             setupDB()
-            objUser.RoleName = objUser.RoleName.Replace("'", "''")
+            Dim strRoleName As String = objUser.RoleName.Replace("'", "''")
 
-            Dim ObjCm As New OleDbCommand("Update Users set LoginName='" & Replace(Trim(objUser.Login), "'", "''") & "',LoginPassword='" & Replace(objUser.Password, "'", "''") & "',Role='" & Trim(objUser.RoleName) & "',IsAdmin='" & CInt(objUser.IsAdmin) & "',AccessI='" & CInt(objUser.AccessInvisible) & "',C1='" & Replace(objUser.C1Email, "'", "''") & "',IsWebAPI='" & objUser.ISWebAPI & "', TwoFactor='" & objUser.TwoFactor & "' where UserId=  " & objUser.UserId & "")
+            Dim ObjCm As New OleDbCommand("Update Users set LoginName='" & Replace(Trim(objUser.Login), "'", "''") & "',LoginPassword='" & Replace(objUser.Password, "'", "''") & "',Role='" & Trim(strRoleName) & "',IsAdmin='" & CInt(objUser.IsAdmin) & "',AccessI='" & CInt(objUser.AccessInvisible) & "',C1='" & Replace(objUser.C1Email, "'", "''") & "',IsWebAPI='" & objUser.ISWebAPI & "', TwoFactor='" & objUser.TwoFactor & "' where UserId=  " & objUser.UserId & "")
             MyExecuteNonQuery(ObjCm)
 
             Dim ObjCmd33 As New OleDbCommand("Delete From UserPermissions where UserId=  " & objUser.UserId & " and PermissionId In(" & objLoginUser.PermissionIdList & ")")
@@ -103,9 +103,9 @@ Partial Public Class UserManagement
         Try
 
             setupDB()
-            objUser.RoleName = objUser.RoleName.Replace("'", "''")
+            Dim strRoleName As String = objUser.RoleName.Replace("'", "''")
 
-            Dim ObjCm As New OleDbCommand("Update Users set LoginName='" & Replace(Trim(objUser.Login), "'", "''") & "',Role='" & Trim(objUser.RoleName) & "',IsAdmin='" & CInt(objUser.IsAdmin) & "',AccessI='" & CInt(objUser.AccessInvisible) & "',C1='" & Replace(objUser.C1Email, "'", "''") & "',IsWebAPI='" & objUser.ISWebAPI & "', TwoFactor='" & objUser.TwoFactor & "' where UserId=  " & objUser.UserId & "")
+            Dim ObjCm As New OleDbCommand("Update Users set LoginName='" & Replace(Trim(objUser.Login), "'", "''") & "',Role='" & Trim(strRoleName) & "',IsAdmin='" & CInt(objUser.IsAdmin) & "',AccessI='" & CInt(objUser.AccessInvisible) & "',C1='" & Replace(objUser.C1Email, "'", "''") & "',IsWebAPI='" & objUser.ISWebAPI & "', TwoFactor='" & objUser.TwoFactor & "' where UserId=  " & objUser.UserId & "")
             MyExecuteNonQuery(ObjCm)
 
             Dim ObjCmd33 As New OleDbCommand("Delete From UserPermissions where UserId=  " & objUser.UserId & " and PermissionId In(" & objLoginUser.PermissionIdList & ")")
@@ -179,7 +179,7 @@ Partial Public Class UserManagement
             ObjCmd.Connection = objOLEConnection
             ObjCmd.CommandType = CommandType.Text
             If AccessI = False Then
-                ObjCmd.CommandText = "SELECT Users.UserId, LoginName, LoginPassword, Role, IsAdmin, AccessI, RecordStatus, UserCompanies.CompanyId, UserPermissions.PermissionId FROM (Users left outer JOIN UserCompanies ON Users.UserId = UserCompanies.UserId) left outer JOIN UserPermissions ON Users.UserId = UserPermissions.UserId where RecordStatus=1 order by LoginName"
+                ObjCmd.CommandText = "SELECT Users.UserId, LoginName, LoginPassword, Role, IsAdmin, AccessI, RecordStatus, UserCompanies.CompanyId, UserPermissions.PermissionId FROM (Users left outer JOIN UserCompanies ON Users.UserId = UserCompanies.UserId) left outer JOIN UserPermissions ON Users.UserId = UserPermissions.UserId where RecordStatus=1 and AccessI=0 order by LoginName"
             Else
                 ObjCmd.CommandText = "SELECT Users.UserId, LoginName, LoginPassword, Role, IsAdmin, AccessI, RecordStatus, UserCompanies.CompanyId, UserPermissions.PermissionId FROM (Users left outer JOIN UserCompanies ON Users.UserId = UserCompanies.UserId) left outer JOIN UserPermissions ON Users.UserId = UserPermissions.UserId where RecordStatus=1 order by LoginName"
             End If
@@ -202,7 +202,7 @@ Partial Public Class UserManagement
             ObjCmd.Connection = objOLEConnection
             ObjCmd.CommandType = CommandType.Text
             If AccessI = False Then
-                ObjCmd.CommandText = "SELECT Users.UserId, LoginName, LoginPassword, Role, IsAdmin, AccessI, RecordStatus, UserCompanies.CompanyId,Users.IsWebAPI,Users.TwoFactor FROM (Users left outer JOIN UserCompanies ON Users.UserId = UserCompanies.UserId) where RecordStatus=1 order by LoginName"
+                ObjCmd.CommandText = "SELECT Users.UserId, LoginName, LoginPassword, Role, IsAdmin, AccessI, RecordStatus, UserCompanies.CompanyId,Users.IsWebAPI,Users.TwoFactor FROM (Users left outer JOIN UserCompanies ON Users.UserId = UserCompanies.UserId) where RecordStatus=1 and AccessI=0 order by LoginName"
             Else
                 ObjCmd.CommandText = "SELECT Users.UserId, LoginName, LoginPassword, Role, IsAdmin, AccessI, RecordStatus, UserCompanies.CompanyId,Users.IsWebAPI,Users.TwoFactor FROM (Users left outer JOIN UserCompanies ON Users.UserId = UserCompanies.UserId) where RecordStatus=1 order by LoginName"
             End If
