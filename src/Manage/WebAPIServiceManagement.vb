@@ -99,10 +99,10 @@ Namespace Manage
             Catch ex As Exception
                 objError.Message = ex.Message
             Finally
-                If objOleDbConnection.State <> ConnectionState.Closed Then
+                If objOleDbConnection IsNot Nothing AndAlso objOleDbConnection.State <> ConnectionState.Closed Then
                     objOleDbConnection.Close()
                 End If
-                objOleDbConnection.Dispose()
+                If objOleDbConnection IsNot Nothing Then objOleDbConnection.Dispose()
             End Try
         End Sub
 
@@ -133,10 +133,10 @@ Namespace Manage
             Catch ex As Exception
                 objError.Message = ex.Message
             Finally
-                If objOleDbConnection.State <> ConnectionState.Closed Then
+                If objOleDbConnection IsNot Nothing AndAlso objOleDbConnection.State <> ConnectionState.Closed Then
                     objOleDbConnection.Close()
                 End If
-                objOleDbConnection.Dispose()
+                If objOleDbConnection IsNot Nothing Then objOleDbConnection.Dispose()
             End Try
         End Sub
 
@@ -226,12 +226,13 @@ Namespace Manage
                 Loop
 
             Catch ex As Exception
+                objError.Message = ex.Message
             Finally
                 objOLEDBCommand.Dispose()
-                If objOleDbConnection.State <> ConnectionState.Closed Then
+                If objOleDbConnection IsNot Nothing AndAlso objOleDbConnection.State <> ConnectionState.Closed Then
                     objOleDbConnection.Close()
                 End If
-                objOleDbConnection.Dispose()
+                If objOleDbConnection IsNot Nothing Then objOleDbConnection.Dispose()
             End Try
         End Sub
 
