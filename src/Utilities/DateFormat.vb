@@ -84,7 +84,7 @@ Public Class DateFormat
 
         ' Format gives the current culture's abbreviation, which matches an item only when it is
         ' one of these English names.
-        drpMonth.SelectedText = Format(Now, "MMM")
+        drpMonth.SelectedItem = Format(Now, "MMM")
 
     End Sub
 
