@@ -108,7 +108,7 @@ Public Class ExportImport
             ElseIf (myDataTable.Columns(ColIndex).ColumnName.ToString().ToLower() = "DOJ".ToLower()) Then
                 myField = myDataTable.Rows(rowIndex).ItemArray.GetValue(ColIndex).ToString()
                 ' DBNull turns into an empty string, and CDate of that throws
-                ' InvalidCastException. A null DOJ, DOC or DOR therefore aborts the whole record
+                ' InvalidCastException. A null DOJ or DOC therefore aborts the whole record
                 ' instead of writing an empty field. Parsing and formatting both follow the
                 ' current culture, and a "/" in DateFormat prints that culture's date separator.
                 myField = CDate(myField).ToString(DateFormat)
@@ -132,7 +132,7 @@ Public Class ExportImport
                 myFinalFormat = myFinalFormat + myField + ","
             ElseIf (myDataTable.Columns(ColIndex).ColumnName.ToString().ToLower() = "DOR".ToLower()) Then
                 myField = myDataTable.Rows(rowIndex).ItemArray.GetValue(ColIndex).ToString()
-                myField = CDate(myField).ToString(DateFormat)
+                If myField <> "" Then myField = CDate(myField).ToString(DateFormat)
                 myFinalFormat = myFinalFormat + myField + ","
             ElseIf (myDataTable.Columns(ColIndex).ColumnName.ToString().ToLower() = "DeviceExpiryRule".ToLower()) Then
                 myField = myDataTable.Rows(rowIndex).ItemArray.GetValue(ColIndex).ToString()
@@ -296,7 +296,7 @@ Public Class ExportImport
                 myFinalFormat = myFinalFormat + myField + ","
             ElseIf (myDataTable.Columns(ColIndex).ColumnName.ToString().ToLower() = "DOR".ToLower()) Then
                 myField = myDataTable.Rows(rowIndex).ItemArray.GetValue(ColIndex).ToString()
-                myField = CDate(myField).ToString(DateFormat)
+                If myField <> "" Then myField = CDate(myField).ToString(DateFormat)
                 myFinalFormat = myFinalFormat + myField + ","
             ElseIf (myDataTable.Columns(ColIndex).ColumnName.ToString().ToLower() = "DeviceExpiryRule".ToLower()) Then
                 myField = myDataTable.Rows(rowIndex).ItemArray.GetValue(ColIndex).ToString()
