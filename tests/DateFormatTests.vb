@@ -17,5 +17,6 @@ Public Class DateFormatTests
         objFormat.LoadMonths(objCombo)
         Assert.Equal(12, objCombo.Items.Count)
         Assert.Equal("Dec", objCombo.Items(11))
+        Assert.Equal(Now.Month - 1, objCombo.SelectedIndex)
     End Sub
 End Class

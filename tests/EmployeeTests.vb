@@ -174,5 +174,10 @@ Public Class EmployeeTests
         Next
         Assert.Equal({"E1,Anna,2020-01-15,Finger or Face or Card or Password", "E2,Ben,2020-01-15,Finger or Face or Card or Password"}, File.ReadAllLines(strFile))
         Assert.Equal("E1,Anna,2020-01-15", ExportImport.FormatEmployeeRecordDeskTop(dt, 0, "yyyy-MM-dd").TrimEnd(","c))
+        ' An employee still working has no resignation date: it is exported empty.
+        Execute("update Employees set DOR=Null")
+        dt = Query("select EmployeeCode, DOR, EmployeeName from Employees order by EmployeeCode")
+        Assert.Equal("E1,,Anna", ExportImport.FormatEmployeeRecord(dt, 0, "yyyy-MM-dd").TrimEnd(","c))
+        Assert.Equal("E1,,Anna", ExportImport.FormatEmployeeRecordDeskTop(dt, 0, "yyyy-MM-dd").TrimEnd(","c))
     End Sub
 End Class

@@ -206,7 +206,7 @@ Public Class PayrollTests
     Public Sub AddsListsUpdatesAndDeletesReimbursements()
         Dim EmployeeId As Integer = NewEmployeeDatabase()
         Dim objError As New ErrorObj
-        Dim objTravel As New Reimbursement With {.EmployeeId = EmployeeId, .ReimbursementDate = "2024-03-05", .ReimbursementReason = "Travel", .ReimbursementAmount = "120", .Remarks = ""}
+        Dim objTravel As New Reimbursement With {.EmployeeId = EmployeeId, .ReimbursementDate = "2024-03-05", .ReimbursementReason = "Travel", .ReimbursementAmount = "120", .Remarks = "Driver's fuel"}
         ReimbursementManagement.AddReimbursement(objTravel, objError)
         ReimbursementManagement.AddReimbursement(New Reimbursement With {.EmployeeId = EmployeeId, .ReimbursementDate = "2024-03-06", .ReimbursementReason = "Meals", .ReimbursementAmount = "30", .Remarks = ""}, objError)
         Assert.Equal("", objError.Message)
@@ -225,6 +225,7 @@ Public Class PayrollTests
         Assert.Equal("", objError.Message)
         Assert.Equal("E1:Anna", objRead.Employee)
         Assert.Equal("140", objRead.ReimbursementAmount)
+        Assert.Equal("Driver's fuel", objRead.Remarks)
         Assert.True(objRead.IsApproved)
 
         ReimbursementManagement.DeleteReimbursement(objTravel.ReimbursementId, objError)

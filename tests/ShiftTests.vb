@@ -48,6 +48,10 @@ Public Class ShiftTests
         ShiftGroupManagement.GetShiftGroupDetailsById(objGroupRead, objError)
         Assert.Equal("Rotating", objGroupRead.ShiftGroupFName)
         Assert.Equal(New Object() {objDay.ShiftId, objNight.ShiftId}, objGroupRead.ShiftList.ToArray())
+        ' The list as read back holds plain ids; saving it again keeps both shifts.
+        ShiftGroupManagement.UpdateShiftGroup(objGroupRead, objError)
+        Assert.Equal("", objError.Message)
+        Assert.Equal(2, Query("select * from ShiftGroupShifts").Rows.Count)
         Dim lstGroups As New ArrayList
         ShiftGroupManagement.GetShiftGroupNamesList(lstGroups, objError)
         Assert.Equal("ROT", CType(lstGroups(0), RecordList).Name)
@@ -68,6 +72,12 @@ Public Class ShiftTests
                                            .Break1 = True, .Break1BeginTime = "09:00", .Break1EndTime = "09:30"}
         ShiftManagement.AddShift(objBadBreak, objError)
         Assert.Equal("Break1 Begin Time should be in between Shift time.", objError.Message)
+        ' The same clock time written two ways is no shift; a second break outside the shift is refused.
+        Assert.Equal("Shift End Time should be greater than shift begin time.", ShiftManagement.ValidateShift(
+                     New Shift With {.ShiftFullName = "Even", .ShiftShortName = "EV", .ShiftBeginTime = "8:00", .ShiftEndTime = "08:00"}))
+        ShiftManagement.AddShift(New Shift With {.ShiftFullName = "Early", .ShiftShortName = "ES", .ShiftBeginTime = "08:00", .ShiftEndTime = "17:00",
+                                                .Break2 = True, .Break2BeginTime = "06:00", .Break2EndTime = "07:00"}, objError)
+        Assert.Equal("Break2 Begin Time  should be in between Break1 End Time and Shift End Time.", objError.Message)
         Assert.Equal("Please Select atleast one Shift.", ShiftGroupManagement.ValidateShiftGroup(
                      New ShiftGroup With {.ShiftGroupFName = "Empty", .ShiftGroupSName = "EMP", .ShiftList = New ArrayList}))
     End Sub

@@ -57,6 +57,17 @@ Public Class UserTests
         UserManagement.GetUsersListForWeb1(dvUsers, False, objError)
         Assert.Equal(CompanyId, CInt(dvUsers(0)("CompanyId")))
         Assert.Equal(1, dvUsers.Count)
+        ' A hidden user shows in the web lists only to a caller who may see hidden users.
+        Dim objHidden As User = NewUser("auditor", "hidden", CompanyId, 5)
+        objHidden.AccessInvisible = True
+        UserManagement.AddUser(objHidden, objError)
+        UserManagement.GetUsersListForWeb(dvUsers, False, objError)
+        Assert.Equal(2, dvUsers.Count)
+        UserManagement.GetUsersListForWeb1(dvUsers, False, objError)
+        Assert.Equal(1, dvUsers.Count)
+        UserManagement.GetUsersListForWeb1(dvUsers, True, objError)
+        Assert.Equal(2, dvUsers.Count)
+        UserManagement.DeleteUser(objHidden.UserId, objError)
         Dim dvPermissions As DataView = Nothing
         UserManagement.GetUsersPermissionsForWeb(dvPermissions, objError, CStr(objUser.UserId))
         Assert.Equal(New Integer() {5, 9}, dvPermissions.Cast(Of DataRowView)().Select(Function(r) CInt(r("PermissionId"))).ToArray())
