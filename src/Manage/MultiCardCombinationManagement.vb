@@ -417,7 +417,7 @@ End Class
                 cmd = New OleDbCommand("Select MultiCardCombinationId From MultiCardCombinations where MultiCardCombinationName=? and MultiCardCombinationId <>" & objMultiCardCombination.MultiCardCombinationId & " and  RecordStatus = 1")
                 ' OleDbCommand binds parameters by position, not by name; this value fills the
                 ' single ? in the query text.
-                cmd.Parameters.AddWithValue("@MultiCardCombinationName", CStr(Trim(objMultiCardCombination.MultiCardCombinationName)))
+                cmd.Parameters.AddWithValue("@MultiCardCombinationName", Trim(objMultiCardCombination.MultiCardCombinationName))
                 myTable = New DataTable
                 MyTableFill(cmd, myTable)
                 ' Returning inside Try still runs the Finally block, so the connection is released
