@@ -493,13 +493,9 @@ Inherits DatabaseConnection
             cmd.CommandText = "Update Employees set BloodGroup = '' ,WorkPlace='' , ExtensionNo='' "
             MyExecuteNonQuery(cmd)
 
-            ' Existing devices get LastPing 1900-01-01 instead of null, passed as a date literal
-            ' on Oracle and as a text literal elsewhere.
-            If DBTypeCode = "123" Then
-                cmd.CommandText = "Update Devices set LastPing = TO_DATE('1900-01-01','YYYY-MM-DD')"
-            Else
-                cmd.CommandText = "Update Devices set LastPing = '1900-01-01'"
-            End If
+            ' Existing devices get LastPing 1900-01-01 instead of null, passed as a #date# literal
+            ' that RefineQueryForWeb turns into each engine's form.
+            cmd.CommandText = "Update Devices set LastPing = #1900-01-01#"
             MyExecuteNonQuery(cmd)
 
             ' PermissionId is generated in no branch (no identity, AUTOINCREMENT or trigger), so
