@@ -109,11 +109,11 @@ Partial Public Class DeviceManagement
                 ' A null in SqlStatus, MSAccessStatus or OracleStatus becomes False, so the
                 ' outputs after these flags are still read.
                 SqlStatus = CType(IIf(IsDBNull(mytable.Rows(0).Item("SqlStatus")), "False", mytable.Rows(0).Item("SqlStatus")), Boolean)
-                objGetFormatSettings.SqlStatus = CType(IIf(IsDBNull(mytable.Rows(0).Item("SqlStatus")), "False", mytable.Rows(0).Item("SqlStatus")), Boolean)
+                objGetFormatSettings.SqlStatus = SqlStatus
                 MSAccessStatus = CType(IIf(IsDBNull(mytable.Rows(0).Item("MSAccessStatus")), "False", mytable.Rows(0).Item("MSAccessStatus")), Boolean)
-                objGetFormatSettings.MSAccessStatus = CType(IIf(IsDBNull(mytable.Rows(0).Item("MSAccessStatus")), "False", mytable.Rows(0).Item("MSAccessStatus")), Boolean)
+                objGetFormatSettings.MSAccessStatus = MSAccessStatus
                 OracleStatus = CType(IIf(IsDBNull(mytable.Rows(0).Item("OracleStatus")), "False", mytable.Rows(0).Item("OracleStatus")), Boolean)
-                objGetFormatSettings.OracleStatus = CType(IIf(IsDBNull(mytable.Rows(0).Item("OracleStatus")), "False", mytable.Rows(0).Item("OracleStatus")), Boolean)
+                objGetFormatSettings.OracleStatus = OracleStatus
                 ' The EnableSettings column feeds EnableFTP. It stays a string, with "0" as the
                 ' fallback, and is not converted to Boolean.
                 EnableFTP = CType(IIf(IsDBNull(mytable.Rows(0).Item("EnableSettings")), "0", mytable.Rows(0).Item("EnableSettings")), String)
