@@ -237,15 +237,10 @@ Partial Public Class ServiceManagement
 
 
                         If objDeviceCommand.Title.Contains("Add User Pic") Then
-                            Dim len2 As Integer = If(objDeviceCommand.DeviceFaceBio, "").Length
-                            Dim length1 As Integer = len2 \ 2
-                            Dim DeviceCommand2 = If(objDeviceCommand.DeviceFaceBio, "").Substring(0, length1)
-                            Dim DeviceCommandface1 = If(objDeviceCommand.DeviceFaceBio, "").Substring(length1)
-
-                            ' Both halves computed above are replaced, so this row stores
-                            ' DeviceCommand unchanged and an empty DeviceCommandFace.
-                            DeviceCommand2 = objDeviceCommand.DeviceCommand
-                            DeviceCommandface1 = ""
+                            ' This row stores DeviceCommand unchanged and an empty
+                            ' DeviceCommandFace; the face bio data is not split here.
+                            Dim DeviceCommand2 = objDeviceCommand.DeviceCommand
+                            Dim DeviceCommandface1 = ""
 
                             Dim strInsert1 As String
                             strInsert1 = "insert into DeviceCommands(Title, DeviceCommand,DeviceCommandFace, SerialNumber, Status, Type, CreationDate, ExecutionDate) values (?,?,?,?,?,?,?,?)"
