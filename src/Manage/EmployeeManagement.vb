@@ -234,7 +234,7 @@ Namespace Manage
                         If DBTypeCode <> "319" Then
                             Dim cmd As New OleDbCommand
                             cmd.CommandText = "update Employees set EmployeePhoto=? where EmployeeId=?"
-                            cmd.Parameters.Add("@EmployeePhoto", OleDbType.VarBinary).Value = DBNull.Value
+                            cmd.Parameters.Add("@EmployeePhoto", OleDbType.LongVarBinary).Value = DBNull.Value
                             cmd.Parameters.AddWithValue("@EmployeeId", objEmployee.EmployeeId)
                             Call MyExecuteNonQuery(cmd)
                         Else

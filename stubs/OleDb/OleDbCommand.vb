@@ -158,7 +158,6 @@ Namespace Global.System.Data.OleDb
         VarChar = 200
         LongVarChar = 201
         LongVarWChar = 203
-        VarBinary = 204
         LongVarBinary = 205
     End Enum
 
