@@ -123,6 +123,8 @@ Public Class DeviceTests
         DeviceManagement.AddDeviceLogsForWeb(NewPunch(intInDevice, "102", "2023-04-01 08:00:00"), objError)
         Assert.Equal("", objError.Message)
         Assert.Equal("in", Query("select Direction from DeviceLogs_4_2023 where UserId='102'").Rows(0)(0))
+        ' The day's earlier punches stand in the month table only: one before 10:00 makes the next "in".
+        Assert.Equal("in", DeviceManagement.GetLastDirection(#3/15/2023 10:00:00 AM#, "101", objError))
 
         Dim objPhoto As DeviceLogs = NewPunch(intInDevice, "101", "2023-03-15 09:05:00")
         objPhoto.FileName = "101.jpg"
@@ -156,6 +158,14 @@ Public Class DeviceTests
         DeviceManagement.getEmployeeIdbyDeviceCodeForWeb("101", 1, intEmployeeId, objError, intPrivilege, CStr(intDeviceId), "1", strName, intCompanyId)
         Assert.Equal(1, intEmployeeId)
         Assert.Equal(3, intPrivilege)
+        intEmployeeId = 0
+        DeviceManagement.GetEmployeeIdByEmployeeDeviceCode("101", intEmployeeId)
+        Assert.Equal(1, intEmployeeId)
+        ' A device code that is another active employee's code gives that employee.
+        ServiceManagement.getEmployeeIdbyDeviceCodeForWeb("", "E101", 1, intEmployeeId, objError, intPrivilege, "", CStr(intDeviceId), "0")
+        Assert.Equal(1, intEmployeeId)
+        DeviceManagement.getEmployeeIdbyDeviceCodeForWeb("E101", 1, intEmployeeId, objError, intPrivilege, CStr(intDeviceId), "0")
+        Assert.Equal(1, intEmployeeId)
         ' An unknown code becomes a default employee with the device's privilege, found again later.
         intPrivilege = 14
         ServiceManagement.getEmployeeIdbyDeviceCodeForWeb("", "202", 1, intEmployeeId, objError, intPrivilege, "", CStr(intDeviceId), "0")

@@ -26,9 +26,11 @@ Partial Public Class DeviceManagement
             MyTableFill(mycmd, mytable)
             If mytable.Rows.Count > 0 Then
                 upcount = CInt(mytable.Rows(0)("DeviceLogId"))
-            Else
-                ' Any error from the monthly table, including a missing table, is swallowed here.
-                ' upcount then stays 0 and the result is "out".
+            End If
+            If upcount = 0 Then
+                ' No punch in the main table: the day's punches may stand in the monthly table.
+                ' Any error from it, including a missing table, is swallowed here. upcount then
+                ' stays 0 and the result is "out".
                 Try
                     ' The monthly table name has no zero padding: month 3 yields DeviceLogs_3_
                     ' followed by the four-digit year.

@@ -294,7 +294,7 @@ Namespace Manage
 
                     ' The default record uses the device code as its employee code, so both
                     ' columns are checked. If a row matches only by employee code, nothing is
-                    ' inserted and EmployeeId comes from objDevices, which this method never sets.
+                    ' inserted and EmployeeId is that row's id.
                     Dim CmdS As OleDb.OleDbCommand = New OleDbCommand("Select EmployeeId From Employees Where ( EmployeeCode=  '" & Replace(Trim(objDevices.EmployeeCode), "'", "''") & "' or " & _
                                                                       "EmployeeCodeInDevice='" & Replace(Trim(objDevices.DeviceCode), "'", "''") & "' ) and EmployeeId <> " & objDevices.EmployeeId & " and RecordStatus=1 ", ConnPro)
                     Dim DrS As OleDb.OleDbDataReader = CmdS.ExecuteReader
@@ -314,13 +314,13 @@ Namespace Manage
                             cmd.Dispose()
 
                             Dim sSelectID As String
-                            ' The new id is taken as the highest id in the table. This holds only
-                            ' if no other insert lands between the two statements.
-                            sSelectID = "Select max(EmployeeId) From Employees"
+                            ' The new id is read back by the device code just stored.
+                            sSelectID = "Select max(EmployeeId) From Employees where EmployeeCodeInDevice=? and RecordStatus=1"
                             Dim cmdIDSelect As OleDb.OleDbCommand = New OleDbCommand
                             Dim drIDSelect As OleDb.OleDbDataReader
                             cmdIDSelect.Connection = ConnPro
                             cmdIDSelect.CommandText = RefineQueryForWeb(sSelectID, ConnPro)
+                            cmdIDSelect.Parameters.AddWithValue("@EmployeeCodeInDevice", Trim(objDevices.DeviceCode))
                             drIDSelect = cmdIDSelect.ExecuteReader
                             If drIDSelect.Read Then
                                 objDevices.EmployeeId = drIDSelect.Item(0)
@@ -336,9 +336,13 @@ Namespace Manage
                             DrSCheck = CmdSCheck.ExecuteReader
                             If DrSCheck.Read Then
                                 objDevices.EmployeeId = DrSCheck.Item(0)
+                            Else
+                                objError.Message = ex.Message
                             End If
                             DrSCheck.Close()
                         End Try
+                    Else
+                        objDevices.EmployeeId = DrS.Item(0)
                     End If
 
                     EmployeeId = objDevices.EmployeeId

@@ -410,12 +410,11 @@ Namespace Manage
         End Sub
 
         ''' <summary>
-        ''' No Try, setupDB or UnloadDB here, so database errors reach the caller. The row must
-        ''' match both the incoming EmployeeId and the device code, and EmployeeId is unchanged when
-        ''' nothing matches.
+        ''' No Try, setupDB or UnloadDB here, so database errors reach the caller. The row is found
+        ''' by the device code alone, and EmployeeId is unchanged when nothing matches.
         ''' </summary>
         Public Shared Sub GetEmployeeIdByEmployeeDeviceCode(ByVal EmployeeDeviceCode As String, ByRef EmployeeId As Integer)
-            Dim cmd As New OleDbCommand("Select EmployeeId  From Employees where EmployeeId= " & EmployeeId & " and EmployeeCodeInDevice='" & Replace(EmployeeDeviceCode, "'", "''") & "'")
+            Dim cmd As New OleDbCommand("Select EmployeeId  From Employees where EmployeeCodeInDevice='" & Replace(EmployeeDeviceCode, "'", "''") & "'")
             Dim dt As New DataTable
             MyTableFill(cmd, dt)
             If dt.Rows.Count > 0 Then

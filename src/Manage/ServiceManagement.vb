@@ -10,8 +10,7 @@ Namespace Manage
         ''' <summary>
         ''' Stores a base64 photo for one employee and then pushes the employee and photo to the
         ''' devices in objDataview. An empty BioUserPicContent does nothing beyond opening and
-        ''' closing the connection. Only failures outside the inner blocks reach objErrorObj. Push
-        ''' and database failures inside them are swallowed.
+        ''' closing the connection. A failure to store or push the photo is reported in objErrorObj.
         ''' </summary>
         Public Shared Sub SaveEmployeeBioPic(ByVal sSource As String, ByVal EmployeeId As Integer, ByVal BioUserPicContent As String, ByRef objErrorObj As eTimeTrackLiteLibrary.Data.Common.ErrorObj, ByVal sPreviousPage As String, ByVal objDataview As DataView _
                                              , ByVal EmployeeCode As String)
@@ -27,8 +26,8 @@ Namespace Manage
                     If DBTypeCode = "123" Then
                         Try
                             Dim bytBioUserPicStream As Byte() = Nothing
-                            ' A string that is not valid base64 throws here; the catch below only
-                            ' writes it to the console, so neither the row nor the devices change.
+                            ' A string that is not valid base64 throws here; the catch below reports
+                            ' it, and neither the row nor the devices change.
                             bytBioUserPicStream = Convert.FromBase64String(BioUserPicContent)
 
 
@@ -57,14 +56,17 @@ Namespace Manage
                                 Catch ex As Exception
                                     Dim sErrorText As String = ex.ToString
                                     Console.WriteLine("ErrorEx:= " & ex.ToString)
+                                    objErrorObj.Message = ex.Message
                                 End Try
                             Catch ex As Exception
                                 Dim sErrorText As String = ex.ToString
                                 Console.WriteLine("ErrorEx:= " & ex.ToString)
+                                objErrorObj.Message = ex.Message
                             End Try
                         Catch ex As Exception
                             Dim sErrorText As String = ex.ToString
                             Console.WriteLine("ErrorEx:= " & ex.ToString)
+                            objErrorObj.Message = ex.Message
                         End Try
 
                     Else
@@ -96,15 +98,17 @@ Namespace Manage
                                         ExecuteDeviceCommands_AddUserPic(EmployeeCode, BioUserPicContent, objDataview, sSource, sPreviousPage)
                                     End If
                                 Catch ex As Exception
+                                    objErrorObj.Message = ex.Message
                                 End Try
                             Catch ex As Exception
-
+                                objErrorObj.Message = ex.Message
                             End Try
 
                             objCmd.Dispose()
                         Catch ex As Exception
                             Dim sErrorText As String
                             sErrorText = ex.ToString
+                            objErrorObj.Message = ex.Message
                         End Try
                     End If
                 End If
@@ -213,8 +217,8 @@ Namespace Manage
                     EmpObj.DeviceExpiryEndDate = "2025-01-01"
 
                     ' Matches on either column, so an active employee whose EmployeeCode equals
-                    ' the device code also blocks the insert. In that case EmployeeId takes
-                    ' EmpObj.EmployeeId unchanged.
+                    ' the device code also blocks the insert. In that case EmployeeId is that
+                    ' employee's id.
                     Dim strSQLreader As String = "Select EmployeeId From Employees Where ( EmployeeCode=  ? or EmployeeCodeInDevice=? ) and EmployeeId <> " & EmpObj.EmployeeId & " and RecordStatus=1 "
                     Dim cmdCheckDuplicate As New OleDb.OleDbCommand(strSQLreader, SqlConn)
                     cmdCheckDuplicate.Parameters.AddWithValue("@EmployeeCode", Trim(EmpObj.EmployeeCode))
@@ -259,12 +263,12 @@ Namespace Manage
                             objCmd.ExecuteNonQuery()
                             objCmd.Dispose()
 
-                            ' The new id is read as the highest EmployeeId in the table. It names
-                            ' the inserted row only if no other insert lands in between.
-                            sSQLString = "Select max(EmployeeId)  From Employees"
+                            ' The new id is read back by the device code just stored.
+                            sSQLString = "Select max(EmployeeId)  From Employees where EmployeeCodeInDevice=? and RecordStatus=1"
                             Dim cmd As New OleDb.OleDbCommand
                             cmd.Connection = SqlConn
                             cmd.CommandText = RefineQueryForWeb(sSQLString, SqlConn)
+                            cmd.Parameters.AddWithValue("@EmployeeCodeInDevice", Trim(EmpObj.DeviceCode))
                             Dim dR As OleDb.OleDbDataReader
 
                             dR = cmd.ExecuteReader
@@ -275,8 +279,8 @@ Namespace Manage
                         Catch ex As Exception
                             'added on 23/5/9 to handle employeecodeindevice unique constrait error
                             Dim strSQLreader1 As String = "Select EmployeeId From Employees Where ( EmployeeCode=  ? or EmployeeCodeInDevice=? ) and EmployeeId <> " & EmpObj.EmployeeId & " and RecordStatus=1 "
-                            ' If the duplicate check still finds nothing, EmpObj.EmployeeId is
-                            ' left as it was and is returned as is.
+                            ' If the duplicate check still finds nothing, the insert's error is
+                            ' reported and EmpObj.EmployeeId is returned as it was.
                             Dim cmdCheckDuplicate1 As New OleDb.OleDbCommand(strSQLreader1, SqlConn)
                             cmdCheckDuplicate1.Parameters.AddWithValue("@EmployeeCode", Trim(EmpObj.EmployeeCode))
                             cmdCheckDuplicate1.Parameters.AddWithValue("@EmployeeCodeInDevice", Trim(EmpObj.DeviceCode))
@@ -284,8 +288,12 @@ Namespace Manage
                             Dim reader1 As OleDb.OleDbDataReader = cmdCheckDuplicate1.ExecuteReader
                             If reader1.Read Then
                                 EmpObj.EmployeeId = reader1(0)
+                            Else
+                                objError.Message = ex.Message
                             End If
                         End Try
+                    Else
+                        EmpObj.EmployeeId = reader(0)
                     End If
                     EmployeeId = EmpObj.EmployeeId
                 End If
