@@ -49,6 +49,10 @@ Public Class ExtraHourShiftManagement
         If (objError.Message <> "") Then
             Exit Sub
         End If
+        objError.Message = ValidateExtraHourShift(objExtraHourShift)
+        If objError.Message <> "" Then
+            Exit Sub
+        End If
 
         Try
             setupDB()
@@ -175,7 +179,7 @@ Public Class ExtraHourShiftManagement
             setupDB()
             Dim dt As DataTable
             Dim cmd As OleDb.OleDbCommand
-            cmd = New OleDb.OleDbCommand("Select ExtraHourShiftId From ExtraHourShift Where MultiShiftdate  =#" & CDate(objExtraHourShift.MultiShiftdate).ToString("MM/dd/yyyy") & "# and EmployeeId=" & CInt(objExtraHourShift.EmployeeId) & " and ExtraHourShiftId<>" & objExtraHourShift.ExtraHourshiftId & "")
+            cmd = New OleDb.OleDbCommand("Select ExtraHourShiftId From ExtraHourShift Where MultiShiftdate  =#" & CDate(objExtraHourShift.MultiShiftdate).ToString("yyyy-MM-dd") & "# and EmployeeId=" & CInt(objExtraHourShift.EmployeeId) & " and ExtraHourShiftId<>" & objExtraHourShift.ExtraHourshiftId & "")
             dt = New DataTable
             MyTableFill(cmd, dt)
             If dt.Rows.Count > 0 Then
