@@ -140,10 +140,14 @@ Public Class PayrollTests
         PayslipManagement.GetPayslipDeductableDetailsById(objDeductionRead, objError)
         Assert.Equal("Canteen", objDeductionRead.DeductionType)
 
+        objPayslip.PFEmployerContribution = "1400"
+        PayslipManagement.UpdatePayslip(objPayslip, objError)
+        Assert.Equal("", objError.Message)
         Dim objRead As New PaySlip With {.PaySlipRecordId = objPayslip.PaySlipRecordId}
         PayslipManagement.GetPayslipDetailsById(objRead, objError)
         Assert.Equal("", objError.Message)
         Assert.Equal("E1:Anna", objRead.Employee)
+        Assert.Equal("1400", objRead.PFEmployerContribution)
         Assert.Equal("10000", objRead.Basic)
         Assert.False(objRead.IsFreezed)
         PayslipManagement.UpdatePayslipStatus(True, CStr(objPayslip.PaySlipRecordId), objError)

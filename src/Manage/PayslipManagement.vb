@@ -42,7 +42,7 @@ Namespace Manage
                 setupDB()
 
                 cmd = New OleDbCommand("Update PayslipRecords Set EmployeeId=" & objPayslip.EmployeeId & ",IsFreezed=" & CInt(objPayslip.IsFreezed) & ",PaySlipDate='" & Replace(objPayslip.PaySlipDate, "'", "''") & "', Basic=" & CDbl(objPayslip.Basic) & ", HRA=" & CDbl(objPayslip.HRA) & ", DA=" & CDbl(objPayslip.DA) & ", Conveyance=" & CDbl(objPayslip.Conveyance) & ", TDS=" & _
-                                         CDbl(objPayslip.TDS) & ", PF=" & CDbl(objPayslip.PF) & ", ESIC=" & CDbl(objPayslip.ESIC) & ",PT=" & CDbl(objPayslip.PT) & ", OTHours= '" & Replace(objPayslip.OTHours, "'", "''") & "', OTPerHour= " & CDbl(objPayslip.OTPerHour) & " , TotalOT= " & CDbl(objPayslip.TotalOT) & ", AbsentDays=" & CDbl(objPayslip.AbsentDays) & " , LWOPDays=" & CDbl(objPayslip.LWOPDays) & " , LOPPerDay=" & CDbl(objPayslip.LOPPerDay) & " , TotalLOP=" & CDbl(objPayslip.TotalLOP) & "  where PaySlipRecordId=  " & objPayslip.PaySlipRecordId)
+                                         CDbl(objPayslip.TDS) & ", PF=" & CDbl(objPayslip.PF) & ", ESIC=" & CDbl(objPayslip.ESIC) & ",PT=" & CDbl(objPayslip.PT) & ", OTHours= '" & Replace(objPayslip.OTHours, "'", "''") & "', OTPerHour= " & CDbl(objPayslip.OTPerHour) & " , TotalOT= " & CDbl(objPayslip.TotalOT) & ", AbsentDays=" & CDbl(objPayslip.AbsentDays) & " , LWOPDays=" & CDbl(objPayslip.LWOPDays) & " , LOPPerDay=" & CDbl(objPayslip.LOPPerDay) & " , TotalLOP=" & CDbl(objPayslip.TotalLOP) & ", PFEmployerContribution=" & CDbl(objPayslip.PFEmployerContribution) & ", ESICEmployerContribution=" & CDbl(objPayslip.ESICEmployerContribution) & "  where PaySlipRecordId=  " & objPayslip.PaySlipRecordId)
 
                 MyExecuteNonQuery(cmd)
 
