@@ -52,13 +52,20 @@ Public Class DeviceStatusTests
             Assert.Equal("monitor@acme.example", dicRead("DMSenderEmail"))
             Assert.Equal("s3cret", Encryption64.Decrypt(dicRead("DMSMTPPassword"), "ENCRYPTION_KEY_PLACEHOLDER"))
 
-            ' Offline then online closes one period today; a period ten days ago counts in the month only.
-            DeviceStatusMonitorManagement.CreateORUpdateDeviceStatus("7", "Online")
-            Assert.Equal(0, Query("select * from DMDeviceStatus").Rows.Count)
-            DeviceStatusMonitorManagement.CreateORUpdateDeviceStatus("7", "Offline")
-            DeviceStatusMonitorManagement.CreateORUpdateDeviceStatus("7", "Offline")
-            Assert.Equal("Offline", Query("select Status from DMDeviceStatus").Rows(0)(0))
-            DeviceStatusMonitorManagement.CreateORUpdateDeviceStatus("7", "Online")
+            ' Offline then online closes one period today, also where dates are written with dots;
+            ' a period ten days ago counts in the month only.
+            Dim objCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Try
+                DeviceStatusMonitorManagement.CreateORUpdateDeviceStatus("7", "Online")
+                Assert.Equal(0, Query("select * from DMDeviceStatus").Rows.Count)
+                DeviceStatusMonitorManagement.CreateORUpdateDeviceStatus("7", "Offline")
+                DeviceStatusMonitorManagement.CreateORUpdateDeviceStatus("7", "Offline")
+                Assert.Equal("Offline", Query("select Status from DMDeviceStatus").Rows(0)(0))
+                DeviceStatusMonitorManagement.CreateORUpdateDeviceStatus("7", "Online")
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = objCulture
+            End Try
             Dim dtStatus As DataTable = Query("select Status, ToDate from DMDeviceStatus")
             Assert.Equal(1, dtStatus.Rows.Count)
             Assert.Equal("Online", dtStatus.Rows(0)("Status"))

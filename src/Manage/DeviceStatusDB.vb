@@ -301,19 +301,19 @@ Namespace Manage
                             ' The device is still offline, so the open period is extended by
                             ' moving its ToDate to now. Each repeated "Offline" report only pushes
                             ' ToDate forward; it never adds a row.
-                            cmd = New OleDbCommand("Update DMDeviceStatus set ToDate='" & system.DateTime.Now.ToString() & "' where DMDeviceStatusId=  " & ds.Tables(0).Rows(0)("DMDeviceStatusId").ToString() & "")
+                            cmd = New OleDbCommand("Update DMDeviceStatus set ToDate=#" & system.DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") & "# where DMDeviceStatusId=  " & ds.Tables(0).Rows(0)("DMDeviceStatusId").ToString() & "")
                         Else
                             ' The device has come back, so the open period is closed in place. The
                             ' row's Status changes to "Online" and ToDate records when it ended;
                             ' no separate online row is written.
-                            cmd = New OleDbCommand("Update DMDeviceStatus set Status='Online', ToDate='" & system.DateTime.Now.ToString() & "' where DMDeviceStatusId=  " & ds.Tables(0).Rows(0)("DMDeviceStatusId").ToString() & "")
+                            cmd = New OleDbCommand("Update DMDeviceStatus set Status='Online', ToDate=#" & system.DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") & "# where DMDeviceStatusId=  " & ds.Tables(0).Rows(0)("DMDeviceStatusId").ToString() & "")
                         End If
                         MyExecuteNonQuery(cmd)
                     ElseIf ds.Tables(0).Rows(0)("Status").ToString() = "Online" Then
                         ' A new period starts only on an Online-to-Offline change. An "Online"
                         ' report after an already closed period does nothing.
                         If CurrentStatus = "Offline" Then
-                            cmd = New OleDbCommand("Insert into DMDeviceStatus(DeviceId,Status,FromDate) values('" & Replace(Trim(DeviceId), "'", "''") & "','Offline','" & system.DateTime.Now.ToString() & "')")
+                            cmd = New OleDbCommand("Insert into DMDeviceStatus(DeviceId,Status,FromDate) values('" & Replace(Trim(DeviceId), "'", "''") & "','Offline',#" & system.DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") & "#)")
                             MyExecuteNonQuery(cmd)
                         End If
                     End If
@@ -321,7 +321,7 @@ Namespace Manage
                     ' A device with no history gets its first row only when it is reported
                     ' offline. Online reports for it are ignored.
                     If CurrentStatus = "Offline" Then
-                        cmd = New OleDbCommand("Insert into DMDeviceStatus(DeviceId,Status,FromDate) values('" & Replace(Trim(DeviceId), "'", "''") & "','Offline','" & system.DateTime.Now.ToString() & "')")
+                        cmd = New OleDbCommand("Insert into DMDeviceStatus(DeviceId,Status,FromDate) values('" & Replace(Trim(DeviceId), "'", "''") & "','Offline',#" & system.DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") & "#)")
                         MyExecuteNonQuery(cmd)
                     End If
                 End If
@@ -369,6 +369,7 @@ Namespace Manage
                 MyFill(cmd, ds)
                 dtResult = ds.Tables(0)
             Catch exp As Exception
+            Finally
                 UnloadDB()
             End Try
         End Sub
