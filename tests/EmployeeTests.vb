@@ -156,6 +156,9 @@ Public Class EmployeeTests
         Assert.Equal("", EmployeeManagement.ImportEmployeeOther(New Employee With {.EmployeeCode = "E8", .FatherName = "Tom", .Email = "dan@acme.example", .DOB = #3/4/1990#}, 1))
         Dim dtOther As DataTable = Query("select EmployeeCode, FatherName, Email, DOB from Employees where EmployeeCode='E8'")
         Assert.Equal("E8,Tom,dan@acme.example,1990-03-04,", ExportImport.FormatEmployeeRecordOther(dtOther, 0, "yyyy-MM-dd"))
+        Execute("update Employees set ResidentialAddress='12, Hill Road' where EmployeeCode='E8'")
+        dtOther = Query("select EmployeeCode, ResidentialAddress, Email from Employees where EmployeeCode='E8'")
+        Assert.Equal("E8,""12, Hill Road"",dan@acme.example,", ExportImport.FormatEmployeeRecordOther(dtOther, 0, "yyyy-MM-dd"))
     End Sub
 
     <Fact>

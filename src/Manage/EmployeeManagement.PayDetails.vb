@@ -78,6 +78,8 @@ Partial Public Class EmployeeManagement
             End If
         Catch ex As Exception
             objError.Message = ex.Message
+        Finally
+            UnloadDB()
         End Try
         Return Email
 

@@ -358,13 +358,15 @@ Public Class ExportImport
             ElseIf (myDataTable.Columns(ColIndex).ColumnName.ToString().ToLower() = "ResidentialAddress".ToLower()) Then
                 myField = myDataTable.Rows(rowIndex).ItemArray.GetValue(ColIndex).ToString()
                 ' Addresses often span lines. Removing CR+LF keeps each record on one line of the
-                ' export, but a lone LF would still break it.
+                ' export, but a lone LF would still break it. An address holding a comma is
+                ' quoted, so it stays one field.
                 myField = Replace(myField, vbCrLf, "")
+                If myField.Contains(",") Then myField = """" & Replace(myField, """", """""") & """"
                 myFinalFormat = myFinalFormat + myField + ","
             ElseIf (myDataTable.Columns(ColIndex).ColumnName.ToString().ToLower() = "PermanentAddress".ToLower()) Then
                 myField = myDataTable.Rows(rowIndex).ItemArray.GetValue(ColIndex).ToString()
                 myField = Replace(myField, vbCrLf, "")
-
+                If myField.Contains(",") Then myField = """" & Replace(myField, """", """""") & """"
                 myFinalFormat = myFinalFormat + myField + ","
             ElseIf (myDataTable.Columns(ColIndex).ColumnName.ToString().ToLower() = "BloodGroup".ToLower()) Then
                 myField = myDataTable.Rows(rowIndex).ItemArray.GetValue(ColIndex).ToString()
