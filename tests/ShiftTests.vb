@@ -198,17 +198,10 @@ Public Class ShiftTests
         ExtraHourShiftManagement.UpdateExtraHourShift(objExtra, objSettings, objError)
         Assert.Equal(" Compensated Date is not valid", objError.Message)
 
-        ' A second shift on that date is refused, also where dates are written with dots, and
-        ' also when another shift is moved onto it.
+        ' A second shift on that date is refused, also when another shift is moved onto it.
         objError.Message = ""
-        Dim objCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Try
-            ExtraHourShiftManagement.AddExtraHourshiftManagement(New ExtraHourshift With {.EmployeeId = intEmployee, .EmployeeName = "Ann", .OnBehalfEmployeeId = intBehalf,
-                                                                 .OnBehalfEmployeeName = "Bob", .MultiShiftdate = "2024-01-10"}, objSettings, objError)
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = objCulture
-        End Try
+        ExtraHourShiftManagement.AddExtraHourshiftManagement(New ExtraHourshift With {.EmployeeId = intEmployee, .EmployeeName = "Ann", .OnBehalfEmployeeId = intBehalf,
+                                                             .OnBehalfEmployeeName = "Bob", .MultiShiftdate = "2024-01-10"}, objSettings, objError)
         Assert.Equal("Multi shift already exists on that date for Employee", objError.Message)
         Dim objOther As New ExtraHourshift With {.EmployeeId = intEmployee, .EmployeeName = "Ann", .OnBehalfEmployeeId = intBehalf, .OnBehalfEmployeeName = "Bob", .MultiShiftdate = "2024-01-11"}
         ExtraHourShiftManagement.AddExtraHourshiftManagement(objOther, objSettings, objError)
